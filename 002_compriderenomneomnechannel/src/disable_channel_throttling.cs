@@ -1,0 +1,53 @@
+using System;
+using com.prideren.omne.om;
+
+namespace com.prideren.omne.omnechannel
+{
+	/// <summary>
+	/// Disable channel task throttling.
+	/// <p>
+	/// Causes the channel to disable the throttle of messages.
+	/// </p>
+	/// @omdb disable_channel_throttling
+	/// @omnm disable_channel_throttling Msg#disable_channel_throttling:Disable channel task throttling
+	/// @omnmparam OMNECHANNEL_NAME Req MNM_OMNECHANNEL_NAME.  Name the address.
+	/// </summary>
+    public class disable_channel_throttling : OMPage
+    {
+        /// <summary>
+		/// Constructor.
+        /// </summary>
+        public disable_channel_throttling()
+        {
+            OMsetHelp("MNM_OMNECHANNEL_NAME 1 data\n");
+        }
+        /// <summary>
+		/// Execute page.
+        /// </summary>
+        /// <param name="oVerse">A reference to an OMNEVerse.</param>
+        /// <param name="sDeviceName">Name of device client is connected on.</param>
+        /// <param name="oReadNM">Input network message.</param>
+        /// <param name="oWriteMsg">Output messages.</param>
+        /// <param name="sLang">Language.</param> 
+        public override void OMrunPage(OMNEVerse oVerse, String sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, String sLang)
+        {
+			OmneChannel oChannel;
+			object oObj;
+			string omneChannelName = getParam(oReadNM, OMMsgDef.MNM_OMNECHANNEL_NAME);
+			oObj = oVerse.OMfetchObject(omneChannelName + ":OmneChannel");
+			if(oObj == null)
+			{
+				throw OMErrors.OMcreate(OMMsgDef.OM_NOVOBJ, this, "disable_channel_throttling");
+			}
+            try
+            {
+                oChannel = (OmneChannel) oObj;
+            }
+            catch (InvalidCastException)
+            {
+                throw OMErrors.OMcreate(OMMsgDef.OM_INDMD, this, "disable_channel_throttling");
+            }
+			oChannel.disableThrottling();
+		}
+	}
+}

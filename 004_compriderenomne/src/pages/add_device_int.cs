@@ -1,0 +1,145 @@
+namespace com.prideren.omne.pages
+{
+    using com.prideren.omne.om;
+    using System;
+    
+    public class add_device_int : OMPage
+    {
+        public add_device_int()
+        {
+        }
+
+        public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
+        {
+            string sDeviceName = "";
+            string sRelDevice = "";
+            string sDeviceCat = "";
+            string sDType = "";
+            string sOpenRtn = "";
+            string sDIODevType = "";
+            string sFreq = "";
+            string sEncName = "";
+            string sCbkEnc = "";
+            string sFinOpenRtn = "";
+            string sPhyDevice = "";
+            string sSockType = "";
+            long num = 0x0fa0L;
+            sDeviceName = this.getParam(oReadNM, 0x2710);
+            sDType = this.getParam(oReadNM, 0x2711);
+            sDeviceCat = this.getOptParam(oReadNM, 0x2713);
+            sRelDevice = this.getOptParam(oReadNM, 0x2737);
+            if (sRelDevice.Length == 0)
+            {
+                sRelDevice = sDeviceName;
+            }
+            sOpenRtn = this.getOptParam(oReadNM, 0x2716);
+            sFinOpenRtn = this.getOptParam(oReadNM, 0x2716, 1);
+            sPhyDevice = this.getOptParam(oReadNM, 0x2907);
+            sSockType = this.getOptParam(oReadNM, 0x2908);
+            sCbkEnc = this.getOptParam(oReadNM, 0x271d);
+            sEncName = this.getOptParam(oReadNM, 0x271d, 1);
+            if (sDType.CompareTo("timer") == 0)
+            {
+                if (sCbkEnc.Length == 0)
+                {
+                    throw OMErrors.OMcreate(7, this, "add_device_int");
+                }
+                sFreq = this.getParam(oReadNM, 0x271c);
+                if ((num = long.Parse(sFreq)) <= 0L)
+                {
+                    throw OMErrors.OMcreate(6, this, "add_device_int");
+                }
+            }
+            else if (sDType.CompareTo("connector") == 0 || sDType.CompareTo("broadcast_connector") == 0)
+            {
+                if (sOpenRtn == "" || sFinOpenRtn == "" || sCbkEnc == "")
+                {
+                    throw OMErrors.OMcreate(7, this, "add_device_int");
+                }
+            }
+            else
+            {
+                if (sDType.CompareTo("io") != 0)
+                {
+                    throw OMErrors.OMcreate(6, this, "add_device_int");
+                }
+                sDIODevType = this.getParam(oReadNM, 0x7aa8);
+                if (sDIODevType.CompareTo("client") != 0 && sDIODevType.CompareTo("broadcast_client") != 0)
+                {
+                    if (sDIODevType.CompareTo("input_file") != 0)
+                    {
+                        if (sDIODevType.CompareTo("output_file") == 0 || sDIODevType.CompareTo("broadcast_output_file") == 0)
+                        {
+                            if (sCbkEnc == "" && (sPhyDevice != "" || sSockType != ""))
+                            {
+                                throw OMErrors.OMcreate(7, this, "add_device_int");
+                            }
+                        }
+                    }
+                    else if (sOpenRtn == "" || sCbkEnc == "")
+                    {
+                        throw OMErrors.OMcreate(7, this, "add_device_int");
+                    }
+                }
+                else
+                {
+                    if (sCbkEnc == "" || sOpenRtn == "")
+                    {
+                        throw OMErrors.OMcreate(7, this, "add_device_int");
+                    }
+                    if (oReadNM.OMgetFieldCount(0x2714) > 0)
+                    {
+                        sFreq = this.getParam(oReadNM, 0x2714);
+                        if ((num = long.Parse(sFreq)) <= 0L)
+                        {
+                            throw OMErrors.OMcreate(6, this, "add_device_int");
+                        }
+                    }
+                }
+            }
+            if (sDType.CompareTo("timer") == 0)
+            {
+                oVerse.OMaddTimer(sDeviceName, sDeviceCat, num, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, null);
+            }
+            else if (sDType.CompareTo("connector") == 0)
+            {
+                oVerse.OMaddConnector(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sEncName, sOpenRtn, sFinOpenRtn, sPhyDevice, sSockType, null);
+            }
+            else if (sDType.CompareTo("broadcast_connector") == 0)
+            {
+                oVerse.OMaddBroadcastConnector(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sEncName, sOpenRtn, sFinOpenRtn, sPhyDevice, sSockType, null);
+            }
+            else if (sDType.CompareTo("io") == 0)
+            {
+                if (sDIODevType.CompareTo("client") == 0)
+                {
+                    oVerse.OMaddClient(sDeviceName, sRelDevice, sDeviceCat, sEncName, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, oVerse.OMgetSalvager(), num, null);
+                }
+                else if (sDIODevType.CompareTo("broadcast_client") == 0)
+                {
+                    oVerse.OMaddBroadcastClient(sDeviceName, sRelDevice, sDeviceCat, sEncName, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, oVerse.OMgetSalvager(), num, null);
+                }
+                else if (sDIODevType.CompareTo("input_file") == 0)
+                {
+                    oVerse.OMaddInputFile(sDeviceName, sRelDevice, sDeviceCat, sEncName, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, null, null);
+                }
+                else if (sDIODevType.CompareTo("output_file") == 0)
+                {
+                    oVerse.OMaddOutputFile(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sPhyDevice, sSockType);
+                }
+                else
+                {
+                    if (sDIODevType.CompareTo("broadcast_output_file") != 0)
+                    {
+                        throw OMErrors.OMcreate(6, this, "add_device_int");
+                    }
+                    oVerse.OMaddBroadcastOutputFile(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sPhyDevice, sSockType);
+                }
+            }
+            else
+            {
+                throw OMErrors.OMcreate(6, this, "add_device_int");
+            }
+        }
+    }
+}

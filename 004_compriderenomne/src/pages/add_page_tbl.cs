@@ -1,0 +1,29 @@
+namespace com.prideren.omne.pages
+{
+    using com.prideren.omne.om;
+    using System;
+    
+    public class add_page_tbl : OMPage
+    {
+        public add_page_tbl()
+        {
+            this.OMsetHelp("MNM_ENC_NAME 1 data MNM_TBL_NAME 1 data\n");
+        }
+
+        public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
+        {
+            OMLexedEnc enc2;
+            string encName = this.getParam(oReadNM, 0x271d);
+            string tblName = this.getParam(oReadNM, 0x2724);
+            try
+            {
+                enc2 = oVerse.OMgetLexedPageEnc(encName);
+            }
+            catch (InvalidCastException)
+            {
+                throw OMErrors.OMcreate(6, this, "add_page_tbl");
+            }
+            enc2.OMaddPageTbl(tblName);
+        }
+    }
+}

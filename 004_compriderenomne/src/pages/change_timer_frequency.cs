@@ -1,0 +1,51 @@
+namespace com.prideren.omne.pages
+{
+    using com.prideren.omne.om;
+    using System;
+    
+    public class change_timer_frequency : OMPage
+    {
+        public change_timer_frequency()
+        {
+            this.OMsetHelp("MNM_DEVICE_NAME 1 data MNM_TM_EXEC_FREQUENCY 1 data\n");
+        }
+
+        public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
+        {
+            string sDeviceName = "";
+            string sFreq = "";
+            OMDeviceInfo info = null;
+            OMTimerDeviceInfo info2 = null;
+            OMTimerDevice device = null;
+            long num = 0L;
+            sDeviceName = this.getParam(oReadNM, 0x2710);
+            sFreq = this.getParam(oReadNM, 0x271c);
+            try
+            {
+                num = (long) (1000.0 * double.Parse(sFreq));
+            }
+            catch (FormatException)
+            {
+                throw OMErrors.OMcreate(6, this, "change_timer_frequency");
+            }
+            if (num <= 0L)
+            {
+                throw OMErrors.OMcreate(6, this, "change_timer_frequency");
+            }
+            if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 1, false)) == null)
+            {
+                throw OMErrors.OMcreate(7, this, "change_timer_frequency");
+            }
+            info2 = (OMTimerDeviceInfo) info;
+            info2.OMsetFrequency(num);
+            if (info2.OMgetState() == 2)
+            {
+                throw OMErrors.OMcreate(11, this, "change_timer_frequency");
+            }
+            if ((device = (OMTimerDevice) info2.OMgetDevice()) != null)
+            {
+                device.OMsetTimerFreq(num);
+            }
+        }
+    }
+}

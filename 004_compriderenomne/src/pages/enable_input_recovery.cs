@@ -1,0 +1,17 @@
+using com.prideren.omne.om;
+namespace com.prideren.omne.pages
+{
+   public class enable_input_recovery : OMPage   {   
+      public enable_input_recovery()   {
+	 base.OMsetHelp("MNM_DEVICE_NAME 1 data\n");
+      }
+
+
+      public override void OMrunPage(OMNEVerse oVerse, 
+				     string sCurDevice,
+                                     OMNM oReadNM, OMMessage oWriteMsg,
+                                     string sLang)     {
+         oVerse.OMenableInputRecovery(getParam(oReadNM,OM.MNM_DEVICE_NAME));
+      }
+   }
+}

@@ -1,0 +1,22 @@
+using System;
+
+using com.prideren.omne.om;
+
+namespace com.prideren.omne.pages
+{
+	public class enable_queue : OMPage
+	{
+		public enable_queue()
+		{
+			OMsetHelp("MNM_DEVICE_NAME 1 data\n");
+		}
+
+		public override void	OMrunPage(OMNEVerse oVerse, String sCurDevice, 
+		OMNM oReadNM, OMMessage oWriteMsg, String sLang)
+		{
+			// Retrieve and verify the device name in the incoming message 
+			oVerse.OMenableQueue(getParam(oReadNM, DI_DEVICE_NAME));
+		}
+
+	} // end of class enable_queue
+}
