@@ -3,6 +3,7 @@ using System.Collections;
 using System.Text;
 using com.prideren.omne.om;
 using com.prideren.omne.callbacks;
+using com.prideren.zenberix.om;
 
 namespace com.prideren.omne.omnechannel
 {

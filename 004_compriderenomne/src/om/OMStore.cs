@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using com.prideren.zenberix.om;
 
 namespace com.prideren.omne.om
 {

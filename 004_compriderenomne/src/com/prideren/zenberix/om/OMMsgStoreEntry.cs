@@ -1,3 +1,4 @@
+using com.prideren.omne.om;
 namespace com.prideren.zenberix.om
 {
 	

@@ -1,0 +1,8 @@
+using System;
+
+namespace com.prideren.omne.om
+{
+public class OMByteBuffer
+{
+}
+}

@@ -1,0 +1,11 @@
+using System;
+
+namespace com.prideren.omne.om
+{
+/// <summary>
+/// Marker interface of all OMNE callbacks.<br>
+/// </summary>
+public interface OMCallback
+{
+}
+}

@@ -1,0 +1,9 @@
+using System;
+
+namespace com.prideren.omne.om
+{
+public class OMInputDevice : OMDevice
+{
+    public override void OMrun() { }
+}
+}
