@@ -39,6 +39,11 @@ namespace com.prideren.omne.omnechannel
 			PRO_lLargestMsgSent = 0;
 		}
 
+		public OmneChannelMeters(OmneChannelMeters oMeters) : this()
+		{
+			accumulate(oMeters);
+		}
+
 		public virtual void accumulate(OmneChannelMeters oMeters)
 		{
 			PRO_lResetCount += oMeters.OMgetResetCount();

@@ -859,7 +859,7 @@ namespace com.prideren.omne.ose
                 {
                     oCurr = (WatchInfo)PRO_oWatches[i];
 
-                    if (oCurr.getType() == WatchInfo.UPDATES &&
+                    if (oCurr.getType() == WatchInfo.WATCH_UPDATES &&
                          oCurr.getRqInfo() == null &&
                          aiFlds.Length == oCurr.PRO_aiFlds.Length)
                     {
@@ -943,8 +943,8 @@ namespace com.prideren.omne.ose
 
                 if (oWatch.PRO_oRqInfo != null)
                 {
-                    if ((oWatch.getType() == WatchInfo.UPDATES) ||
-                        (oWatch.getType() == WatchInfo.TIMEOUT))
+                    if ((oWatch.getType() == WatchInfo.WATCH_UPDATES) ||
+                        (oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES))
                     {
                         aoFields = new OMField[oWatch.PRO_asKeys.Length];
                         for (int i = 0; i < aoFields.Length; i++)
@@ -1005,8 +1005,8 @@ namespace com.prideren.omne.ose
 
                 if (getConnectionStatus() == 1)
                 {
-                    if (oWatch.getType() == WatchInfo.UPDATES ||
-                        oWatch.getType() == WatchInfo.TIMEOUT)
+                    if (oWatch.getType() == WatchInfo.WATCH_UPDATES ||
+                        oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES)
                     {
                         try
                         {
@@ -1120,8 +1120,8 @@ namespace com.prideren.omne.ose
                 if (getConnectionStatus() != 1)
                     throw OMErrors.OMcreate(11, this, "refreshImage");
 
-                if ((oWatch.getType() != WatchInfo.IMAGE) &&
-                    (oWatch.getType() != WatchInfo.TIMEOUT))
+                if ((oWatch.getType() != WatchInfo.WATCH_IMAGE) &&
+                    (oWatch.getType() != WatchInfo.WATCH_IMAGE_AND_UPDATES))
                     throw OMErrors.OMcreate(6, this, "refreshImage");
 
 
@@ -1944,7 +1944,7 @@ namespace com.prideren.omne.ose
                 oWatch = new WatchInfo(oRqInfo, asKeysIn, iType, oNotify, oContext, bTimeOut, bFlash, lFlashInterval, bEnabled);
 
                 // Add subscription
-                if ((oWatch.getType() == WatchInfo.UPDATES) || (oWatch.getType() == WatchInfo.TIMEOUT))
+                if ((oWatch.getType() == WatchInfo.WATCH_UPDATES) || (oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES))
                 {
                     // Append RqInfo keys with actual values for subscription
                     aoFields = new OMField[oRqInfo.PRO_aiKeys.Length];
@@ -1963,8 +1963,8 @@ namespace com.prideren.omne.ose
                 }
 
                 // Setup request callout
-                if ((oWatch.getType() == WatchInfo.IMAGE) ||
-                     (oWatch.getType() == WatchInfo.TIMEOUT))
+                if ((oWatch.getType() == WatchInfo.WATCH_IMAGE) ||
+                     (oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES))
                 {
                     oRq = new OMRequest(oWatch.buildImageRq(), true, true, true, oWatch);
 
@@ -1996,12 +1996,12 @@ namespace com.prideren.omne.ose
                     try
                     {
                         // Send out request(s)
-                        if ((oWatch.getType() == WatchInfo.IMAGE) ||
-                             (oWatch.getType() == WatchInfo.TIMEOUT))
+                        if ((oWatch.getType() == WatchInfo.WATCH_IMAGE) ||
+                             (oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES))
                             PRO_oChannel.sendMsg(oRq.OMgetRqNM());
 
-                        if ((oWatch.getType() == WatchInfo.UPDATES) ||
-                             (oWatch.getType() == WatchInfo.TIMEOUT))
+                        if ((oWatch.getType() == WatchInfo.WATCH_UPDATES) ||
+                             (oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES))
                         {
                             PRO_oChannel.sendMsg(oWatch.buildUpdatesRq());
                         }
@@ -2012,7 +2012,7 @@ namespace com.prideren.omne.ose
                         {
                             PRO_oWatches.Remove(oWatch);
 
-                            if ((oWatch.getType() == WatchInfo.UPDATES) || (oWatch.getType() == WatchInfo.TIMEOUT))
+                            if ((oWatch.getType() == WatchInfo.WATCH_UPDATES) || (oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES))
                             {
                                 listeners.RemoveAt(iIndex);
 
@@ -2020,7 +2020,7 @@ namespace com.prideren.omne.ose
                                     PRO_oSubs.OMremove(aoFields);
                             }
 
-                            if ((oWatch.getType() == WatchInfo.IMAGE) || (oWatch.getType() == WatchInfo.TIMEOUT))
+                            if ((oWatch.getType() == WatchInfo.WATCH_IMAGE) || (oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES))
                             {
                                 PRO_oWatchRqs.Remove(oRq.OMgetId());
 

@@ -4,7 +4,7 @@ using om = com.prideren.omne.om;
 
 namespace com.prideren.omne.ose 
 {
-	public interface RqCb
+	public abstract class RqCb
 	{
 		/**
           *i notify the RqCb when the request is finished
@@ -14,7 +14,7 @@ namespace com.prideren.omne.ose
           *i 
           */
 
-		void notify(om.OMRequest oRq, om.OMNM oNM, Object oContext);
+		public abstract void notify(om.OMRequest oRq, om.OMNM oNM, Object oContext);
 
 	}
 }

@@ -157,7 +157,7 @@ namespace com.prideren.omne.ose
 			}
 
 			PRO_asKeys = new string[asKeys.Length];
-			string[] theKeys = oRqInfo.getKeys();
+			int[] theKeys = oRqInfo.getKeys();
 
 			for (int i = 0; i < asKeys.Length; i++) 
 			{

@@ -8,6 +8,17 @@ namespace com.prideren.omne.om
 		public const int OM_CONNECTION_BROKEN = 4;
 		protected internal int PRO_iType;
 
+		/// <summary>
+		/// The connection event types by name.<br>
+		/// </summary>
+		public enum eType
+		{
+			UNKNOWN = OM_CONNECTION_NO_TYPE,
+			CONNECTED = OM_CONNECTION_OPENED,
+			CLOSED = OM_CONNECTION_CLOSED,
+			BROKEN = OM_CONNECTION_BROKEN
+		}
+
 		public OMConnectionEvent(object oSource) : base(oSource)
 		{
 			PRO_iType = OM_CONNECTION_NO_TYPE;
