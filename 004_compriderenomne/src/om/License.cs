@@ -130,7 +130,7 @@ namespace com.prideren.omne.om
 					Stream oNetStream = new NetworkStream(oSocket, FileAccess.ReadWrite, true);
                     
 					if (sProxy != null) connectViaProxy(oNetStream);
-					authenticate(oNetStream);
+					if (!authenticate(oNetStream)) return false;
 					
 					write(oNetStream, oState.oLic.ayRq);
 					

@@ -29,8 +29,8 @@ namespace com.prideren.omne.om
         internal static IPHostEntry PRI_oHostEntry;
 
         // Environment variable set
-        [DllImport("kernel32.dll", CharSet=CharSet.Auto, SetLastError=true)]
-        public static extern bool SetEnvironmentVariable(string sEnvName, string sEnvValue);
+        public static bool SetEnvironmentVariable(string sEnvName, string sEnvValue)
+        { Environment.SetEnvironmentVariable(sEnvName, sEnvValue); return true; }
 
         static OMMisc()
         {

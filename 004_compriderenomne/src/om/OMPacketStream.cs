@@ -331,7 +331,7 @@ public class OMPacketStream : OMPrimal
          try
          {
             oBuffer = new OMByteBuffer((int)lMsgLen);
-            oBuffer.OMappend(pbData, 4, (int)lMsgLen);
+            oBuffer.OMappend(pbData, (int)lMsgLen, 4);
             oMsg    = new OMMessage(oBuffer, false);
          }
          catch (OMException oe)

@@ -612,7 +612,7 @@ namespace com.prideren.omne.om
 
 				throw OMErrors.OMcreate(OMError.OM_INSTR_EXHAUST, this, "unwrapMessage");
 			} // could not read all the bytes
-			oBuffer.OMsetCurLen(i1Len);
+			oBuffer.OMsetCurLen(iBufPos + i1Len);
 			return true;
 
 		} // unwrapMessage method
@@ -753,7 +753,7 @@ namespace com.prideren.omne.om
 
 				throw OMErrors.OMcreate(OMError.OM_INSTR_EXHAUST, this, "unwrapMessageDirect");
 			} // could not read all the bytes
-			oBuffer.OMsetCurLen(i1Len);
+			oBuffer.OMsetCurLen(iBufPos + i1Len);
 			return true;
 
 		} // unwrapMessageDirect method

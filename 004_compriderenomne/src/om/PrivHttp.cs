@@ -2,7 +2,8 @@ using System;
 
 namespace com.prideren.omne.om
 {
-internal class PrivHttp
-{
-}
+    /// <summary>The licence check's HTTP proxy helper (License.cs): OMHttp's proxy part.</summary>
+    internal class PrivHttp : OMHttp
+    {
+    }
 }

@@ -1,0 +1,52 @@
+' Stand-in for the Expander library's XPander control, which is not to be had here: a panel with
+' a caption bar (as high as Padding.Top) and a border; Collapse hides the content and shrinks the
+' panel to its caption.
+Imports System.Drawing
+Imports System.Windows.Forms
+
+Namespace Expander
+    Public Class XPander
+        Inherits Panel
+
+        Public Property BorderColor As Color = Color.Black
+        Public Property CaptionColor As Color = SystemColors.ActiveCaption
+        Public Property CaptionFont As Font = Control.DefaultFont
+        Public Property CaptionText As String = ""
+        Public Property CaptionTextColor As Color = SystemColors.ActiveCaptionText
+        Public Property CaptionTextHighlightColor As Color = SystemColors.HotTrack
+        Private PRI_bHot As Boolean
+
+        Public Sub New()
+            SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.OptimizedDoubleBuffer, True)
+        End Sub
+
+        Public Sub Collapse()
+            For Each oCtl As Control In Controls
+                oCtl.Visible = False
+            Next
+            Height = Padding.Top
+        End Sub
+
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            Dim oCaption As New Rectangle(0, 0, Width, Padding.Top)
+            Using oBrush As New SolidBrush(CaptionColor)
+                e.Graphics.FillRectangle(oBrush, oCaption)
+            End Using
+            TextRenderer.DrawText(e.Graphics, CaptionText, CaptionFont, oCaption, If(PRI_bHot, CaptionTextHighlightColor, CaptionTextColor), TextFormatFlags.VerticalCenter Or TextFormatFlags.Left)
+            ControlPaint.DrawBorder(e.Graphics, ClientRectangle, BorderColor, ButtonBorderStyle.Solid)
+        End Sub
+
+        Protected Overrides Sub OnMouseEnter(ByVal e As System.EventArgs)
+            PRI_bHot = True
+            Invalidate()
+            MyBase.OnMouseEnter(e)
+        End Sub
+
+        Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
+            PRI_bHot = False
+            Invalidate()
+            MyBase.OnMouseLeave(e)
+        End Sub
+    End Class
+End Namespace
