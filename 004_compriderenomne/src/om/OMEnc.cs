@@ -8,6 +8,7 @@ namespace com.prideren.omne.om
 	{
 		public const int CALLBACK_TYPE = 1;
 		public const int PAGE_TYPE = 2;
+		public const int TYPE_PAGE = PAGE_TYPE;
 
 		protected internal String					PRO_sName;
 		protected internal ArrayList				PRO_oPackageList;

@@ -156,6 +156,75 @@ namespace com.prideren.omne.om
     public const int INTERNAL_ERROR                      = 1010; 
     public const int UNSPECIFIED_ERROR                   = 1011; 
 
+
+    //
+    // NAMED ERRORS
+    // Other names of the codes above, so that OMgetErrorDesc describes them.
+    //
+
+    // null argument or object (as the literal 11 throughout)
+    public const int NULL_POINTER			  = NO_HANDLE_ERROR;
+    public const int NULL_INPUT				  = NO_HANDLE_ERROR;
+
+    // wrong argument, type or object
+    public const int INVALID_ARGUMENT			  = BAD_INPUT_ERROR;
+    public const int OM_ERR_INVALID_ARGUMENT		  = BAD_INPUT_ERROR;
+    public const int WRONG_DEVICE_TYPE			  = BAD_INPUT_ERROR;
+    public const int WRONG_ENC_TYPE			  = BAD_INPUT_ERROR;
+    public const int WRONG_OBJECT			  = BAD_INPUT_ERROR;
+    public const int page_param_type			  = BAD_INPUT_ERROR;
+
+    // not found (OMPage.getParam throws 7 for a missing parameter)
+    public const int NO_SUCH_DEVICE			  = NO_DATA_ERROR;
+    public const int COULD_NOT_FIND_DEVICE		  = NO_DATA_ERROR;
+    public const int OM_ERR_NO_DEVICE			  = NO_DATA_ERROR;
+    public const int NOT_BROADCASTER			  = NO_DATA_ERROR;
+    public const int NO_SUCH_ENC			  = NO_DATA_ERROR;
+    public const int UNLOADABLE				  = NO_DATA_ERROR;
+    public const int ERR_FOUND				  = NO_DATA_ERROR;
+    public const int page_param_bad			  = NO_DATA_ERROR;
+
+    // empty message given to OMNM (OMError.ErrBAD_BUFFER)
+    public const int last				  = OMError.ErrBAD_BUFFER;
+
+    // already in the asked state (as OMDevice enable/disable/OMclose)
+    public const int ALREADY_EXIST			  = ALREADY_EXISTS_ERROR;
+    public const int ALREADY_BROADCASTER		  = ALREADY_EXISTS_ERROR;
+    public const int ALREADY_OPEN			  = ALREADY_EXISTS_ERROR;
+    public const int ALREADY_ENABLED			  = ALREADY_EXISTS_ERROR;
+    public const int ALREADY_DISABLED			  = ALREADY_EXISTS_ERROR;
+    public const int ALREADY_CLOSED			  = ALREADY_EXISTS_ERROR;
+
+    // open or close under way (as OMDevice.OMclose)
+    public const int ALREADY_OPENING			  = IN_PROGRESS_ERROR;
+    public const int ALREADY_CLOSING			  = IN_PROGRESS_ERROR;
+
+    // device still enabled or open (as OMIODevice.OMcloseIO)
+    public const int MUST_DISABLE			  = IN_USE_ERROR;
+    public const int MUST_CLOSE				  = IN_USE_ERROR;
+
+    // device not open, so no output (as OMIODevice.checkDevice)
+    public const int DEVICE_NOT_OPEN			  = NO_HANDLE_ERROR;
+    public const int CANNOT_SEND			  = NO_HANDLE_ERROR;
+    public const int CANT_SEND				  = NO_HANDLE_ERROR;
+
+    // licence missing
+    public const int CLASS_INVALID			  = PERMISSION_ERROR;
+    public const int UNLICENSED_APPLICATION		  = PERMISSION_ERROR;
+
+    // failure the caller may retry
+    public const int RECOVERABLE_ERROR			  = MINOR_ERROR;
+
+    // broker and server exchanges
+    public const int ERR_AUTH_FAILED			  = AUTHENTICATION_ERROR;
+    public const int ERR_NACK				  = BAD_RESPONSE_ERROR;
+    public const int ERR_SRVR_ERR			  = IO_ERROR;
+
+    public const int EXTERNAL_OBJECT_FAILED		  = CREATE_ERROR;
+    public const int OM_JAVA_ERROR			  = RUNTIME_ERROR;
+    public const int MHA_BE_MEM				  = RUNTIME_ERROR;
+    public const int REF_UNDERFLOW			  = INTERNAL_ERROR;
+
     public const	  int INT_ERROR_OFFSET			  = 1000;
 
     public const	  int NUM_API_ERRORS			  =   32;

@@ -5,6 +5,10 @@ namespace com.prideren.omne.om
 {
   public class OMFileStream : OMStream
   {
+    /// <summary>Modes of OMFileStream(int, String, String).</summary>
+    public const int INPUT = 1;
+    public const int OUTPUT = 2;
+
     protected internal String PRO_sFileName = null;
 
     public OMFileStream(String sName, StreamReader oInput)		        

@@ -16,6 +16,11 @@ namespace com.prideren.omne.om {
     /// <seealso cref="OMStreamMeters"/>
     public class OMIODevice : OMPrimal, OMNotifier{
 
+        /// <summary>Device types of the file and server subclasses.</summary>
+        public const int INPUT_FILE_DEVICE = OMMisc.OM_INDEV;
+        public const int OUTPUT_FILE_DEVICE = OMMisc.OM_OUTDEV;
+        public const int SERVER_STREAM_DEVICE = OMMisc.OM_INOUTDEV;
+
         // Creates the device.
         protected internal OMIODevice(int iType, string sName, string sPhysicalName, OMStreamCallback oCallback, OMNotifier oController, object oContext) {
 

@@ -6,6 +6,7 @@ namespace com.prideren.omne.om
         public const int SERVER_TYPE = 2;
         public const int INPUT_FILE_TYPE = 3;
         public const int OUTPUT_FILE_TYPE = 4;
+        public const int OM_DEVTYPE_SERVER = SERVER_TYPE;
 
         /* Identify the type of device */
         protected internal int PRO_iIOType;

@@ -43,7 +43,7 @@ namespace com.prideren.omne.om
             else { iBufSize = 8192; }
 
             if (oStream == null)
-            { throw OMErrors.OMcreate(11, this, "setStream"); }
+            { throw OMErrors.OMcreate(11, this, "initInputDevice"); }
             PRO_oStream = oStream;
             PRO_oIdleBuffer = new OMByteBuffer(iBufSize);
             PRO_oBuffer = PRO_oIdleBuffer;
@@ -55,11 +55,6 @@ namespace com.prideren.omne.om
             PRO_oThread.Priority = iPriority;
             PRO_oThread.IsBackground = true;
             PRO_oThread.Start();
-        }
-
-        public virtual OMStream OMgetStream()
-        {
-            return PRO_oStream;
         }
 
         public virtual OMStreamMeters OMgetStreamMeters()
@@ -98,6 +93,10 @@ namespace com.prideren.omne.om
                 if (PRO_oStream is OMClientStream)
                 {
                     ((OMClientStream) PRO_oStream).OMstopInput(); // the output side still flushes
+                }
+                else if (PRO_oStream is OMSslClientStream)
+                {
+                    ((OMSslClientStream) PRO_oStream).OMstopInput();
                 }
                 else
                 {

@@ -15,6 +15,17 @@ namespace com.prideren.omne.om
     
     public class OMMisc
     {
+        /// <summary>OMIODevice directions (OMTags INPUT_TAG, OUTPUT_TAG, IN_OUT_TAG).</summary>
+        public const int OM_INDEV = OMTags.INPUT_TAG;
+        public const int OM_OUTDEV = OMTags.OUTPUT_TAG;
+        public const int OM_INOUTDEV = OMTags.IN_OUT_TAG;
+        /// <summary>Client open modes (OMTags.IO_BLOCKING_MODE, IO_NON_BLOCKING_MODE).</summary>
+        public const int OM_BLOCKING_IO = OMTags.BLOCKING;
+        public const int OM_NON_BLOCKING_IO = OMTags.NON_BLOCKING;
+        /// <summary>Client protocols: plain stream, HTTP tunnel (OMTags.IO_PROTOCOL_TCPNODELAY, IO_PROTOCOL_TCP).</summary>
+        public const int OM_UDP = OMTags.OS_PROTOCOL;
+        public const int OM_NDP = OMTags.HTTP_TNL_PROTOCOL;
+
         internal static ArrayList PRI_sProcGroup;
         internal static String PRI_sProcName;
         internal static String PRI_sCategory;

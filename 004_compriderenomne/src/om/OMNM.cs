@@ -42,6 +42,15 @@ namespace com.prideren.omne.om
       //]
       public const int MIN_FIELD_ID = 0;
       public const int MAX_FIELD_ID = 65534;
+
+      /// <summary>
+      /// Field ids of the local broker / domain server protocol (OMResolver),
+      /// taken from the free part of the reserved range 32000-32767.</summary>
+      public const int OM_NM_TYPE = 32001;
+      public const int OM_NM_VALUE = 32002;
+      public const int OM_NM_OMSERVER_NAME = 32003;
+      public const int OM_NM_DESTINATION = 32004;
+      public const int OM_NM_DOMAIN = 32005;
       protected internal const int MESSAGE_TYPE_HEADER_LEN = 2;
       protected internal const int FIELD_COUNT_HEADER_LEN = 4;
       protected internal const int FIELD_HEADER_LEN = 2;

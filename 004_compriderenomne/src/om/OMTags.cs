@@ -99,5 +99,73 @@ namespace com.prideren.omne.om
         public const String BROADCAST_CLIENT_STRING = "broadcast_client"; // Hide from end users
         public const String BROADCAST_SERVER_STRING = "broadcast_server"; // Hide from end users
         public const String BROADCAST_OUTPUT_FILE_STRING = "broadcast_output_file"; // Hide from end users
+
+        // Device types (OMDeviceInfo) and IO sub-types (OMIODeviceInfo)
+        public const int DEV_TIMER = OMDeviceInfo.TIMER_DEVICE;
+        public const int DEV_IO = OMDeviceInfo.IO_DEVICE;
+        public const int DEV_CONNECTOR = OMDeviceInfo.CONNECTOR_DEVICE;
+        public const int DEV_QUEUE = OMDeviceInfo.QUEUE_DEVICE;
+        public const int DEV_EXTERNAL = OMDeviceInfo.EXT_DEVICE;
+        public const int DEV_TYPE_IN_ANY_TYPE = OMDeviceInfo.ANY_DEVICE;
+        public const int DEV_IO_CLIENT = OMIODeviceInfo.CLIENT_TYPE;
+        public const int DEV_IO_SERVER = OMIODeviceInfo.SERVER_TYPE;
+        public const int DEV_IO_INPUT_FILE = OMIODeviceInfo.INPUT_FILE_TYPE;
+        public const int DEV_IO_OUTPUT_FILE = OMIODeviceInfo.OUTPUT_FILE_TYPE;
+
+        // Device states (OMStatus). Enabled is a flag, not a state: ENABLED is the
+        // finish-open state (I/O enabled for the finish-open callback), ENABLE_CLOSING
+        // the start-close state (output enabled for the start-close callback).
+        public const int DEV_STATE_CLOSED = OMStatus.DEVICE_CLOSED;
+        public const int DEV_STATE_ENABLED = OMStatus.DEVICE_FINISH_OPEN_IN_PROGRESS;
+        public const int DEV_STATE_OPEN = OMStatus.DEVICE_OPEN;
+        public const int DEV_STATE_DISABLED = OMStatus.DEVICE_OPEN;
+        public const int DEV_STATE_ENABLE_CLOSING = OMStatus.DEVICE_START_CLOSE_IN_PROGRESS;
+        public const int DEV_STATE_CLOSING = OMStatus.DEVICE_CLOSE_IN_PROGRESS;
+        public const int DEV_STATE_IN_ANY_STATE = OMStatus.DEVICE_STATE_ANY;
+
+        // connector_callback: looks the connector up in any state, then wants it open
+        public const int MASK_CONNECTOR = OMStatus.DEVICE_STATE_ANY;
+        public const int STATE_OPENSERVERNEW = OMStatus.DEVICE_OPEN;
+
+        // Callback types (OMStdCB.OMgetType); 002 OmneChannel uses 4 (nm) and 5 (open/close)
+        public const int TIMER_CALLBACK = 1;
+        public const int STREAM_CALLBACK = 2;
+        public const int CONNECTOR_CALLBACK = 3;
+        public const int NM_CALLBACK = 4;
+        public const int OPENCLOSE_CALLBACK = 5;
+        public const int CALLBACK_TIMER = TIMER_CALLBACK;
+        public const int CALLBACK_STREAM = STREAM_CALLBACK;
+        public const int CALLBACK_CONNECTOR = CONNECTOR_CALLBACK;
+        public const int CALLBACK_OPEN_CLOSE = OPENCLOSE_CALLBACK;
+
+        // Encyclopaedia types (OMEnc)
+        public const int ENC_CALLBACK = OMEnc.CALLBACK_TYPE;
+        public const int ENC_STD_PAGE = OMEnc.PAGE_TYPE;
+
+        // Protocols: OMMisc.OM_UDP/OM_NDP, OMConnectorDevice 17/18
+        public const int IO_PROTOCOL_TCPNODELAY = OS_PROTOCOL;
+        public const int IO_PROTOCOL_TCP = HTTP_TNL_PROTOCOL;
+        public const int STREAM_TCP = OS_PROTOCOL;
+        public const int STREAM_SSL = HTTP_TNL_PROTOCOL;
+        public const int IO_BLOCKING_MODE = BLOCKING;
+        public const int IO_NON_BLOCKING_MODE = NON_BLOCKING;
+        public const int FILE_INPUT = INPUT_TAG;
+        public const int FILE_OUTPUT = OUTPUT_TAG;
+
+        /// <summary>Semaphore value a device thread reaches when its open is done (OMRendezvous).</summary>
+        public const int OPEN_OPEN_SIGNAL = 1;
+        /// <summary>Permission level of the built-in page references (OMLexedEnc 0-16).</summary>
+        public const int PAGE_REFERENCE_LEVEL = 0;
+        /// <summary>Field read by the exception callbacks ("kill").</summary>
+        public const int OM_CLS_INDEX = OMFieldIds.MNM_INDEX_FIELD;
+
+        // Error codes (OMErrors)
+        public const int m_BadParamsMsg = OMErrors.BAD_INPUT_ERROR;
+        public const int m_DuplicateObjectMsg = OMErrors.ALREADY_EXISTS_ERROR;
+        public const int m_FatalIOErrorMsg = OMErrors.IO_ERROR;
+        public const int m_InvalidMessageMsg = OMErrors.BAD_RESPONSE_ERROR;
+        public const int m_MessageTooLargeMsg = OMErrors.MSG_TOO_BIG_ERROR;
+        public const int m_NullObjectMsg = OMErrors.NO_HANDLE_ERROR;
+        public const int m_ReceivedTooLittleMsg = OMErrors.NO_DATA_ERROR;
     }
 }

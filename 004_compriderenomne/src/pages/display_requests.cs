@@ -35,7 +35,7 @@ namespace com.prideren.omne.pages
 // if the device name doesn't exist, this page will throw an exception
 
 	 devName = getParam(oReadNM,OM.MNM_DEVICE_NAME);
-	 oDvInfo = oVerse.OMgetDeviceInState(devName,OM.DT_UNKNOWN,OM.DS_UNKNOWN,false);
+	 oDvInfo = oVerse.OMgetDeviceInState(devName,OM.DS_UNKNOWN,OM.DT_UNKNOWN,false);
 	 if(oDvInfo == null)   {
 	    throw OMErrors.OMcreate(OM.EX_BAD_ARGS,this,"display_requests");
 	 }

@@ -16,7 +16,7 @@ namespace com.prideren.omne.pages
       OMDeviceInfo dvInfo = null;
 
          sDevice = getParam(oReadNM,OM.MNM_DEVICE_NAME);
-	 if((dvInfo = oVerse.OMgetDeviceInState(sDevice,OM.DT_UNKNOWN,OM.DS_UNKNOWN,false))
+	 if((dvInfo = oVerse.OMgetDeviceInState(sDevice,OM.DS_UNKNOWN,OM.DT_UNKNOWN,false))
 	    == null)   {
 	    throw OMErrors.OMcreate(OM.EX_BAD_ARGS,this,"enable_input");
 	 }

@@ -8,7 +8,7 @@ namespace com.prideren.omne.pages
 	{
 		public set_device_category()
 		{
-			OMsetHelp("[MNM_DEVICE_NAME 1 data] MNM_DEVICE_AKA 1 data\n");
+			OMsetHelp("[MNM_DEVICE_NAME 1 data] MNM_DEVICE_CATEGORY 1 data\n");
 		} // end of set_device_category constructor
 
 		public override void	OMrunPage(OMNEVerse oVerse, String sCurDevice, 
@@ -29,7 +29,7 @@ namespace com.prideren.omne.pages
 			}//if (sDeviceName.Length == 0)
 
 			// Retrieve the category in the incoming message
-			sCategory = getParam(oReadNM, DI_DEVICE_AKA);
+			sCategory = getParam(oReadNM, OMFieldIds.MNM_DEVICE_CATEGORY);
 
 			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, 
 			8, 6, false)) == null)
@@ -45,7 +45,7 @@ namespace com.prideren.omne.pages
 				// Create output nm object
 				oSndNM = new OMNM();
 
-				oSndNM.OMaddData(DI_MSG, "The aka for " + sDeviceName 
+				oSndNM.OMaddData(DI_MSG, "The category for " + sDeviceName 
 				+ " has been set to " + sCategory + ".\n");
 				oWriteMsg.OMappendMsg(oSndNM.OMwriteMsg());
 			}//if (sLang.CompareTo("english") == 0)
