@@ -2,14 +2,14 @@ Option Strict Off
 Option Explicit On
 Imports System.Text
 Public Class Checker_authenticate
-    Implements Com.Omnesys.Omne.Ose.WatchCb
+    Implements com.prideren.omne.ose.WatchCb
 
-    Public Overridable Sub notify(ByVal pOMNM As Com.Omnesys.Omne.Om.OMNM, ByVal pMsgType As Integer, ByVal pWatchInfo As Com.Omnesys.Omne.Ose.WatchInfo, ByVal pContext As Object) Implements Com.Omnesys.Omne.Ose.WatchCb.notify
+    Public Overridable Sub notify(ByVal pOMNM As com.prideren.omne.om.OMNM, ByVal pMsgType As Integer, ByVal pWatchInfo As com.prideren.omne.ose.WatchInfo, ByVal pContext As Object) Implements com.prideren.omne.ose.WatchCb.notify
         Try
             Dim sbMsg As New StringBuilder
             ' Only OMNM_RSP messages are handled; other message types are ignored.
             Select Case pMsgType
-                Case Com.Omnesys.Omne.Om.OMNMType.OMNM_RSP
+                Case com.prideren.omne.om.OMNMType.OMNM_RSP
                     checker_authenticate_confirm(pOMNM)
             End Select
         Catch ex As Exception
@@ -19,7 +19,7 @@ Public Class Checker_authenticate
 
     End Sub
 
-    Private Sub checker_authenticate_confirm(ByVal pOMNM As Com.Omnesys.Omne.Om.OMNM)
+    Private Sub checker_authenticate_confirm(ByVal pOMNM As com.prideren.omne.om.OMNM)
         Try
             Dim strMessage As String
             strMessage = pOMNM.OMgetDataString(10303, 0)

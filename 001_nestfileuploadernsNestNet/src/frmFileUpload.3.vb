@@ -769,16 +769,16 @@ a2:
                         End If
 
                         'PS05
-                    Case ("Client Position Information - NSEFO", "Client Position Information - CDS", _
+                    Case "Client Position Information - NSEFO", "Client Position Information - CDS", _
                           "Client Position Information - MCX", "Client Position Information - NCDEX", _
                           "Client Position Information - MCX-SX", "Client Position Information - NSEL", _
-                          "Client Position Information - MCXSX-FO", "Client Position Information - BSE-CS")
+                          "Client Position Information - MCXSX-FO", "Client Position Information - BSE-CS"
                         ' All listed exchanges share one position request. Any per-exchange
                         ' difference has to come from the option text or the loaded file, not from
                         ' this call.
                         ReqClientPositionNSEFO()
 
-                    Case ("Client Position Information - NSE", "Client Position Information - MCXSX-CM")
+                    Case "Client Position Information - NSE", "Client Position Information - MCXSX-CM"
 
                         ' These checks compare the untrimmed option text, while the Select above
                         ' matched the trimmed text. Text with stray spaces would enter this Case,
@@ -825,19 +825,19 @@ a2:
 
 
                         'Dealer - Client Position File
-                    Case ("Dealer-Client Position Information - NSEFO", _
+                    Case "Dealer-Client Position Information - NSEFO", _
                           "Dealer-Client Position Information - MCX", _
                           "Dealer-Client Position Information - MCX-SX", _
                           "Dealer-Client Position Information - CDS", _
                           "Dealer-Client Position Information - BSE-CS", _
                           "Dealer-Client Position Information - NCDEX", _
-                          "Dealer-Client Position Information - MCXSX-FO")
+                          "Dealer-Client Position Information - MCXSX-FO"
                         ' Each dealer-client position option sends the main request first, then
                         ' its _cf counterpart.
                         ReqDealerClientPositionNSEFO()
                         ReqDealerClientPositionNSEFO_cf()
 
-                    Case ("Dealer-Client Position Information - NSE", "Dealer-Client Position Information - MCXSX-CM")
+                    Case "Dealer-Client Position Information - NSE", "Dealer-Client Position Information - MCXSX-CM"
                         ReqDealerClientPositionNSE()
                         ReqDealerClientPositionNSE_cf()
 
@@ -962,7 +962,7 @@ a2:
                         File_To_DataTable.Dispose()
                         File_To_DataTable = Nothing
 
-                    Case ("DPID-ISIN Holding Update Qty", "AccountId-ISIN Holding Update Qty")
+                    Case "DPID-ISIN Holding Update Qty", "AccountId-ISIN Holding Update Qty"
                         resp_count = 0
                         ReqDPIDISINHoldingUpdateQty()
                         File_To_DataTable.Dispose()
@@ -1190,7 +1190,7 @@ a2:
                         ReqCollateralMultiplierISIN_Dataset()
 
                         ' ================= Notional Cash  Upload ==================
-                    Case ("Notional Cash", "Incremental Notional Cash")
+                    Case "Notional Cash", "Incremental Notional Cash"
                         ' Full and incremental notional cash use the same dataset request. The
                         ' option text is the only difference between them.
                         resp_count = 0
@@ -1211,7 +1211,7 @@ a2:
                     Case ("BSE Scrip Basket")
                         ReqBSEScripBasket()
 
-                    Case ("NSE Scrip Basket", "MCXSX-CM Scrip Basket")
+                    Case "NSE Scrip Basket", "MCXSX-CM Scrip Basket"
                         ReqNSEScripBasket()
 
                     Case ("NFO Scrip Basket")

@@ -67,4 +67,5 @@ Partial Class frmFileUpload
     Friend WithEvents txtBrowse1 As System.Windows.Forms.TextBox
     Friend WithEvents btnBrowse1 As System.Windows.Forms.Button
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents lstProcessingMsgs As New System.Windows.Forms.ListBox
 End Class

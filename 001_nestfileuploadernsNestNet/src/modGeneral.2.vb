@@ -351,8 +351,8 @@ Partial Module modGeneral
             ' strFilename is the folder that holds the Log subfolder. The name must match the one
             ' WritetoFullLog builds, e.g. day 5, month 3 gives "05-03-" followed by the last two
             ' year digits.
-            strFilenamePath = strFilename + "\Log\nest_file_uploader_" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_LOG.txt"
-            strFilenameonly = "nest_file_uploader_" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_LOG.txt"
+            strFilenamePath = strFilename + "\Log\nest_file_uploader_" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_LOG.txt"
+            strFilenameonly = "nest_file_uploader_" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_LOG.txt"
 
             Dim fInfo As New FileInfo(strFilenamePath)
             Dim numBytes As Integer = CInt(fInfo.Length)
@@ -599,13 +599,13 @@ Partial Module modGeneral
 
             Dim strErrfilenamePath As String
             If Configuration.ConfigurationSettings.AppSettings.Get("LOG_ERRORS_PATH") = "" Then
-                strFilenamePath = strcmp & "Log\nest_file_uploader_" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_LOG.txt"
-                strErrfilenamePath = strcmp & "Error\nest_file_uploader_" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_ERR.txt"
+                strFilenamePath = strcmp & "Log\nest_file_uploader_" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_LOG.txt"
+                strErrfilenamePath = strcmp & "Error\nest_file_uploader_" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "_ERR.txt"
             Else
                 ' With a configured path the host name is part of the file name, so several
                 ' machines can share one folder.
-                strFilenamePath = strcmp & "Log\nest_file_uploader_" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "-" & HostName & "_LOG.txt"
-                strErrfilenamePath = strcmp & "Error\nest_file_uploader_" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "-" & HostName & "_ERR.txt"
+                strFilenamePath = strcmp & "Log\nest_file_uploader_" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "-" & HostName & "_LOG.txt"
+                strErrfilenamePath = strcmp & "Error\nest_file_uploader_" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now).ToString, 3) & "-" & HostName & "_ERR.txt"
             End If
             nIndex = FreeFile()
             FileOpen(nIndex, strFilenamePath, OpenMode.Append)

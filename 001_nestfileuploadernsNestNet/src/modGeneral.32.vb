@@ -39,7 +39,7 @@ Partial Module modGeneral
             ' year keeps its last two digits. StreamWriter overwrites an earlier file from the
             ' same day. sAppPath must end with a path separator because "tmp" is appended to it
             ' directly.
-            fileName = fileName & "tmp\holding_segmentwise" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now), 3) & ".txt"
+            fileName = fileName & "tmp\holding_segmentwise" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now), 3) & ".txt"
             myStream = New StreamWriter(fileName)
 
             strOldAccountId = ""

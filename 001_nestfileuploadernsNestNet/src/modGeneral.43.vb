@@ -3,6 +3,8 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.io
 Partial Module modGeneral
+    ''' <summary>The separator of the fields of a file-upload row, as the other validators name it.</summary>
+    Public delimFUp As String = "|"
 
 #Region "FileUpload_Validate"
     ''' <summary>

@@ -190,7 +190,7 @@ Partial Module modGeneral
             ' Day and month go through twoDigit. Mid from position 3 keeps the last two characters
             ' of a four-digit year. The name therefore follows day-month-year order, like
             ' nest_file_uploader_DD-MM-YY_LOG.txt.
-            Dim sFilePath As String = sAppPath & "\Log\nest_file_uploader_" & twoDigit(Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now), 3) & "_LOG.txt"
+            Dim sFilePath As String = sAppPath & "\Log\nest_file_uploader_" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now), 3) & "_LOG.txt"
 
             ' One file per day, opened in Append mode, so every run on the same day adds to the
             ' same log. FileMode.Append only works with FileAccess.Write. FileShare.Read lets

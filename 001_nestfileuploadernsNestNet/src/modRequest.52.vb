@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports System.IO
-Imports System.String
 Imports Microsoft.Office.Interop
 Imports com.prideren.omne
 Imports com.prideren.omne.om

@@ -1,6 +1,6 @@
 ' Stand-in for the Expander library's XPander control, which is not to be had here: a panel with
 ' a caption bar (as high as Padding.Top) and a border; Collapse hides the content and shrinks the
-' panel to its caption.
+' panel to its caption, and a click on the caption opens it again (or collapses it).
 Imports System.Drawing
 Imports System.Windows.Forms
 
@@ -15,16 +15,33 @@ Namespace Expander
         Public Property CaptionTextColor As Color = SystemColors.ActiveCaptionText
         Public Property CaptionTextHighlightColor As Color = SystemColors.HotTrack
         Private PRI_bHot As Boolean
+        Private PRI_iOpenHeight As Integer
 
         Public Sub New()
             SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.OptimizedDoubleBuffer, True)
         End Sub
 
         Public Sub Collapse()
+            If PRI_iOpenHeight = 0 Then PRI_iOpenHeight = Height
             For Each oCtl As Control In Controls
                 oCtl.Visible = False
             Next
             Height = Padding.Top
+        End Sub
+
+        Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
+            If e.Y < Padding.Top Then
+                If PRI_iOpenHeight = 0 Then
+                    Collapse()
+                Else
+                    Height = PRI_iOpenHeight
+                    PRI_iOpenHeight = 0
+                    For Each oCtl As Control In Controls
+                        oCtl.Visible = True
+                    Next
+                End If
+            End If
+            MyBase.OnMouseClick(e)
         End Sub
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)

@@ -8,7 +8,7 @@ namespace com.prideren.omne.om
     private StringBuilder PRI_sErrorText;
     private int PRI_iLastError;
     private int PRI_iFirstError;
-    public string Message;
+    private string PRI_sMessage;
     public string StackTrace;
 
 
@@ -71,7 +71,12 @@ namespace com.prideren.omne.om
 			
     public virtual void OMupdateError()
     {
-      StackTrace = Message = Source + "\n" + OMgetErrorText();
+      StackTrace = PRI_sMessage = Source + "\n" + OMgetErrorText();
+    }
+
+    public override String Message
+    {
+      get { return PRI_sMessage ?? base.Message; }
     }					
 
     public override String ToString()

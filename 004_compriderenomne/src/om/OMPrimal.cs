@@ -81,7 +81,11 @@ public partial class OMPrimal
     public OMPrimal()
     {
         if (PRO_bLicensed == false)
-              throw OMErrors.OMcreate(OMErrors.CLASS_INVALID, this, "OMPrimal");
+        {
+              // the object is not built: nothing to finalize, and no ToString of a half-built object
+              GC.SuppressFinalize(this);
+              throw OMErrors.OMcreate(OMErrors.CLASS_INVALID, GetType().FullName, "OMPrimal");
+        }
 
     }
 
