@@ -8,7 +8,7 @@ using System.IO;
 
 namespace StandIns
 {
-    static class BackOffice
+    static partial class BackOffice
     {
         /// <summary>
         /// A handler's answer: data NMs sent before the final one, fields added to the final NM,

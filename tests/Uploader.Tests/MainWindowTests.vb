@@ -14,4 +14,20 @@ Public Class MainWindowTests
         Next
         Assert.Equal(New String() {"Start Server", "Exit"}, asEnabled.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub StartServerConnectsBothEnginesBehindTheLicenceCheck()
+        Licensed.Enable()
+        Dim oForm As New MDIForm()
+        oForm.Show()
+        Try
+            oForm.mnuStartServer.PerformClick()
+            Assert.StartsWith("Connected", oForm.StatusBarPanel1.Text)
+            Assert.True(oForm.grpLogin.Visible)
+            Assert.False(oForm.mnuStartServer.Enabled)
+        Finally
+            oNestNexusEngine.stop()
+            oTPlantEngine.stop()
+        End Try
+    End Sub
 End Class
