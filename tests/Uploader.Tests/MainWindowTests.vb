@@ -17,17 +17,10 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub StartServerConnectsBothEnginesBehindTheLicenceCheck()
-        Licensed.Enable()
-        Dim oForm As New MDIForm()
-        oForm.Show()
-        Try
-            oForm.mnuStartServer.PerformClick()
-            Assert.StartsWith("Connected", oForm.StatusBarPanel1.Text)
-            Assert.True(oForm.grpLogin.Visible)
-            Assert.False(oForm.mnuStartServer.Enabled)
-        Finally
-            oNestNexusEngine.stop()
-            oTPlantEngine.stop()
-        End Try
+        Using oSession As New Session()
+            Assert.StartsWith("Connected", oSession.Form.StatusBarPanel1.Text)
+            Assert.True(oSession.Form.grpLogin.Visible)
+            Assert.False(oSession.Form.mnuStartServer.Enabled)
+        End Using
     End Sub
 End Class
