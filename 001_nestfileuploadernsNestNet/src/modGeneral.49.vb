@@ -229,6 +229,7 @@ CL:
                 drContract.Item("InstrumentName") = Trim(sdate(1))
                 drContract.Item("Symbol") = Trim(sdate(2))
                 If sdate(3) <> "" Then
+                    strExpirydate = Trim(sdate(3))
                     temp = Split(Trim(sdate(3)), "-")
                     If Len(temp(2)) <> 4 Then
                         If Len(temp(2)) = 2 Then
@@ -237,7 +238,6 @@ CL:
                             strExpirydate = UCase(temp(0) & "-" & temp(1) & "-" & temp(2))
                         End If
                     End If
-                    strExpirydate = Trim(sdate(3))
                 Else
                     strExpirydate = ""
                 End If
