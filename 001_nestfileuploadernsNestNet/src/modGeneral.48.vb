@@ -561,7 +561,7 @@ Partial Module modGeneral
             While Not filecontent Is Nothing
 
                 arr_contract = Split(filecontent, ",")
-                If UBound(arr_contract) >= 50 Then
+                If UBound(arr_contract) >= 51 Then
                     Dim drACEContractTable As DataRow
                     drACEContractTable = ACEContractTable.NewRow()
                     drACEContractTable("UniqueIdentifier") = arr_contract(3)
