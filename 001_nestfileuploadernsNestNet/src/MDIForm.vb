@@ -250,6 +250,8 @@ Public Class MDIForm
 
         boolInteroperability = False
         StatusBarPanel1.Text = "DD Not Connected"
+        ' Read before the automatic run, whose login and uploads read these settings.
+        Call Default_setting()
         If strAutoLoad = True Then
 
 
@@ -271,11 +273,11 @@ Public Class MDIForm
             ' Files are processed only after a successful login. If login fails, loading carries
             ' on and the window is shown.
             If strt_name = "Login Sucess" Then
-
+                ' The checks and requests of the run write to the File Upload form, opened as its menu does.
+                mnuFileUpload.PerformClick()
                 AutoFileupload()
             End If
         End If
-        Call Default_setting()
         ' Cleared so that later manual logins through AutoLogin read the text boxes instead of
         ' USERNAME and PWD from config.
         strAutoLoad = False
@@ -308,6 +310,8 @@ Public Class MDIForm
             ' clicks only restore it from minimized.
             If ofrmFileUpload Is Nothing Then
                 ofrmFileUpload = New frmFileUpload()
+                ' the form the upload routines (modRequest, modGeneral) work on
+                theFileUploadForm = ofrmFileUpload
                 ofrmFileUpload.Show(Me)
             End If
 
@@ -1118,15 +1122,17 @@ Public Class MDIForm
             ' plus today's date, and the comparison is case-sensitive. Each caller passes the
             ' prefix length plus six. "Nor_CI_Add_" is 11 characters, so 17 is passed; "SI_" is 3,
             ' so 9 is passed. Mid(Year(Now), 3) keeps the last two digits of the four-digit year.
-            ' The first matching name wins and the loop stops.
-            If Trim(Mid(Mid(filelist(i), InStrRev(filelist(i), "\") + 1), 1, Val(iFilelen))) = Trim(strtodaydate) Then
-                strFilepath = filelist(i)
+            ' The first matching name wins and the loop stops. Under Mono the folder lists its
+            ' files with "/", so the name is taken with Path.GetFileName and the path handed back
+            ' joins it with "\", where the callers cut it.
+            If Trim(Mid(IO.Path.GetFileName(filelist(i)), 1, Val(iFilelen))) = Trim(strtodaydate) Then
+                strFilepath = Folder & "\" & IO.Path.GetFileName(filelist(i))
                 Exit For
             End If
         Next
         ' When no file in FILE_PATH matches, this returns Nothing. File.Exists(Nothing) is False,
         ' so the caller skips that file type for the day.
-        Return strFilepath
+        Console.WriteLine("H15DBG " & Folder & " -> " & strFilepath & " " & strtodaydate & " " & iupper & " " & CStr(theFileUploadForm Is Nothing)) : Return strFilepath
     End Function
 
     Private Function writetoLogFile(ByVal strFileName As String, ByVal strfileDate As String)
@@ -1162,6 +1168,19 @@ Public Class MDIForm
             lcount = lcount + 1
         End While
         FileClose(lngFile)
+
+        ' The rows the checks refused, as listed on the File Upload form, go to ERR_FILE_PATH in a
+        ' file named like the ack file ("Nor_CI_Add_Error_ddMMyy.txt"). The list is then cleared,
+        ' so the next file type's error file gets only its own rows.
+        If theFileUploadForm.lstValidationError.Items.Count > 0 Then
+            lngErrorFile = FreeFile()
+            FileOpen(lngErrorFile, ErrorFilePath & "\" & strFileName & "Error" & strfileDate, OpenMode.Append)
+            For lcount = 0 To theFileUploadForm.lstValidationError.Items.Count - 1
+                PrintLine(lngErrorFile, theFileUploadForm.lstValidationError.Items(lcount))
+            Next
+            FileClose(lngErrorFile)
+            theFileUploadForm.lstValidationError.Items.Clear()
+        End If
     End Function
 
     ''' <summary>

@@ -1213,18 +1213,18 @@ Module modCallBack
                 iRpCount = oRq.OMgetRpCount()
                 iMaxRpCount = oRq.OMgetMaxRpCount()
                 Console.Out.WriteLine("Total Responses: " + iRpCount.ToString().Trim())
-                Dim strFileName As String
-                strFileName = strparentPath & "Log\uploader_users_role_" & twoDigit(Date.Now.Day) & "-" & twoDigit(Date.Now.Month) & "-" & Mid(Date.Now.Year, 3) & ".csv"
-
-                If File.Exists(strFileName) Then
-                    File.Delete(strFileName)
-                End If
                 ' An empty LOG_ERRORS_PATH setting falls back to sAppPath. Otherwise a
                 ' backslash is appended to the setting.
                 If System.Configuration.ConfigurationSettings.AppSettings("LOG_ERRORS_PATH") = "" Then
                     strparentPath = sAppPath
                 Else
                     strparentPath = System.Configuration.ConfigurationSettings.AppSettings("LOG_ERRORS_PATH") & "\"
+                End If
+                Dim strFileName As String
+                strFileName = strparentPath & "Log\uploader_users_role_" & twoDigit(Date.Now.Day) & "-" & twoDigit(Date.Now.Month) & "-" & Mid(Date.Now.Year, 3) & ".csv"
+
+                If File.Exists(strFileName) Then
+                    File.Delete(strFileName)
                 End If
 
                 If Not Directory.Exists(strparentPath & "Log") Then

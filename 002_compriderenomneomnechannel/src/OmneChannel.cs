@@ -1472,8 +1472,10 @@ namespace com.prideren.omne.omnechannel
 
         protected internal virtual void extinguishTimer(string sTimer) {
             
-            PRO_sRecoveryTimer = null;
-            PRO_bInRecovery = false;
+            if (sTimer == PRO_sRecoveryTimer) {     // user timers leave a recovery running
+                PRO_sRecoveryTimer = null;
+                PRO_bInRecovery = false;
+            }
     
             OMDeviceInfo oDv = PRO_oVerse.OMgetDeviceInState(sTimer,
                                                              8,

@@ -31,7 +31,7 @@ namespace StandIns
                                             "register", "subscribe", "unsubscribe", "destroy_device" };
 
         /// <summary>users.txt by user name: password, user type, broker id, broker code, upload roles,
-        /// row limits, products, category.</summary>
+        /// row limits, products, categories, firm id.</summary>
         public static readonly Dictionary<string, string[]> Users = new Dictionary<string, string[]>();
 
         public static void LoadUsers(string sPath)
@@ -57,6 +57,7 @@ namespace StandIns
                 {
                     string sName = rq.Get(0);
                     Program.Log(sLog, sName + "\t" + rq);
+                    if (Engine(s, rq)) continue;
                     // 32767 marks a response of the client, not a request
                     if (string.IsNullOrEmpty(sName) || rq.Get(32767) != null || Array.IndexOf(Silent, sName) >= 0)
                         continue;

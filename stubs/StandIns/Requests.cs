@@ -6,6 +6,12 @@ namespace StandIns
     {
         static BackOffice()
         {
+            AddScrips();
+            AddUpload();
+            AddLogin();
+            AddEngine();
+            AddHoldings();
+            AddMail();
             // om_login_uploader: 31003 user, 30004 password; the user type (54036) comes in the final reply
             Handlers["om_login_uploader"] = rq =>
             {

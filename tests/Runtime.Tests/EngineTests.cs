@@ -8,7 +8,7 @@ using Xunit;
 namespace Runtime.Tests
 {
     /// <summary>One engine against the back-office stand-in, shared by the tests of this class.</summary>
-    public class Engine : OMConnectionListener
+    public class Engine : OMConnectionListener, System.IDisposable
     {
         public readonly OmneStreamEngine Ose;
         public readonly ManualResetEvent Opened = new ManualResetEvent(false);
@@ -21,6 +21,9 @@ namespace Runtime.Tests
             Ose.start();
             Assert.True(Opened.WaitOne(10000), "the engine did not connect");
         }
+
+        /// <summary>Stops the engine: one left running keeps the test runner from exiting.</summary>
+        public void Dispose() { Ose.stop(); }
 
         public void statusChange(OMConnectionEvent oEvent)
         {
@@ -59,7 +62,7 @@ namespace Runtime.Tests
         [Fact]
         public void ARequestsReplyReachesNotifyWithItsFields()
         {
-            OMResponse oRp = login("admin1", "admin1");
+            OMResponse oRp = login("ADMIN1", "admin1");
             Assert.Equal(0, oRp.OMgetRpCode());
             Assert.Equal("ADMIN", oRp.OMgetRpCodeMsg().OMgetDataString(54036, 0));
         }
@@ -67,7 +70,7 @@ namespace Runtime.Tests
         [Fact]
         public void AnErrorReplyGivesItsCodeAndText()
         {
-            OMResponse oRp = login("admin1", "wrong");
+            OMResponse oRp = login("ADMIN1", "wrong");
             Assert.Equal(1, oRp.OMgetRpCode());
             Assert.Equal("invalid user name or password", oRp.OMgetRpCodeDesc());
         }

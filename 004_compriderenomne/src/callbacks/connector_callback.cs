@@ -68,8 +68,8 @@ public class connector_callback : OMStdCnnctrCB
         try
         {
             PRO_oVerse.OMopenServer (oServer.OMgetName(), oServer);
-            PRO_oVerse.OMenableInput (oServer.OMgetName());
             PRO_oVerse.OMenableOutput (oServer.OMgetName());
+            PRO_oVerse.OMenableInput (oServer.OMgetName());
         }
         catch (OMException oExc)
         {

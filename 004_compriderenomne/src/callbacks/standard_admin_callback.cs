@@ -44,7 +44,7 @@ public class standard_admin_callback : OMStdStreamCB
     /// -an NM whose ok field is empty on success, else holds the
     ///  error code and its description.<br>
     /// Each NM carries the page name as response and the request's
-    /// language, if any.<br>
+    /// language, pipe, route and user message fields, if any.<br>
     /// </summary>
     public virtual void OManswer(String sDeviceName, String sPage, OMNM oReadNM)
     {
@@ -74,7 +74,7 @@ public class standard_admin_callback : OMStdStreamCB
         {
             oNM = new OMNM();
             oNM.OMaddData(OMFieldIds.MNM_TEXT, PRO_oVerse.OMgetAdminName() + " (" + PRO_oVerse.OMgetUniqueName() + ")  " + OMMisc.OMgetFmtTime(oNow, OMTags.FMT_TIME_HHMMSS_DISPLAY) + " " + OMMisc.OMgetFmtTime(oNow, OMTags.FMT_TIME_CCYYMMDD_DISPLAY) + "  " + sPage + "\n\n");
-            addReplyNM(oReply, oNM, sPage, sLangIn);
+            addReplyNM(oReply, oNM, sPage, oReadNM);
         }
 
         if (oPageMsg.OMgetMsgLen() > 0)
@@ -82,7 +82,7 @@ public class standard_admin_callback : OMStdStreamCB
             oNM = new OMNM(oPageMsg);
             do
             {
-                addReplyNM(oReply, oNM, sPage, sLangIn);
+                addReplyNM(oReply, oNM, sPage, oReadNM);
             } while (oNM.OMnext());
         }
 
@@ -90,7 +90,7 @@ public class standard_admin_callback : OMStdStreamCB
         if (bEnglish && iError == 0)
         {
             oNM.OMaddData(OMFieldIds.MNM_TEXT, "\nDone.\n");
-            addReplyNM(oReply, oNM, sPage, sLangIn);
+            addReplyNM(oReply, oNM, sPage, oReadNM);
             oNM = new OMNM();
         }
 
@@ -103,20 +103,22 @@ public class standard_admin_callback : OMStdStreamCB
             oNM.OMaddData(OMFieldIds.MNM_RESPONSE_CODE, Convert.ToString(iError));
             oNM.OMaddData(OMFieldIds.MNM_RESPONSE_CODE, OMErrors.OMgetErrorDesc(iError));
         }
-        addReplyNM(oReply, oNM, sPage, sLangIn);
+        addReplyNM(oReply, oNM, sPage, oReadNM);
 
         PRO_oVerse.OMsendMessage(sDeviceName, oReply);
     }
 
     /// <summary>
-    /// Marks an NM as the response to the page and appends it
-    /// to the reply.<br>
+    /// Marks an NM as the response to the page, copies into it the
+    /// request's language, pipe and route (OMReqPrc_Fields of the
+    /// channel) and user message (32760, by which an OMRequest
+    /// matches its reply), and appends it to the reply.<br>
     /// </summary>
-    protected internal virtual void addReplyNM(OMMessage oReply, OMNM oNM, String sPage, String sLangIn)
+    protected internal virtual void addReplyNM(OMMessage oReply, OMNM oNM, String sPage, OMNM oReadNM)
     {
         oNM.OMaddData(OMFieldIds.MNM_RESPONSE, sPage);
-        if (sLangIn != null)
-            oNM.OMaddData(OMFieldIds.MNM_RESPONSE_LANG, sLangIn);
+        foreach (int iField in new int[] { OMFieldIds.MNM_RESPONSE_LANG, 32748, 32759, OMFieldIds.MNM_USER_MSG })
+            oReadNM.OMcopyField(oNM, iField);
         oReply.OMappendMsg(oNM.OMwriteMsg());
     }
 }

@@ -72,7 +72,7 @@ namespace com.prideren.omne.om
 				OMMisc.OMlog(this + " Exception : " + e);
 				throw OMErrors.OMcreate(1011, this, "OMrun");
 			}
-			if (!PRO_bEnabled)
+			if (!PRO_bEnabled || !PRO_bOkToRun)	// a close re-enables a stopped timer: no call then
 			{
 				return ;
 			}

@@ -1,0 +1,121 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Xunit
+Imports nest_file_uploader.nsNest_Net
+
+''' <summary>
+''' File Upload: a type chosen, a file browsed, Validate, then Upload to the back-office stand-in, as an
+''' admin of stubs/StandIns/users.txt.
+''' </summary>
+Public Class FileUploadTests
+    ''' <summary>An account id no other test uses (the stand-in keeps its records for the whole run).</summary>
+    Private Shared Function NewId() As String
+        Return "T" & (Now.Ticks Mod 10000000000L).ToString()
+    End Function
+
+    ''' <summary>A client row (Client Information - Addition): 25 fields, the mandatory ones set.</summary>
+    Private Shared Function Client(ByVal sId As String, ByVal sName As String) As String
+        Return sId & "|" & sName & "|BR1||||||||FAM1|||||ABCDE1234F|NI|||||A||ADMIN1|Online-Sqroff"
+    End Function
+
+    ''' <summary>Opens File Upload, chooses sType and validates a file of asLines named sName.</summary>
+    Private Shared Function Validate(ByVal oSession As Session, ByVal sType As String, ByVal sName As String, ByVal ParamArray asLines() As String) As frmFileUpload
+        oSession.Form.mnuFileUpload.PerformClick()
+        Dim f As frmFileUpload = oSession.Form.ofrmFileUpload
+        f.txtBrowse.Text = Path.Combine(Path.GetTempPath(), sName)
+        File.WriteAllLines(f.txtBrowse.Text, asLines)
+        f.cboOptions.Text = sType
+        f.cmdValidate.PerformClick()
+        File.Delete(f.txtBrowse.Text)
+        Return f
+    End Function
+
+    ''' <summary>Presses Upload and lets the replies come in until fDone holds (or 20 s pass).</summary>
+    Private Shared Sub Upload(ByVal f As frmFileUpload, ByVal fDone As Func(Of Boolean))
+        f.btnUpload.PerformClick()
+        Dim dEnd As Date = Now.AddSeconds(20)
+        Do Until fDone() OrElse Now > dEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
+
+    ''' <summary>The stand-in's log lines of the request sRequest that carry every field of asField ("id=value").</summary>
+    Private Shared Function Sent(ByVal sRequest As String, ByVal ParamArray asField() As String) As String()
+        Dim sOut As String = If(Environment.GetEnvironmentVariable("TEST_OUT"), "tests/out")
+        Return File.ReadAllLines(Path.Combine(sOut, "DD.log")).Where(Function(s) s.Contains(vbTab & sRequest & vbTab) And
+            asField.All(Function(x) (s & vbTab).Contains(vbTab & x & vbTab))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub AClientFileValidatesRowByRowAndItsGoodRowsAreAdded()
+        Dim sId As String = NewId()
+        Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            Dim f = Validate(oSession, "Client Information - Addition", sId & ".txt",
+                             Client(sId & "A", "Alpha"), Client(sId & "B", "Beta"), Client(sId & "C", "Gamma"), Client(sId & "D", ""))
+            Assert.Equal({Client(sId & "A", "Alpha"), Client(sId & "B", "Beta"), Client(sId & "C", "Gamma")}, f.lstValidationFine.Items.Cast(Of String)())
+            Assert.Contains("AccountName field blank in Row4", f.lstValidationError.Items.Cast(Of String)())
+            Upload(f, Function() oSession.Form.txt_om_response.Text = "Upload Count = 3")
+            Assert.Equal("Upload Count = 3", oSession.Form.txt_om_response.Text)
+            For Each s In {"A=Alpha", "B=Beta", "C=Gamma"}
+                Assert.Single(Sent("om_add_account_fu", "54001=" & sId & s(0), "54002=" & s.Substring(2), "64052=FAM1", "64916=ABCDE1234F"))
+            Next
+            Assert.Contains(oSession.Form.lstLogs.Items.Cast(Of String)(), Function(s) s.EndsWith("Client Information - Addition File Uploaded. : 3 Records Uploaded."))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AClientAddedTwiceGetsTheBackOfficesErrorForItsRow()
+        Dim sId As String = NewId()
+        Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            For i = 1 To 2
+                Dim iSent As Integer = i
+                Dim f = Validate(oSession, "Client Information - Addition", sId & i & ".txt", Client(sId, "Alpha"))
+                Upload(f, Function() Sent("om_add_account_fu", "54001=" & sId).Length = iSent AndAlso oSession.Form.txt_om_response.Text = "Upload Count = 1")
+            Next
+            Dim oForm = oSession.Form.ofrmFileUpload
+            Threading.Thread.Sleep(500)
+            Application.DoEvents()
+            Assert.Equal({"Account Id already exists " & sId}, oForm.lstUpdationFailure.Items.Cast(Of String)())
+            oForm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnRmsLimitsFileIsCheckedAsATableAndItsValidRowsSent()
+        Dim sId As String = NewId()
+        Dim sTail As String = String.Concat(Enumerable.Repeat("|", 51))
+        Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            Dim f = Validate(oSession, "RMS Limits", sId & ".txt", "header",
+                             sId & "|NSE|CASH|CNC" & sTail, "|NSE|CASH|CNC" & sTail, sId & "X|NSE|CASH|CNC|many" & sTail.Substring(1))
+            Assert.Equal({sId & "|NSE|CASH|CNC" & sTail}, f.lstValidationFine.Items.Cast(Of String)())
+            Assert.Contains("AccountId  field blank in Row 2", f.lstValidationError.Items.Cast(Of String)())
+            Assert.Contains("Collateral/Margin value to be Numeric in Row 3", f.lstValidationError.Items.Cast(Of String)())
+            Upload(f, Function() oSession.Form.txt_om_response.Text = "Upload Count = 1")
+            Assert.Single(Sent("om_rms_limits_fu", "54001=" & sId))
+            Assert.Empty(Sent("om_rms_limits_fu", "54001=" & sId & "X"))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASecondUploadOfAFileNameOfAUniqueTypeIsRefused()
+        Dim sId As String = NewId()
+        ArrUniqueFileList.Add("CLIENT INFORMATION - ADDITION")
+        Try
+            Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+                Dim f = Validate(oSession, "Client Information - Addition", sId & ".txt", Client(sId, "Alpha"))
+                Upload(f, Function() oSession.Form.txt_om_response.Text = "Upload Count = 1")
+                f = Validate(oSession, "Client Information - Addition", sId & ".txt", Client(sId & "B", "Beta"))
+                Upload(f, Function() oSession.Dialogs.Texts.Count > 0)
+                Assert.Contains(oSession.Dialogs.Texts, Function(s) s.Contains("File " & sId & ".txt is already uploaded once"))
+                Assert.Empty(Sent("om_add_account_fu", "54001=" & sId & "B"))
+                f.Close()
+            End Using
+        Finally
+            ArrUniqueFileList.Remove("CLIENT INFORMATION - ADDITION")
+        End Try
+    End Sub
+End Class
