@@ -343,9 +343,9 @@ Public Class MDIForm
         End Try
         Return strVar
     End Function
-    Private Sub MDIForm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub MDIForm_Closing(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
 
-        ' End stops the process at once while the form is closing.
+        ' End stops the process once the form has closed, after FormClosing has shown its message.
         Try
             End
         Catch ex As Exception
@@ -1132,7 +1132,7 @@ Public Class MDIForm
         Next
         ' When no file in FILE_PATH matches, this returns Nothing. File.Exists(Nothing) is False,
         ' so the caller skips that file type for the day.
-        Console.WriteLine("H15DBG " & Folder & " -> " & strFilepath & " " & strtodaydate & " " & iupper & " " & CStr(theFileUploadForm Is Nothing)) : Return strFilepath
+        Return strFilepath
     End Function
 
     Private Function writetoLogFile(ByVal strFileName As String, ByVal strfileDate As String)

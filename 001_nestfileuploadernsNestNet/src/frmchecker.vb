@@ -68,11 +68,11 @@ n:              Next
                 boolmaker_checker = "Reject"
                 struserid = .Item(0, clickindex).Value
                 strfiledestination = .Item(4, clickindex).Value
+                WriteLog(struserid + "," & .Item(1, clickindex).Value & ": Rejected", "")
                 ' This assumes the grid row index and the makerTable row index refer to the same
                 ' entry.
                 makerTable.Rows(clickindex).Delete()
                 Req_checker("Reject", struserid, strfiledestination)
-                WriteLog(struserid + "," & .Item(1, clickindex).Value & ": Rejected", "")
             End With
 
         Catch exp As Exception

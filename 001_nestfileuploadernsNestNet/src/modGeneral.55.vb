@@ -134,6 +134,8 @@ Partial Module modGeneral
                 End If
                 ts = st.ReadLine()
             End While
+            ' Closed, so the file is not held locked against edits while the program runs.
+            st.Close()
         Catch ex As Exception
             MsgBox("Default_setting " + ex.Message)
         End Try

@@ -714,9 +714,11 @@ Partial Module modRequest
                 ' already queued.
                 arrClientInfo = Split(strclientInfo, "|")
 
-                ' 32760 carries only the trimmed client id as typed, while 54001 gets it
-                ' upper-cased.
-                OMNM2.OMaddData(32760, Trim(arrClientInfo(0)))
+                ' 32760 carries "id,index,total" with the id trimmed as typed (54001 gets it
+                ' upper-cased): CRqCb does sums on the part after the first comma, or on the whole
+                ' key when there is none, so a bare id that is not a number made it throw before
+                ' it counted the reply, and the automatic run waited for ever.
+                OMNM2.OMaddData(32760, Trim(arrClientInfo(0)) & "," & lngindex & "," & dtatbl.Length)
 
                 OMNM2.OMaddData(54001, Trim(UCase(arrClientInfo(0))))
 

@@ -12,6 +12,7 @@ namespace StandIns
             AddEngine();
             AddHoldings();
             AddMail();
+            AddMakerChecker();
             // om_login_uploader: 31003 user, 30004 password; the user type (54036) comes in the final reply
             Handlers["om_login_uploader"] = rq =>
             {

@@ -10,29 +10,31 @@ Imports nest_file_uploader.nsNest_Net
 ''' </summary>
 Public Class FileUploadTests
     ''' <summary>An account id no other test uses (the stand-in keeps its records for the whole run).</summary>
-    Private Shared Function NewId() As String
+    Friend Shared Function NewId() As String
         Return "T" & (Now.Ticks Mod 10000000000L).ToString()
     End Function
 
     ''' <summary>A client row (Client Information - Addition): 25 fields, the mandatory ones set.</summary>
-    Private Shared Function Client(ByVal sId As String, ByVal sName As String) As String
+    Friend Shared Function Client(ByVal sId As String, ByVal sName As String) As String
         Return sId & "|" & sName & "|BR1||||||||FAM1|||||ABCDE1234F|NI|||||A||ADMIN1|Online-Sqroff"
     End Function
 
     ''' <summary>Opens File Upload, chooses sType and validates a file of asLines named sName.</summary>
-    Private Shared Function Validate(ByVal oSession As Session, ByVal sType As String, ByVal sName As String, ByVal ParamArray asLines() As String) As frmFileUpload
+    Friend Shared Function Validate(ByVal oSession As Session, ByVal sType As String, ByVal sName As String, ByVal ParamArray asLines() As String) As frmFileUpload
         oSession.Form.mnuFileUpload.PerformClick()
         Dim f As frmFileUpload = oSession.Form.ofrmFileUpload
         f.txtBrowse.Text = Path.Combine(Path.GetTempPath(), sName)
         File.WriteAllLines(f.txtBrowse.Text, asLines)
         f.cboOptions.Text = sType
+        ' a click takes the focus: the options box clears the lists when it loses it (as to a dialog Validate opens)
+        f.cmdValidate.Focus()
         f.cmdValidate.PerformClick()
         File.Delete(f.txtBrowse.Text)
         Return f
     End Function
 
     ''' <summary>Presses Upload and lets the replies come in until fDone holds (or 20 s pass).</summary>
-    Private Shared Sub Upload(ByVal f As frmFileUpload, ByVal fDone As Func(Of Boolean))
+    Friend Shared Sub Upload(ByVal f As frmFileUpload, ByVal fDone As Func(Of Boolean))
         f.btnUpload.PerformClick()
         Dim dEnd As Date = Now.AddSeconds(20)
         Do Until fDone() OrElse Now > dEnd

@@ -27,7 +27,7 @@ Public Class UploadOptionTests
                 sReport = sAppPath & "Log\uploader_users_role_" & Format(Now, "dd-MM-yy") & ".csv"
                 Dim asLines = File.ReadAllLines(sReport)
                 Assert.Equal("UserId,Upload Option", asLines(0))
-                Assert.Equal(2 * UploaderOptionList.Count, asLines.Length)
+                Assert.Equal(UploaderOptionList.Count - 1, asLines.Count(Function(s) s.StartsWith("ADMIN1,")))
                 Assert.Contains("SUPER1," & sOff, asLines)
                 Assert.DoesNotContain("ADMIN1," & sOff, asLines)
             End Using

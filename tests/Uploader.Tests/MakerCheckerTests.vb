@@ -1,0 +1,93 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Xunit
+Imports nest_file_uploader.nsNest_Net
+
+''' <summary>
+''' Maker and checker (MAKER_CHECKER=Y): MAKER1's client file of 3 rows, over its row limit of 2, waits for
+''' the checker. This one process is the checker too: it subscribes as a SUPER_ADMIN's login does, and
+''' both sides' messages go through the back-office stand-in.
+''' </summary>
+Public Class MakerCheckerTests
+    ''' <summary>MAKER1 logged in with MAKER_CHECKER=Y and a row limit of 2, subscribed as the checker too.</summary>
+    Private Shared Function LogIn() As Session
+        Dim sFile As String = Path.Combine(Application.StartupPath, "Default_Setting.txt")
+        Dim sShipped As String = File.ReadAllText(sFile)
+        Dim oSession As Session
+        File.WriteAllText(sFile, sShipped.Replace("MAKER_CHECKER=N", "MAKER_CHECKER=Y"))
+        Try
+            oSession = New Session()
+        Finally
+            File.WriteAllText(sFile, sShipped)
+        End Try
+        ' the limit of users.txt again: the row limit a SUPER_ADMIN saves goes to every user
+        ReqUploadCountSetting("MAKER1", "2,2")
+        modGeneral.strLoginStatus = ""
+        modGeneral.UserIdBroker = ""
+        oSession.Form.txtUserName.Text = "MAKER1"
+        oSession.Form.txtPwd.Text = "maker1"
+        oSession.Form.btnLogin.PerformClick()
+        oSession.Form.subchecker()
+        Return oSession
+    End Function
+
+    ''' <summary>
+    ''' Validates the file and answers as the two users would: Send to Checker; the checker's sAnswer on the
+    ''' row of the grid (kept in sRow); then Continue Upload, or Cancel after a Reject.
+    ''' </summary>
+    Private Shared Function Check(ByVal oSession As Session, ByVal sAnswer As String, ByRef sRow As String) As frmFileUpload
+        Dim sId As String = FileUploadTests.NewId(), sSeen As String = Nothing
+        Dim dEnd As Date = Now.AddSeconds(20)
+        Dim oTimer As New Timer With {.Interval = 100}
+        thefrmmaker = Nothing
+        AddHandler oTimer.Tick, Sub()
+                                    If thefrmmaker Is Nothing Then Exit Sub
+                                    If thefrmmaker.btn_authenticate.Enabled Then thefrmmaker.btn_authenticate.PerformClick()
+                                    If makerTable.Rows.Count > 0 Then
+                                        sSeen = String.Join(",", makerTable.Rows(0).ItemArray)
+                                        thefrmchecker.DataGridView1.CurrentCell = thefrmchecker.DataGridView1(0, 0)
+                                        If sAnswer = "Approve" Then thefrmchecker.Button1.PerformClick() Else thefrmchecker.Button2.PerformClick()
+                                    End If
+                                    If thefrmmaker.lbl_status.Text = sAnswer Or Now > dEnd Then
+                                        oTimer.Stop()
+                                        If thefrmmaker.btn_continue.Visible Then thefrmmaker.btn_continue.PerformClick() Else thefrmmaker.btn_cancel.PerformClick()
+                                    End If
+                                End Sub
+        oTimer.Start()
+        Dim f = FileUploadTests.Validate(oSession, "Client Information - Addition", sId & ".txt",
+                                         FileUploadTests.Client(sId & "A", "Alpha"), FileUploadTests.Client(sId & "B", "Beta"), FileUploadTests.Client(sId & "C", "Gamma"))
+        oTimer.Dispose()
+        sRow = sSeen
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub AnUploadOverTheRowLimitGoesOnOnceTheCheckerApproves()
+        Dim sRow As String = Nothing
+        Using oSession = LogIn()
+            Dim f = Check(oSession, "Approve", sRow)
+            Assert.StartsWith("MAKER1,Client Information - Addition,3,2,MC", sRow)
+            Assert.True(f.btnUpload.Enabled)
+            FileUploadTests.Upload(f, Function() oSession.Form.txt_om_response.Text = "Upload Count = 3")
+            Assert.Equal("Upload Count = 3", oSession.Form.txt_om_response.Text)
+            Assert.Equal(0, makerTable.Rows.Count)
+            f.Close()
+            thefrmchecker.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnUploadOverTheRowLimitStopsWhenTheCheckerRejects()
+        Dim sRow As String = Nothing
+        Using oSession = LogIn()
+            Dim f = Check(oSession, "Reject", sRow)
+            Assert.StartsWith("MAKER1,Client Information - Addition,3,2,MC", sRow)
+            Assert.Equal("Reject", thefrmmaker.lbl_status.Text)
+            Assert.Contains(oSession.Form.lstLogs.Items.Cast(Of String)(), Function(s) s.EndsWith("MAKER1,Client Information - Addition: Rejected"))
+            Assert.False(f.btnUpload.Enabled)
+            f.Close()
+            thefrmchecker.Close()
+        End Using
+    End Sub
+End Class
