@@ -43,13 +43,6 @@ Public Class FileUploadTests
         Loop
     End Sub
 
-    ''' <summary>The stand-in's log lines of the request sRequest that carry every field of asField ("id=value").</summary>
-    Private Shared Function Sent(ByVal sRequest As String, ByVal ParamArray asField() As String) As String()
-        Dim sOut As String = If(Environment.GetEnvironmentVariable("TEST_OUT"), "tests/out")
-        Return File.ReadAllLines(Path.Combine(sOut, "DD.log")).Where(Function(s) s.Contains(vbTab & sRequest & vbTab) And
-            asField.All(Function(x) (s & vbTab).Contains(vbTab & x & vbTab))).ToArray()
-    End Function
-
     <Fact>
     Public Sub AClientFileValidatesRowByRowAndItsGoodRowsAreAdded()
         Dim sId As String = NewId()

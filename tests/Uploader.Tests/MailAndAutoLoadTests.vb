@@ -9,15 +9,6 @@ Imports nest_file_uploader.nsNest_Net
 Public Class MailAndAutoLoadTests
     Private Shared ReadOnly PRI_sOut As String = If(Environment.GetEnvironmentVariable("TEST_OUT"), "tests/out")
 
-    ''' <summary>Polls fDone for up to 20 s, letting the program's messages run.</summary>
-    Private Shared Sub WaitFor(ByVal fDone As Func(Of Boolean))
-        Dim dEnd As Date = Now.AddSeconds(20)
-        Do Until fDone() OrElse Now > dEnd
-            Application.DoEvents()
-            Threading.Thread.Sleep(100)
-        Loop
-    End Sub
-
     <Fact>
     Public Sub MailLogSendsTheDaysLogToTheAddressesOfTheSettings()
         Dim sFile As String = Path.Combine(Application.StartupPath, "Default_Setting.txt")

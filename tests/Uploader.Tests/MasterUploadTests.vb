@@ -9,14 +9,6 @@ Imports nest_file_uploader.nsNest_Net
 ''' loaded with Upload.
 ''' </summary>
 Public Class MasterUploadTests
-    ''' <summary>A line of iFields fields "0" joined by sSep, with the fields given as "index=value".</summary>
-    Private Shared Function Row(ByVal iFields As Integer, ByVal sSep As String, ByVal ParamArray asSet() As String) As String
-        Dim asField As String() = Enumerable.Repeat("0", iFields).ToArray()
-        For Each s As String In asSet
-            asField(CInt(s.Substring(0, s.IndexOf("=")))) = s.Substring(s.IndexOf("=") + 1)
-        Next
-        Return String.Join(sSep, asField)
-    End Function
 
     Private Shared Function Logged(ByVal oSession As Session, ByVal sText As String) As Boolean
         Return oSession.Form.lstLogs.Items.Cast(Of Object)().Any(Function(o) o.ToString().EndsWith(": " & sText))

@@ -1,0 +1,31 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Windows.Forms
+
+''' <summary>What several tests use: test files, the stand-in's log, waiting for the program.</summary>
+Module Helpers
+    ''' <summary>A line of iFields fields "0" joined by sSep, with the fields given as "index=value".</summary>
+    Function Row(ByVal iFields As Integer, ByVal sSep As String, ByVal ParamArray asSet() As String) As String
+        Dim asField As String() = Enumerable.Repeat("0", iFields).ToArray()
+        For Each s As String In asSet
+            asField(CInt(s.Substring(0, s.IndexOf("=")))) = s.Substring(s.IndexOf("=") + 1)
+        Next
+        Return String.Join(sSep, asField)
+    End Function
+
+    ''' <summary>The stand-in's log lines of the request sRequest that carry every field of asField ("id=value").</summary>
+    Function Sent(ByVal sRequest As String, ByVal ParamArray asField() As String) As String()
+        Dim sOut As String = If(Environment.GetEnvironmentVariable("TEST_OUT"), "tests/out")
+        Return File.ReadAllLines(Path.Combine(sOut, "DD.log")).Where(Function(s) s.Contains(vbTab & sRequest & vbTab) And
+            asField.All(Function(x) (s & vbTab).Contains(vbTab & x & vbTab))).ToArray()
+    End Function
+
+    ''' <summary>Lets the program run until fDone holds (or 20 s pass).</summary>
+    Sub WaitFor(ByVal fDone As Func(Of Boolean))
+        Dim dEnd As Date = Now.AddSeconds(20)
+        Do Until fDone() OrElse Now > dEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
+End Module
