@@ -18,6 +18,21 @@ Partial Public Class frmFileUpload
         ' a table type's file columns (Copy_FileToDataTable) and table columns (Create_FileToDataTable)
         Dim iCols As Integer = -1, iTableCols As Integer = -1
         Dim sAcct As String = ""
+        ' reads the browsed file into a table of iFile file columns (iTable if the table needs more);
+        ' a short row's missing fields read as blank, as the checks that test for DBNull take them
+        Dim fLoad As Action(Of Integer, Integer) = Sub(iFile, iTable)
+                                                        Create_FileToDataTable(Math.Max(iFile, iTable))
+                                                        For Each oCol As DataColumn In File_To_DataTable.Columns : oCol.DefaultValue = "" : Next
+                                                        Copy_FileToDataTable(iFile, "|", 0)
+                                                    End Sub
+        ' the segmentwise validators list their errors in ErrorListTable, which the error list then shows
+        Dim fErrorList As Action(Of Action) = Sub(fCheck)
+                                                  ErrorListDS = New DataSet("ErrorList")
+                                                  ErrorListTable = ErrorListDS.Tables.Add("ErrorList")
+                                                  CreateErrorList()
+                                                  fCheck()
+                                                  ErrorListmappingValidationError()
+                                              End Sub
         Try
             btnUpload.Enabled = False
             lstValidationFine.Items.Clear()
@@ -192,21 +207,44 @@ Partial Public Class frmFileUpload
                 Case "ISIN - Holdings", "Clear and Upload ISIN - Holdings" : iCols = 12 : fTable = Sub() CheckISINHoldings_Dataset()
                 Case "T1 ISIN - Holdings", "Clear and Upload T1 ISIN - Holdings" : iCols = 12 : fTable = Sub() CheckBTSTHoldingsCollateralISIN_Dataset()
                 Case "DPID-ISIN Holding Update Qty", "AccountId-ISIN Holding Update Qty" : iCols = 7 : iTableCols = 8 : fTable = Sub() CheckDPIDISINHoldingUpdateQty()
-                Case "Holdings With Collateral Qty", "Clear and Upload Holdings With Collateral Qty" : iCols = 17 : iTableCols = 19 : fTable = Sub() CheckHoldingsCollateral_Dataset()
+                Case "Holdings With Collateral Qty", "Clear and Upload Holdings With Collateral Qty"
+                    ' btnUpload sends the listed lines, not the table, when UPLOAD_WITHOUT_TEMP_DATASET is Y
+                    Dim sWithoutTable As String = ""
+                    fetche_config_value("UPLOAD_WITHOUT_TEMP_DATASET", sWithoutTable)
+                    If sWithoutTable = "Y" Then
+                        fLine = Sub(s, i) CheckHoldingsCollateral(s, i, iErrorRow)
+                    Else
+                        iCols = 17 : iTableCols = 19 : fTable = Sub() CheckHoldingsCollateral_Dataset()
+                    End If
                 Case "Holdings With Collateral Qty - ISIN", "Clear and Upload Holdings With Collateral Qty - ISIN" : iCols = 16 : fTable = Sub() CheckHoldingsCollateralISIN_Dataset()
                 Case "Holdings With Collateral Qty - NSEL" : iCols = 9 : fTable = Sub() CheckHoldingsCollateral_NSEL()
                 Case "ISIN Haircut - Segmentwise" : iCols = 6 : fTable = Sub() CheckHaircutSegmentwiseISIN_Dataset(New DataView(File_To_DataTable, "", "Column0", DataViewRowState.CurrentRows))
                 Case "ISIN Holding - Segmentwise - Incr"
-                    iCols = 9
-                    ' this validator lists its errors in ErrorListTable, which the error list then shows
+                    iCols = 9 : fTable = Sub() fErrorList(Sub() CheckHoldingsSegmentwiseISIN_Dataset(New DataView(File_To_DataTable, "", "Column0,Column2", DataViewRowState.CurrentRows)))
+                Case "ISIN Holding - Segmentwise"
+                    ' two stages: the file's rows (a leading field, then the upload's fields) are checked
+                    ' and the good ones merged by account and ISIN into tmp\holding_segmentwise*.txt,
+                    ' which is then read in the upload's layout (iCols 14); the merged lines carry no
+                    ' codes, so the checked rows' codes (columns 8 to 10) go to columns 11 to 13 by ISIN
+                    iCols = 10
                     fTable = Sub()
-                                 ErrorListDS = New DataSet("ErrorList")
-                                 ErrorListTable = ErrorListDS.Tables.Add("ErrorList")
-                                 CreateErrorList()
-                                 CheckHoldingsSegmentwiseISIN_Dataset(New DataView(File_To_DataTable, "", "Column0,Column2", DataViewRowState.CurrentRows))
-                                 ErrorListmappingValidationError()
+                                 fErrorList(Sub() CheckHoldingsSegmentwiseISIN_Dataset_temp(New DataView(File_To_DataTable, "", "Column3", DataViewRowState.CurrentRows)))
+                                 Dim oCodes As New Dictionary(Of String, Object())
+                                 For Each oRow As DataRow In File_To_DataTable.Rows
+                                     oCodes(Trim(oRow(3))) = {oRow(8), oRow(9), oRow(10)}
+                                 Next
+                                 CheckHoldingsSegmentwiseISIN_group(New DataView(File_To_DataTable, "", "Column1,Column3", DataViewRowState.CurrentRows))
+                                 Dim sBrowsed As String = txtBrowse.Text
+                                 txtBrowse.Text = sAppPath & "tmp\holding_segmentwise" & twoDigit(DateAndTime.Day(Now)) & "-" & twoDigit(Month(Now)) & "-" & Mid(Year(Now), 3) & ".txt"
+                                 iCols = 14
+                                 fLoad(iCols, -1)
+                                 txtBrowse.Text = sBrowsed
+                                 For Each oRow As DataRow In File_To_DataTable.Rows
+                                     If oCodes.ContainsKey(Trim(oRow(2))) Then
+                                         For j As Integer = 0 To 2 : oRow(11 + j) = oCodes(Trim(oRow(2)))(j) : Next
+                                     End If
+                                 Next
                              End Sub
-                Case "ISIN Holding - Segmentwise" : iCols = 14
                 Case "OFS Add Company" : iCols = 13 : fTable = Sub() Check_OFS_Add_Modify_Company("Add")
                 Case "OFS Modify Company" : iCols = 13 : fTable = Sub() Check_OFS_Add_Modify_Company("Modify")
                 Case "OFS Add Company Issue" : iCols = 35 : fTable = Sub() Check_OFS_Add_Modify_Company_Issue("Add")
@@ -219,9 +257,7 @@ Partial Public Class frmFileUpload
             chkViewRows.Visible = iCols >= 0
             chkViewRows.Enabled = iCols >= 0
             If iCols >= 0 Then
-                Dim iline As Long = 0
-                Create_FileToDataTable(Math.Max(iCols, iTableCols))
-                Copy_FileToDataTable(iCols, "|", iline)
+                fLoad(iCols, iTableCols)
                 If fTable IsNot Nothing Then fTable()
                 If File_To_DataTable IsNot Nothing Then
                     For Each oRow As DataRow In File_To_DataTable.Rows

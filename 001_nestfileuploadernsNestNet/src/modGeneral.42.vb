@@ -11,8 +11,8 @@ Partial Module modGeneral
 
 
     ''' <summary>
-    ''' Column 0 holds the account id, column 1 the notional cash, column 3 the row number used in
-    ''' messages, and column 4 is shown under the reasons.
+    ''' Column 0 holds the account id, column 1 the notional cash, column 6 the row number used in
+    ''' messages, and column 7 is shown under the reasons.
     ''' </summary>
     Function CheckIncrementalNotionalCash()
         Try
@@ -27,7 +27,7 @@ Partial Module modGeneral
                 ' iErrorRow is not declared here, so it is shared with other code. It must be
                 ' cleared for every row, or one bad row would reject every row after it.
                 iErrorRow = 0
-                iError_Row = File_To_DataTable.Rows.Item(iCount).Item(3)
+                iError_Row = File_To_DataTable.Rows.Item(iCount).Item(6)
 
                 ' Option Strict is off, so a DBNull in any column checked here throws. The Catch
                 ' below then stops the loop, and the rows not yet reached are neither counted nor
@@ -49,7 +49,7 @@ Partial Module modGeneral
                     File_To_DataTable.Rows.Item(iCount).Item(0) = "VALIDATE_ERROR"
 
                     lValidateErrorCount = lValidateErrorCount + 1
-                    theFileUploadForm.lstValidationError.Items.Add(File_To_DataTable.Rows.Item(iCount).Item(4))
+                    theFileUploadForm.lstValidationError.Items.Add(File_To_DataTable.Rows.Item(iCount).Item(7))
                     theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
                 Else
                     om_count = om_count + 1
