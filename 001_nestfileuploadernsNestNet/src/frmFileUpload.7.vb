@@ -18,11 +18,9 @@ Partial Public Class frmFileUpload
         ' a table type's file columns (Copy_FileToDataTable) and table columns (Create_FileToDataTable)
         Dim iCols As Integer = -1, iTableCols As Integer = -1
         Dim sAcct As String = ""
-        ' reads the browsed file into a table of iFile file columns (iTable if the table needs more);
-        ' a short row's missing fields read as blank, as the checks that test for DBNull take them
+        ' reads the browsed file into a table of iFile file columns (iTable if the table needs more)
         Dim fLoad As Action(Of Integer, Integer) = Sub(iFile, iTable)
                                                         Create_FileToDataTable(Math.Max(iFile, iTable))
-                                                        For Each oCol As DataColumn In File_To_DataTable.Columns : oCol.DefaultValue = "" : Next
                                                         Copy_FileToDataTable(iFile, "|", 0)
                                                     End Sub
         ' the segmentwise validators list their errors in ErrorListTable, which the error list then shows

@@ -622,8 +622,9 @@ Module modDataset
 
         For i As Integer = 0 To input_cols_count
             ' Names come only from the index, so they are unique within the new table and
-            ' Columns.Add cannot hit a duplicate name here.
-            File_To_DataTable.Columns.Add("Column" & i, Type.GetType("System.String"))
+            ' Columns.Add cannot hit a duplicate name here. A short row's missing fields read as
+            ' blank, as the checks that test for DBNull treat them.
+            File_To_DataTable.Columns.Add("Column" & i, Type.GetType("System.String")).DefaultValue = ""
         Next
 
     End Sub

@@ -37,11 +37,7 @@ Public Class FileUploadTests
     ''' <summary>Presses Upload and lets the replies come in until fDone holds (or 20 s pass).</summary>
     Friend Shared Sub Upload(ByVal f As frmFileUpload, ByVal fDone As Func(Of Boolean))
         f.btnUpload.PerformClick()
-        Dim dEnd As Date = Now.AddSeconds(20)
-        Do Until fDone() OrElse Now > dEnd
-            Application.DoEvents()
-            Threading.Thread.Sleep(100)
-        Loop
+        WaitFor(fDone)
     End Sub
 
     <Fact>
@@ -102,27 +98,17 @@ Public Class FileUploadTests
 
     <Fact>
     Public Sub SegmentwiseHoldingsAreCheckedMergedByAccountAndIsinAndSentWithTheirCodes()
-        Dim sId As String = NewId(), sDir As String = Application.StartupPath & "/"
-        File.WriteAllLines(sDir & "SCRIP.TXT", {Row(18, "|", "0=500325", "17=INE002A01018")})
-        File.WriteAllLines(sDir & "nnf_security.dat", {"header", Row(54, "|", "0=2885", "1=RELIANCE", "2=EQ", "8=1", "53=INE002A01018")})
-        Try
-            Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
-                boolSecurity = False
-                oSession.Form.chkScripmas.Checked = True
-                oSession.Form.btnUpload.PerformClick()
-                WaitFor(Function() boolSecurity)
-                Dim f = Validate(oSession, "ISIN Holding - Segmentwise", sId & ".txt", "header",
-                                 "1|" & sId & "|DP1|INE002A01018|100|CASH|1|0", "2|" & sId & "|DP1|INE002A01018|40|FO|1|0", "3|" & sId & "|DP1|INE999Z01011|5|CASH|1|0")
-                Assert.Equal({sId & "|DP1|INE002A01018|100|CASH|1|0|||40|FO"}, f.lstValidationFine.Items.Cast(Of String)())
-                Assert.Contains("ISIN does not match with any of the Contract files INE999Z01011", f.lstValidationError.Items.Cast(Of DataRowView)().Select(Function(o) CStr(o("ErrorDesp"))))
-                Upload(f, Function() Sent("om_add_holdings_fu", "54001=" & sId).Length > 0)
-                Assert.Single(Sent("om_add_holdings_fu", "54001=" & sId, "63001=bse_cm", "10100=500325", "63001=nse_cm", "10100=2885", "64044=100", "64300=40", "64030=CNC"))
-                f.Close()
-            End Using
-        Finally
-            File.Delete(sDir & "SCRIP.TXT")
-            File.Delete(sDir & "nnf_security.dat")
-        End Try
+        Dim sId As String = NewId()
+        Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            LoadScripMasters(oSession)
+            Dim f = Validate(oSession, "ISIN Holding - Segmentwise", sId & ".txt", "header",
+                             "1|" & sId & "|DP1|INE002A01018|100|CASH|1|0", "2|" & sId & "|DP1|INE002A01018|40|FO|1|0", "3|" & sId & "|DP1|INE999Z01011|5|CASH|1|0")
+            Assert.Equal({sId & "|DP1|INE002A01018|100|CASH|1|0|||40|FO"}, f.lstValidationFine.Items.Cast(Of String)())
+            Assert.Contains("ISIN does not match with any of the Contract files INE999Z01011", f.lstValidationError.Items.Cast(Of DataRowView)().Select(Function(o) CStr(o("ErrorDesp"))))
+            Upload(f, Function() Sent("om_add_holdings_fu", "54001=" & sId).Length > 0)
+            Assert.Single(Sent("om_add_holdings_fu", "54001=" & sId, "63001=bse_cm", "10100=500325", "63001=nse_cm", "10100=2885", "64044=100", "64300=40", "64030=CNC"))
+            f.Close()
+        End Using
     End Sub
 
     <Fact>

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Linq
 Imports System.Windows.Forms
+Imports nest_file_uploader.nsNest_Net
 
 ''' <summary>What several tests use: test files, the stand-in's log, waiting for the program.</summary>
 Module Helpers
@@ -19,6 +20,27 @@ Module Helpers
         Return File.ReadAllLines(Path.Combine(sOut, "DD.log")).Where(Function(s) s.Contains(vbTab & sRequest & vbTab) And
             asField.All(Function(x) (s & vbTab).Contains(vbTab & x & vbTab))).ToArray()
     End Function
+
+    ''' <summary>
+    ''' Loads the BSE scrips (SCRIP.TXT and the stand-in's scrips: 500325 INE002A01018, 500180
+    ''' INE040A01034) and the NSE securities (2885 INE002A01018) from master files in the program folder.
+    ''' </summary>
+    Sub LoadScripMasters(ByVal oSession As Session)
+        Dim sDir As String = Application.StartupPath & "/"
+        File.WriteAllLines(sDir & "SCRIP.TXT", {Row(18, "|", "0=500325", "17=INE002A01018"), Row(18, "|", "0=500180", "17=INE040A01034")})
+        File.WriteAllLines(sDir & "nnf_security.dat", {"header", Row(54, "|", "0=2885", "1=RELIANCE", "2=EQ", "8=1", "53=INE002A01018")})
+        Try
+            boolScripmas = False
+            boolSecurity = False
+            oSession.Form.chkScripmas.Checked = True
+            oSession.Form.btnUpload.PerformClick()
+            WaitFor(Function() boolSecurity)
+            Xunit.Assert.True(boolSecurity)
+        Finally
+            File.Delete(sDir & "SCRIP.TXT")
+            File.Delete(sDir & "nnf_security.dat")
+        End Try
+    End Sub
 
     ''' <summary>Lets the program run until fDone holds (or 20 s pass).</summary>
     Sub WaitFor(ByVal fDone As Func(Of Boolean))

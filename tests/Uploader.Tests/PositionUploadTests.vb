@@ -46,22 +46,14 @@ Public Class PositionUploadTests
     End Sub
 
     ''' <summary>
-    ''' Loads the BSE scrips (SCRIP.TXT and the stand-in's scrips: 500325 INE002A01018, 500180
-    ''' INE040A01034) and the NSE securities (2885 INE002A01018), uploads the DP accounts asDp
+    ''' Loads the scrip masters (LoadScripMasters), uploads the DP accounts asDp
     ''' ("DP account|client") with File Upload, then validates the CDSL and NSDL files in NSDL-CDSL
     ''' Holdings and runs fAct on the form.
     ''' </summary>
     Private Shared Sub Holdings(ByVal oSession As Session, ByVal asDp() As String, ByVal asCdsl() As String, ByVal asNsdl() As String, ByVal fAct As Action(Of frmNSDLCDSL))
-        File.WriteAllLines(PRI_sDir & "SCRIP.TXT", {Row(18, "|", "0=500325", "17=INE002A01018"), Row(18, "|", "0=500180", "17=INE040A01034")})
-        File.WriteAllLines(PRI_sDir & "nnf_security.dat", {"header", Row(54, "|", "0=2885", "1=RELIANCE", "2=EQ", "8=1", "53=INE002A01018")})
         Dim sCdsl As String = Path.GetTempFileName(), sNsdl As String = Path.GetTempFileName(), sDp As String = Path.GetTempFileName()
         Try
-            boolScripmas = False
-            boolSecurity = False
-            oSession.Form.chkScripmas.Checked = True
-            oSession.Form.btnUpload.PerformClick()
-            WaitFor(Function() boolSecurity)
-            Assert.True(boolSecurity)
+            LoadScripMasters(oSession)
 
             oSession.Form.mnuFileUpload.PerformClick()
             Dim fUpload As frmFileUpload = oSession.Form.ofrmFileUpload
@@ -83,8 +75,6 @@ Public Class PositionUploadTests
                                       fAct(f)
                                   End Sub)
         Finally
-            File.Delete(PRI_sDir & "SCRIP.TXT")
-            File.Delete(PRI_sDir & "nnf_security.dat")
             File.Delete(sCdsl)
             File.Delete(sNsdl)
             File.Delete(sDp)
