@@ -237,10 +237,11 @@ Partial Module modRequest
                             If Not oRpNM.OMgetDataString(54036, 0) Is Nothing Then
 
                                 ' Only ADMIN and SUPER_ADMIN may log in. Any other type shows the
-                                ' error and leaves strLoginStatus as it was. If field 54036 is
-                                ' absent, neither the status nor Str_UserType is set.
+                                ' error and sets it as strLoginStatus, so the login is refused. If
+                                ' field 54036 is absent, neither the status nor Str_UserType is set.
                                 If oRpNM.OMgetDataString(54036, 0) <> "ADMIN" And oRpNM.OMgetDataString(54036, 0) <> "SUPER_ADMIN" Then
 
+                                    strLoginStatus = UCase("-The User Type has to be SUPER_ADMIN or ADMIN-")
                                     MsgBox(UCase("-The User Type has to be SUPER_ADMIN or ADMIN-"), MsgBoxStyle.Critical, "Nest_File_Uploader")
                                     WriteLog(UCase("-The User Type has to be SUPER_ADMIN or ADMIN-"), "")
 

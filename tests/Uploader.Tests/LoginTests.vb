@@ -42,4 +42,20 @@ Public Class LoginTests
             Assert.True(oSession.Form.grpLogin.Visible)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AnotherUserTypeIsRefusedAndTheLoginBoxServesAgain()
+        Using oSession = LogIn("DEALER1", "dealer1")
+            Dim f = oSession.Form
+            WaitFor(Function() oSession.Dialogs.Texts.Count > 0)
+            Assert.Contains(oSession.Dialogs.Texts, Function(s) s.Contains("-THE USER TYPE HAS TO BE SUPER_ADMIN OR ADMIN-"))
+            Assert.False(f.mnuFileUpload.Enabled)
+            Assert.True(f.grpLogin.Visible)
+            f.txtUserName.Text = "ADMIN1"
+            f.txtPwd.Text = "admin1"
+            f.btnLogin.PerformClick()
+            Assert.True(f.mnuFileUpload.Enabled)
+            Assert.False(f.grpLogin.Visible)
+        End Using
+    End Sub
 End Class
