@@ -5,8 +5,8 @@ Imports Xunit
 Imports nest_file_uploader.nsNest_Net
 
 ''' <summary>
-''' Maker and checker (MAKER_CHECKER=Y): MAKER1's client file of 3 rows, over its row limit of 2, waits for
-''' the checker. This one process is the checker too: it subscribes as a SUPER_ADMIN's login does, and
+''' Maker and checker (MAKER_CHECKER=Y): MAKER1's client files of 3 and 4 rows, over its row limit of 2, wait
+''' for the checker. This one process is the checker too: it subscribes as a SUPER_ADMIN's login does, and
 ''' both sides' messages go through the back-office stand-in.
 ''' </summary>
 Public Class MakerCheckerTests
@@ -33,10 +33,10 @@ Public Class MakerCheckerTests
     End Function
 
     ''' <summary>
-    ''' Validates the file and answers as the two users would: Send to Checker; the checker's sAnswer on the
-    ''' row of the grid (kept in sRow); then Continue Upload, or Cancel after a Reject.
+    ''' Validates a file of iRows clients and answers as the two users would: Send to Checker; the checker's
+    ''' sAnswer on the first row of the grid (kept in sRow); then Continue Upload, or Cancel after a Reject.
     ''' </summary>
-    Private Shared Function Check(ByVal oSession As Session, ByVal sAnswer As String, ByRef sRow As String) As frmFileUpload
+    Private Shared Function Check(ByVal oSession As Session, ByVal sAnswer As String, ByVal iRows As Integer, ByRef sRow As String) As frmFileUpload
         Dim sId As String = FileUploadTests.NewId(), sSeen As String = Nothing
         Dim dEnd As Date = Now.AddSeconds(20)
         Dim oTimer As New Timer With {.Interval = 100}
@@ -45,7 +45,9 @@ Public Class MakerCheckerTests
                                     If thefrmmaker Is Nothing Then Exit Sub
                                     If thefrmmaker.btn_authenticate.Enabled Then thefrmmaker.btn_authenticate.PerformClick()
                                     If makerTable.Rows.Count > 0 Then
-                                        sSeen = String.Join(",", makerTable.Rows(0).ItemArray)
+                                        sSeen = String.Join(",", thefrmchecker.DataGridView1.Rows(0).Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))
+                                        ' the checker is another process in use: here the maker's dialog must not disable its window
+                                        thefrmchecker.Enabled = True
                                         thefrmchecker.DataGridView1.CurrentCell = thefrmchecker.DataGridView1(0, 0)
                                         If sAnswer = "Approve" Then thefrmchecker.Button1.PerformClick() Else thefrmchecker.Button2.PerformClick()
                                     End If
@@ -56,33 +58,26 @@ Public Class MakerCheckerTests
                                 End Sub
         oTimer.Start()
         Dim f = FileUploadTests.Validate(oSession, "Client Information - Addition", sId & ".txt",
-                                         FileUploadTests.Client(sId & "A", "Alpha"), FileUploadTests.Client(sId & "B", "Beta"), FileUploadTests.Client(sId & "C", "Gamma"))
+                                         Enumerable.Range(0, iRows).Select(Function(i) FileUploadTests.Client(sId & Chr(65 + i), "Name" & i)).ToArray())
         oTimer.Dispose()
         sRow = sSeen
         Return f
     End Function
 
     <Fact>
-    Public Sub AnUploadOverTheRowLimitGoesOnOnceTheCheckerApproves()
+    Public Sub AnUploadOverTheRowLimitGoesOnOnceTheCheckerApprovesAndTheNextStopsWhenTheCheckerRejects()
         Dim sRow As String = Nothing
         Using oSession = LogIn()
-            Dim f = Check(oSession, "Approve", sRow)
+            Dim f = Check(oSession, "Approve", 3, sRow)
             Assert.StartsWith("MAKER1,Client Information - Addition,3,2,MC", sRow)
             Assert.True(f.btnUpload.Enabled)
             FileUploadTests.Upload(f, Function() oSession.Form.txt_om_response.Text = "Upload Count = 3")
             Assert.Equal("Upload Count = 3", oSession.Form.txt_om_response.Text)
             Assert.Equal(0, makerTable.Rows.Count)
             f.Close()
-            thefrmchecker.Close()
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub AnUploadOverTheRowLimitStopsWhenTheCheckerRejects()
-        Dim sRow As String = Nothing
-        Using oSession = LogIn()
-            Dim f = Check(oSession, "Reject", sRow)
-            Assert.StartsWith("MAKER1,Client Information - Addition,3,2,MC", sRow)
+            ' the next request, after the first answer, shows in the checker's grid
+            f = Check(oSession, "Reject", 4, sRow)
+            Assert.StartsWith("MAKER1,Client Information - Addition,4,2,MC", sRow)
             Assert.Equal("Reject", thefrmmaker.lbl_status.Text)
             Assert.Contains(oSession.Form.lstLogs.Items.Cast(Of String)(), Function(s) s.EndsWith("MAKER1,Client Information - Addition: Rejected"))
             Assert.False(f.btnUpload.Enabled)
