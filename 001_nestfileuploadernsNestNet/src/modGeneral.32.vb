@@ -324,7 +324,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSEContract = True
                             dv(iCnt)(8) = strNSECode
                         Else
-                            BSEContractrows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(2)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                            BSEContractrows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(3)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                             If (BSEContractrows.Length > 0) Then
                                 strNSECode = BSEContractrows(0)("Scripcode").ToString()
                                 bIsScripCodeInNSEContract = True
@@ -340,7 +340,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSESecurity = True
                             dv(iCnt)(9) = strNSEToken
                         Else
-                            BSEContractrows = SecurityTable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(2)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                            BSEContractrows = SecurityTable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(3)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                             If BSEContractrows.Length > 0 Then
                                 strNSEToken = BSEContractrows(0)("Token").ToString()
                                 bIsScripCodeInNSESecurity = True
@@ -550,7 +550,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSEContract = True
                             dv(iCnt)(7) = strNSECode
                         Else
-                            BSEContractrows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(1)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                            BSEContractrows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(2)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                             If (BSEContractrows.Length > 0) Then
                                 strNSECode = BSEContractrows(0)("Scripcode").ToString()
                                 bIsScripCodeInNSEContract = True
@@ -564,7 +564,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSESecurity = True
                             dv(iCnt)(8) = strNSEToken
                         Else
-                            BSEContractrows = SecurityTable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(1)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                            BSEContractrows = SecurityTable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(2)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                             If BSEContractrows.Length > 0 Then
                                 strNSEToken = BSEContractrows(0)("Token").ToString()
                                 bIsScripCodeInNSESecurity = True

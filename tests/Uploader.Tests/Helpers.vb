@@ -23,12 +23,14 @@ Module Helpers
 
     ''' <summary>
     ''' Loads the BSE scrips (SCRIP.TXT and the stand-in's scrips: 500325 INE002A01018, 500180
-    ''' INE040A01034) and the NSE securities (2885 INE002A01018) from master files in the program folder.
+    ''' INE040A01034; SCRIP.TXT alone: 500209 INE009A01021) and the NSE securities (2885 INE002A01018,
+    ''' 1594 INE009A01021) from master files in the program folder.
     ''' </summary>
     Sub LoadScripMasters(ByVal oSession As Session)
         Dim sDir As String = Application.StartupPath & "/"
-        File.WriteAllLines(sDir & "SCRIP.TXT", {Row(18, "|", "0=500325", "17=INE002A01018"), Row(18, "|", "0=500180", "17=INE040A01034")})
-        File.WriteAllLines(sDir & "nnf_security.dat", {"header", Row(54, "|", "0=2885", "1=RELIANCE", "2=EQ", "8=1", "53=INE002A01018")})
+        File.WriteAllLines(sDir & "SCRIP.TXT", {Row(18, "|", "0=500325", "17=INE002A01018"), Row(18, "|", "0=500180", "17=INE040A01034"), Row(18, "|", "0=500209", "17=INE009A01021")})
+        File.WriteAllLines(sDir & "nnf_security.dat", {"header", Row(54, "|", "0=2885", "1=RELIANCE", "2=EQ", "8=1", "53=INE002A01018"),
+                                                       Row(54, "|", "0=1594", "1=INFY", "2=EQ", "8=1", "53=INE009A01021")})
         Try
             boolScripmas = False
             boolSecurity = False
