@@ -361,6 +361,7 @@ Partial Module modGeneral
             Dim fStream As New FileStream(strFilenamePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim br As New BinaryReader(fStream)
             Dim data() As Byte = br.ReadBytes(numBytes)
+            br.Close()
             Dim oCBKNoReturn As New CRqCbNoResponseNeeded
             Dim oUserObj As New Object
 

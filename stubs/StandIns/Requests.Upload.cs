@@ -123,8 +123,8 @@ namespace StandIns
                 else
                     Records[sKey] = rq;
             }
-            // the callbacks name the record from its identity fields in the reply
-            if (rp.Code != null) rp.Final = Key(rq, aiKey);
+            // the callbacks name the record from its identity fields in the reply, on success as on error
+            rp.Final = Key(rq, aiKey);
             return rp;
         }
 

@@ -22,16 +22,22 @@ Public Class MailAndAutoLoadTests
             File.WriteAllText(sFile, sShipped)
         End Try
         Using oSession
+            Dim sLog As String = "nest_file_uploader_" & Format(Now, "dd-MM-yy") & "_LOG.txt"
+            Dim sValidated As String = "Client Information - Addition, Rows validated : 1, Rows in error : 0"
+            Dim iValidated As Integer = File.ReadAllLines(Path.Combine(Application.StartupPath, "Log", sLog)).Count(Function(s) s.EndsWith(sValidated))
             Assert.True(oSession.Form.mnumaillog.Enabled)
             oSession.Form.mnumaillog.PerformClick()
+            ' the log is closed after the mail: the next line is written to it
+            FileUploadTests.Validate(oSession, "Client Information - Addition", FileUploadTests.NewId() & ".txt", FileUploadTests.Client(FileUploadTests.NewId(), "Alpha")).Close()
+            Assert.Empty(oSession.Dialogs.Texts)
             WaitFor(Function() File.Exists(sMail))
-            Dim sLog As String = "nest_file_uploader_" & Format(Now, "dd-MM-yy") & "_LOG.txt"
             Dim sText As String = File.ReadAllText(sMail)
             Assert.Contains("From: uploader@broker.in" & vbLf & "To: rms@broker.in" & vbLf & "Subject: nest_file_uploader log" & vbLf & vbLf &
                             "Pls find attached the Log file" & vbLf & vbLf & "Attached: " & sLog & vbLf, sText)
             ' the day's log as it stood when sent: this login is in it
             Dim asLines As String() = File.ReadAllLines(Path.Combine(Application.StartupPath, "Log", sLog))
             Assert.Contains(asLines.Last(Function(s) s.Contains("Logged in")), sText)
+            Assert.Equal(iValidated + 1, asLines.Count(Function(s) s.EndsWith(sValidated)))
         End Using
     End Sub
 
@@ -79,8 +85,9 @@ Public Class MailAndAutoLoadTests
             Assert.Contains(asSent, Function(s) s.Contains("54001=" & sId & "A" & vbTab))
             Assert.Contains(asSent, Function(s) s.Contains("54001=" & sId & "C" & vbTab))
             Dim sDate As String = Mid(sName, 11)
-            ' one acknowledgement per row sent
-            Assert.Equal(2, File.ReadAllLines(Path.Combine(sDir, "Upload", "Ack", "Nor_CI_Add_Ack" & sDate)).Length)
+            ' one acknowledgement per row sent, naming it
+            Assert.Equal({"0 | Client Successfully Uploaded | " & sId & "A", "0 | Client Successfully Uploaded | " & sId & "C"},
+                         File.ReadAllLines(Path.Combine(sDir, "Upload", "Ack", "Nor_CI_Add_Ack" & sDate)))
             Assert.Equal({"AccountName field blank in Row2", FileUploadTests.Client(sId & "B", ""), "------------------------------------------"},
                          File.ReadAllLines(Path.Combine(sDir, "Upload", "Error", "Nor_CI_Add_Error" & sDate)))
             Assert.False(File.Exists(Path.Combine(sDir, "Upload", "In", sName)))
