@@ -23,8 +23,9 @@ Public Class MailAndAutoLoadTests
         End Try
         Using oSession
             Dim sLog As String = "nest_file_uploader_" & Format(Now, "dd-MM-yy") & "_LOG.txt"
+            Dim sLogFile As String = Path.Combine(Application.StartupPath, "Log", sLog)
             Dim sValidated As String = "Client Information - Addition, Rows validated : 1, Rows in error : 0"
-            Dim iValidated As Integer = File.ReadAllLines(Path.Combine(Application.StartupPath, "Log", sLog)).Count(Function(s) s.EndsWith(sValidated))
+            Dim iValidated As Integer = File.ReadAllLines(sLogFile).Count(Function(s) s.EndsWith(sValidated))
             Assert.True(oSession.Form.mnumaillog.Enabled)
             oSession.Form.mnumaillog.PerformClick()
             ' the log is closed after the mail: the next line is written to it
@@ -35,7 +36,7 @@ Public Class MailAndAutoLoadTests
             Assert.Contains("From: uploader@broker.in" & vbLf & "To: rms@broker.in" & vbLf & "Subject: nest_file_uploader log" & vbLf & vbLf &
                             "Pls find attached the Log file" & vbLf & vbLf & "Attached: " & sLog & vbLf, sText)
             ' the day's log as it stood when sent: this login is in it
-            Dim asLines As String() = File.ReadAllLines(Path.Combine(Application.StartupPath, "Log", sLog))
+            Dim asLines As String() = File.ReadAllLines(sLogFile)
             Assert.Contains(asLines.Last(Function(s) s.Contains("Logged in")), sText)
             Assert.Equal(iValidated + 1, asLines.Count(Function(s) s.EndsWith(sValidated)))
         End Using
