@@ -2028,7 +2028,7 @@ namespace com.prideren.omne.omnechannel
         IList oClone;
     
         lock (this) {
-            if (PRO_bCleaned) {
+            if (PRO_bCleaned || PRO_oVerse == null) {
                 return;
             }
             PRO_bCleaned = true;

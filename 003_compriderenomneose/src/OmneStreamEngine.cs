@@ -1708,7 +1708,8 @@ namespace com.prideren.omne.ose
 
                 PRO_bCleaned = true;
 
-                PRO_oVerse.OMremoveObject(PRO_sName + ":OmneStreamEngine");
+                if (PRO_oVerse != null)
+                    PRO_oVerse.OMremoveObject(PRO_sName + ":OmneStreamEngine");
 
                 try
                 {
