@@ -174,7 +174,8 @@ namespace com.prideren.omne.ose
 						//callback could have deleted watch!
 						if (oWatch.PRO_bDeleted)
 						{
-							return;
+							j--;	// removeWatch took it out of theList
+							continue;
 						}
 					}
 					else
