@@ -344,6 +344,17 @@ public class OMStore : OMPrimal
 			}
 			catch (System.IO.IOException exc)
 			{
+				if (!PRI_oRAFile.CanRead)
+				{
+					try
+					{
+						PRI_oRAFile = new FileStream(PRI_oFile.FullName, FileMode.OpenOrCreate, FileAccess.ReadWrite);
+					}
+					catch (System.Exception)
+					{
+						// ignoring
+					}
+				}
 				throw OMErrors.OMcreate(1001, this, "OMrename");
 			}
 			catch (System.UnauthorizedAccessException exc)

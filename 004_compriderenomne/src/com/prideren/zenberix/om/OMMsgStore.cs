@@ -374,6 +374,17 @@ namespace com.prideren.zenberix.om
 				}
 				catch (System.IO.IOException)
 				{
+					if (!PRI_oData.CanRead)
+					{
+						try
+						{
+							PRI_oData = new FileStream(PRI_oFile.FullName, FileMode.OpenOrCreate, FileAccess.ReadWrite);
+						}
+						catch (System.Exception)
+						{
+							// ignoring
+						}
+					}
 					throw OMErrors.OMcreate(1001, this, "OMrename");
 				}
 				catch (System.UnauthorizedAccessException)
@@ -515,6 +526,7 @@ namespace com.prideren.zenberix.om
 				int iTempNum = 0;
 				bool bCreatedNew = false;
 				bool bSwapped = false;
+				bool bDeletedOld = false;
 				bool bFail = false;
 				OMException oFail = null;
 				
@@ -556,11 +568,13 @@ namespace com.prideren.zenberix.om
 					{
 						oNewStore.OMputRec(oEntry.OMgetRecNum(), oEntry.OMgetBuf());
 					}
+					bDeletedOld = true;
 					OMdelete();
 					oNewStore.OMrename(PRI_sName);
 					PRI_oFile = oNewStore.PRI_oFile;
 					PRI_oData = oNewStore.PRI_oData;
 					PRI_oIndex = oNewStore.PRI_oIndex;
+					GC.SuppressFinalize(oNewStore);
 					bSwapped = true;
 					OMresetMeters();
 				}
@@ -580,7 +594,10 @@ namespace com.prideren.zenberix.om
 					{
 						try
 						{
-							oNewStore.OMdelete();
+							if (!bDeletedOld)
+							{
+								oNewStore.OMdelete();
+							}
 							oNewStore.OMclose();
 						}
 						catch (System.Exception)
