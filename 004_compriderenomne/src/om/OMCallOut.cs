@@ -91,6 +91,15 @@ internal class Scheduler
          catch (OMException)
          {
          }
+         catch (ThreadInterruptedException)
+         {
+            // Interrupted while waiting in process: re-evaluate shortly.
+            if (!PRI_oCallOut.OMisRunning())
+            {
+               break;   // NoMoreScheduling - must get out!
+            }
+            PRI_lWakeTime = BLINK;
+         }
       }
    }
 }
