@@ -58,7 +58,7 @@ namespace com.prideren.omne.om
 	      case 2:
 		{
 		  initOMRawStream (new StreamWriter (new FileStream (sFileName, 
-								     FileMode.OpenOrCreate, 
+								     FileMode.Create, 
 								     FileAccess.Write, 
 								     FileShare.Write)));
       		  break;
