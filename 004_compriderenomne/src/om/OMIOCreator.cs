@@ -102,6 +102,16 @@ namespace com.prideren.omne.om {
 			catch (SystemException oSystemException)
 			{
 				OMMisc.OMlog(this + "(" + System.Threading.Thread.CurrentThread + ") RuntimeException : " + oSystemException);
+
+				if (PRI_oDeviceInfo != null)
+				{
+					PRI_oDeviceInfo.OMsetState(2);
+				}
+
+				if (PRI_oClientStream != null)
+				{
+					PRI_oClientStream.extinguish();
+				}
 			}
             catch (ApplicationException oError) {
 				OMMisc.OMlog(this + "(" + System.Threading.Thread.CurrentThread + ") Error : " + oError);
