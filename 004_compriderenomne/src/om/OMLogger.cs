@@ -315,12 +315,21 @@ public class OMLogger:OMPrimal{
 			OMNM oNM = createLogNM(OMMisc.OMgetProcName() + " has been closed.");
 			addLogHdr(oNM);
 			sendSocket(oNM.OMwriteMsg());
+		}catch(Exception){
+		}
 
+		try{
 			PRO_oSocket.OMclosePacketStream();
+		}catch(Exception){
+		}
 
+		try{
 			if(PRO_oFile != null){
-				sendFile(createLogMsg(OMMisc.OMgetProcName() + " has been closed."));
-				PRO_oFile.Close();
+				try{
+					sendFile(createLogMsg(OMMisc.OMgetProcName() + " has been closed."));
+				}finally{
+					PRO_oFile.Close();
+				}
 			}
 		}catch(ObjectDisposedException){
 		}
