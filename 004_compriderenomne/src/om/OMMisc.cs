@@ -107,6 +107,9 @@ namespace com.prideren.omne.om
             }
             catch (SocketException ex)
             {
+                PRI_oHostEntry = new IPHostEntry();
+                PRI_oHostEntry.HostName = Environment.MachineName;
+                PRI_oHostEntry.AddressList = new IPAddress[] { IPAddress.Loopback };
                 Process.GetCurrentProcess().Close();
             }
         }
