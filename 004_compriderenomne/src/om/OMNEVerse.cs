@@ -634,7 +634,7 @@ public class OMNEVerse : OMPrimal, OMNotifier
             }
             catch (OMException oEx)
             {
-                if (oEx.OMgetLastError() != OMErrors.CANT_SEND)
+                if (oEx.OMgetLastError() != OMErrors.CANT_SEND && oEx.OMgetLastError() != OMErrors.WRONG_DEVICE_TYPE)
                 {
                     throw OMErrors.OMappend(oEx, OMErrors.MHA_BE_MEM, this, "OMsendBroadcastMessage");
                 }
@@ -5763,7 +5763,10 @@ public class OMNEVerse : OMPrimal, OMNotifier
 
     ~OMNEVerse()
     {
-        OMshutdown();
+        if (PRO_oDeviceList != null)
+        {
+            OMshutdown();
+        }
     }
 }
 }
