@@ -273,7 +273,7 @@ public class OMPacketStream : OMPrimal
 				  System.Net.IPEndPoint(System.Net.IPAddress.Any, 0);
 			  pbData = PRO_oDatagramSocket.Receive (ref remoteEP);
 		   }
-		   catch (System.IO.IOException ioe)
+		   catch (System.Net.Sockets.SocketException ioe)
 		   {
 			  throw OMErrors.OMcreate (OMTags.m_FatalIOErrorMsg, this,
 				  "OMgetMessage");
