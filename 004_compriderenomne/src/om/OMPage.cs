@@ -5,7 +5,7 @@ namespace com.prideren.omne.om
 {
 	public abstract class OMPage : OMPrimal
 	{
-		protected internal static string PRO_sHelpFmt;
+		protected internal string PRO_sHelpFmt;
 
 		public abstract void OMrunPage(OMNEVerse oVerse, 
                                        string sDeviceName,
