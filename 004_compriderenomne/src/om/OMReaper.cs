@@ -201,6 +201,7 @@ namespace com.prideren.omne.om
 							catch (OMException oEx)
 							{
 								OMMisc.OMlog(this + " : " + oEx);
+								oInfo.OMclearRecoveryFlag();
 							}
 							finally
 							{
