@@ -166,7 +166,7 @@ namespace com.prideren.omne.om
 			}
             catch(OMException e)
             {
-                if (e.OMgetFirstError() == OMErrors.ERR_AUTH_FAILED)
+                if (e.OMgetFirstError() == OMErrors.ERR_AUTH_FAILED && PRO_oSocket != null)
                     OMputMessage(OMMisc.OMcreateAuthResponse(false));
                 extinguish();
                 throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "initServerStream");
