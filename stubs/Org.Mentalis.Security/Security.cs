@@ -121,7 +121,7 @@ namespace Org.Mentalis.Security.Ssl
 
 namespace Org.Mentalis.Security.Certificates
 {
-    public enum AuthType { Client }
+    public enum AuthType { Client, Server }
     public enum CertificateStatus { ValidCertificate, InvalidCertificate }
 
     public class CertificateException : Exception

@@ -408,7 +408,7 @@ internal class CertInspector
     /// </remarks>
     public void InspectCert(SecureSocket oSock, Org.Mentalis.Security.Certificates.Certificate oCert, CertificateChain oChain, VerifyEventArgs oEventArgs)
     {
-        CertificateStatus iStatus = oChain.VerifyChain(null, AuthType.Client);
+        CertificateStatus iStatus = oChain.VerifyChain(null, AuthType.Server);
         if (iStatus != CertificateStatus.ValidCertificate)
             throw OMErrors.OMcreate(1003, this, "VerifyCertificate");
     }
