@@ -190,6 +190,7 @@ Public Class MDIForm
             Dim Str_disclaimer As String
             Str_disclaimer = objReader.ReadLine
             Me.lblDisclaimer.Text = Str_disclaimer
+            objReader.Close()
 
         Else
             mnuStartServer.Enabled = True
@@ -207,6 +208,7 @@ Public Class MDIForm
                 ArrUniqueFileList.Add(UCase(TextLine))
                 TextLine = objReader.ReadLine()
             Loop
+            objReader.Close()
             ArrUniqueFileList.Sort()
             boolUniqueUpload = True
         End If
@@ -1469,7 +1471,7 @@ Public Class MDIForm
                     bse_MutualFundDS = Nothing
                 End If
                 bse_MutualFundDS = New DataSet("MutualFundMasterBSE")
-                bse_MutualFundTable = MutualFundDS.Tables.Add("MutualFundBSE")
+                bse_MutualFundTable = bse_MutualFundDS.Tables.Add("MutualFundBSE")
                 Call MutualFundMaster_BSE()
 
                 'end of MF contract master
@@ -1608,10 +1610,13 @@ Public Class MDIForm
                     Dim selectedForeColor As System.Drawing.Color = System.Drawing.Color.White
                     Dim myBackgroundBrush As Brush = New SolidBrush(selectedBackColor)
                     e.Graphics.FillRectangle(myBackgroundBrush, e.Bounds)
+                    myBackgroundBrush.Dispose()
                 End If
             End If
             ' Colorize the listbox item
-            e.Graphics.DrawString(data(e.Index), New Font(FontFamily.GenericMonospace, 10, FontStyle.Regular), New SolidBrush(color(e.Index)), e.Bounds)
+            Using itemFont As New Font(FontFamily.GenericMonospace, 10, FontStyle.Regular), itemBrush As New SolidBrush(color(e.Index))
+                e.Graphics.DrawString(data(e.Index), itemFont, itemBrush, e.Bounds)
+            End Using
         Catch ex As Exception
         End Try
 
