@@ -1557,9 +1557,10 @@ a2:
 
         Catch ex As Exception
 
-            ' Only the message is shown. Buttons disabled at the start stay disabled, and the
+            ' The message is shown and Validate is given back, as after a completed run. The
             ' progress bar and table are not reset on this path.
             MessageBox.Show(ex.Message)
+            cmdValidate.Enabled = True
         End Try
     End Sub
 
