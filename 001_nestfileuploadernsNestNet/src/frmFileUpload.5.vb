@@ -10,8 +10,9 @@ Partial Public Class frmFileUpload
     Private Function LoadBasketDeatils_AssignBasket(ByVal FileName As String, ByVal strExch As String)
 
         Dim intPrdFld As Integer
+        Dim objR As StreamReader = Nothing
         Try
-            Dim objR As New StreamReader(FileName)
+            objR = New StreamReader(FileName)
 
             Do While objR.Peek() <> -1
                 Dim _intUB As Integer
@@ -64,6 +65,8 @@ Partial Public Class frmFileUpload
 
         Catch ex As Exception
             MsgBox("LoadBasketDeatils_AssignBasket " & ex.Message)
+        Finally
+            If Not objR Is Nothing Then objR.Close()
         End Try
 
     End Function
@@ -120,7 +123,7 @@ Partial Public Class frmFileUpload
         Else
             lbldptypeype.Visible = False
             txtdptype.Visible = False
-            txtdptype.Text = """"
+            txtdptype.Text = ""
         End If
 
         If cboOptions.Text = "PS03 File Upload-nfo" Or Trim(cboOptions.Text) = "PS04 File Upload-nfo" Or Trim(cboOptions.Text) = "PS04 File Upload-nfo - Clientwise" Or cboOptions.Text = "PS03 File Upload-CD" Or cboOptions.Text = "BSE Scrip Basket" Or cboOptions.Text = "NSE Scrip Basket" Or cboOptions.Text = "MCXSX-CM Scrip Basket" Or cboOptions.Text = "NFO Scrip Basket" Or cboOptions.Text = "MCX Scrip Basket" Or cboOptions.Text = "NCDEX Scrip Basket" Or cboOptions.Text = "NSEL Scrip Basket" Or _
@@ -457,7 +460,7 @@ Partial Public Class frmFileUpload
                 ' is.
                 If UBound(_strSplit) = 1 Then
                     _boolChecked = True
-                    If _strSplit(1) = 1 Then
+                    If Val(_strSplit(1)) = 1 Then
                         chkLstAttributesAction.SetItemCheckState(_intCount, CheckState.Checked)
                     End If
                     chkLstAttributesAction.Items.Item(_intCount) = _strSplit(0)
