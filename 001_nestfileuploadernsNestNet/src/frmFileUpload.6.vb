@@ -264,7 +264,7 @@ Partial Public Class frmFileUpload
             strFileName2Read = txtBrowse.Text
 
             ' The path comes from txtBrowse, and txtBrowse1 is not read here.
-            Dim sr As New StreamReader(strFileName2Read)
+            Using sr As New StreamReader(strFileName2Read)
             ' The first line is read and thrown away, so the file must start with a header
             ' line. A file holding a single data line and no header yields no rows.
             myFileLine = sr.ReadLine()
@@ -370,6 +370,7 @@ Partial Public Class frmFileUpload
                     End If
                 End If
             Loop
+            End Using
 
         Catch ex As Exception
             ' Any read or table error ends the import with a message, and rows added before it
