@@ -105,7 +105,7 @@ Public Class frmNSDLCDSL
         Try
             Dim CDSL_Holdings(5) As String
             filename = txtBrowse.Text
-            Dim sReader As New System.IO.StreamReader(filename)
+            Using sReader As New System.IO.StreamReader(filename)
             While sReader.Peek <> -1
                 sString = sReader.ReadLine
                 holdings = Split(sString, "~")
@@ -123,6 +123,7 @@ Public Class frmNSDLCDSL
                     Holdings_Table.Rows.Add(dr)
                 End If
             End While
+            End Using
         Catch ex As Exception
             ' A short or malformed line throws here. Reading stops, but rows already added stay in
             ' the table.
@@ -139,7 +140,7 @@ Public Class frmNSDLCDSL
         Try
             Dim NSDL_Holdings(5) As String
             filename = txtBrowse1.Text
-            Dim sReader As New System.IO.StreamReader(filename)
+            Using sReader As New System.IO.StreamReader(filename)
             While sReader.Peek <> -1
                 sString = sReader.ReadLine
                 ' This is a fixed-width layout. On "01" the DP ID is chars 3-10. On "02" the
@@ -161,6 +162,7 @@ Public Class frmNSDLCDSL
                     Holdings_Table.Rows.Add(dr)
                 End If
             End While
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.Message)
