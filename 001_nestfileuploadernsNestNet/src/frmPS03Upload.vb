@@ -199,6 +199,7 @@ Public Class frmPS03Upload
 
         strpath = txtBrowse.Text()
         sr = New System.IO.StreamReader(strpath)
+        Try
 
         ' Blank lines are skipped, but no header line is skipped. A header whose quantity fields
         ' do not start with digits gives Val 0 and is dropped as a zero-quantity row.
@@ -574,6 +575,9 @@ Public Class frmPS03Upload
                 End If
             End If
         End While
+        Finally
+            sr.Close()
+        End Try
         If reccnt > 0 Then
             Call WriteLog("Buy and Sell Qty are ZERO in " & reccnt & " rows", "")
         End If
@@ -734,6 +738,7 @@ Public Class frmPS03Upload
             End If
 
 
+            Try
             ' The first ReadLine discards the header, so the loop starts on the first data line.
             Strfiledate = sr.ReadLine()
             Strfiledate = sr.ReadLine()
@@ -785,6 +790,9 @@ Public Class frmPS03Upload
                 End If
                 Strfiledate = sr.ReadLine()
             Loop
+            Finally
+                sr.Close()
+            End Try
             bse_CDContractTable_Interoperability.AcceptChanges()
 
 
@@ -828,6 +836,7 @@ ends:
             End If
 
 
+            Try
             Strfiledate = sr.ReadLine()
             Strfiledate = sr.ReadLine()
             Do While Strfiledate Is Nothing = False
@@ -873,6 +882,9 @@ ends:
                 Strfiledate = sr.ReadLine()
 
             Loop
+            Finally
+                sr.Close()
+            End Try
             EquityContractTable_Interoperability.AcceptChanges()
 
             WriteLog("EQD_CC_contract File Uploaded", "")
@@ -910,6 +922,7 @@ ends:
                 MsgBox("Applicable_Contract_CD.csv File doesn't exists", MsgBoxStyle.OkOnly, "Nest_File_Uploader")
                 GoTo ends
             End If
+            Try
             Strfiledate = sr.ReadLine()
             Strfiledate = sr.ReadLine()
             Do While Strfiledate Is Nothing = False
@@ -942,6 +955,7 @@ ends:
                 End If
 
 
+                dr_CDApplicable_cont_Interoperability.Item("MSE_INSTRUMENT") = strArray(10)
                 dr_CDApplicable_cont_Interoperability.Item("MSE_SYMBOL") = strArray(11)
                 dr_CDApplicable_cont_Interoperability.Item("MSE_EXPIRY") = Common_date_format(strArray(12), 2)
 
@@ -974,6 +988,9 @@ ends:
                 CD_Applicable_Contract_Table.Rows.Add(dr_CDApplicable_cont_Interoperability)
                 Strfiledate = sr.ReadLine()
             Loop
+            Finally
+                sr.Close()
+            End Try
             CD_Applicable_Contract_Table.AcceptChanges()
             WriteLog("Applicable_Contract_CD.csv File Uploaded", "")
             WritetoFullLog("Applicable_Contract_CD.csv File Uploaded")
@@ -1010,6 +1027,7 @@ ends:
                 MsgBox("Applicable_Contract_FO.csv File doesn't exists", MsgBoxStyle.OkOnly, "Nest_File_Uploader")
                 GoTo ends
             End If
+            Try
             Strfiledate = sr.ReadLine()
             Strfiledate = sr.ReadLine()
             Do While Strfiledate Is Nothing = False
@@ -1073,6 +1091,9 @@ ends:
                 FO_Applicable_Contract_Table.Rows.Add(dr_FOApplicable_cont_Interoperability)
                 Strfiledate = sr.ReadLine()
             Loop
+            Finally
+                sr.Close()
+            End Try
             FO_Applicable_Contract_Table.AcceptChanges()
             WriteLog("Applicable_Contract_FO.csv File Uploaded", "")
             WritetoFullLog("Applicable_Contract_FO.csv File Uploaded")
