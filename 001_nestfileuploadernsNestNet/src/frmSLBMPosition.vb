@@ -207,6 +207,7 @@ Public Class frmSLBMPosition
                     End If
                     strCpntclntPro = objReader.ReadLine
                 End While
+                objReader.Close()
 
             End If
 
@@ -529,6 +530,10 @@ Public Class frmSLBMPosition
             ' Every error in this handler, whether a malformed line, a bad filter or a failed
             ' submission, appears here prefixed with the handler name.
             MsgBox("btnNewPS03_Click " & ex.Message)
+        Finally
+            If Not objReader Is Nothing Then
+                objReader.Close()
+            End If
         End Try
     End Sub
 
@@ -713,6 +718,7 @@ Public Class frmSLBMPosition
         If Not Trim(txtBrowse.Text) = "" And Not Trim(txtBrowse2.Text) = "" Then
             dr = SLBMFirstLegTransactions.Select("SettlementType= 'C'", "TradeNo")
             For intcnt = 0 To dr.Length - 1
+                If dr(intcnt).RowState = DataRowState.Detached Then Continue For
                 strAccountId = dr(intcnt)("AccountId").ToString
                 strSymbol = dr(intcnt)("Symbol").ToString
                 strSeries = dr(intcnt)("Series").ToString
@@ -721,8 +727,8 @@ Public Class frmSLBMPosition
 
                 IntQty = 0
                 For intVal = 0 To dr1.Length - 1
-                    IntQty = IntQty + dr(intcnt)("TradeQty").ToString
-                    SLBMFirstLegTransactions.Rows.RemoveAt(SLBMFirstLegTransactions.Rows.IndexOf(dr(intcnt)))
+                    IntQty = IntQty + dr1(intVal)("TradeQty").ToString
+                    SLBMFirstLegTransactions.Rows.RemoveAt(SLBMFirstLegTransactions.Rows.IndexOf(dr1(intVal)))
                 Next
                 dr2 = SLBMReverseLegTransactions.Select("AccountId='" & Trim(strAccountId) & "' and Symbol= '" & Trim(strSymbol) & "' and Series= '" & Trim(strSeries) & "'and ReceivingDelivering= 'D'", "TradeNo")
                 For intVal = 0 To dr2.Length - 1
@@ -749,6 +755,7 @@ Public Class frmSLBMPosition
             Next
             dr = SLBMFirstLegTransactions.Select("SettlementType= 'R'", "TradeNo")
             For intcnt = 0 To dr.Length - 1
+                If dr(intcnt).RowState = DataRowState.Detached Then Continue For
                 strAccountId = dr(intcnt)("AccountId").ToString
                 strSymbol = dr(intcnt)("Symbol").ToString
                 strSeries = dr(intcnt)("Series").ToString
@@ -756,15 +763,14 @@ Public Class frmSLBMPosition
                 dr1 = SLBMFirstLegTransactions.Select("AccountId='" & Trim(strAccountId) & "' and Symbol= '" & Trim(strSymbol) & "' and Series= '" & Trim(strSeries) & "'and SettlementType= 'R'", "TradeNo")
                 IntQty = 0
                 For intVal = 0 To dr1.Length - 1
-                    IntQty = IntQty + dr(intcnt)("TradeQty").ToString
-                    SLBMFirstLegTransactions.Rows.RemoveAt(SLBMFirstLegTransactions.Rows.IndexOf(dr(intcnt)))
+                    IntQty = IntQty + dr1(intVal)("TradeQty").ToString
+                    SLBMFirstLegTransactions.Rows.RemoveAt(SLBMFirstLegTransactions.Rows.IndexOf(dr1(intVal)))
                 Next
                 dr2 = SLBMReverseLegTransactions.Select("AccountId='" & Trim(strAccountId) & "' and Symbol= '" & Trim(strSymbol) & "' and Series= '" & Trim(strSeries) & "'and ReceivingDelivering= 'R'", "TradeNo")
                 For intVal = 0 To dr2.Length - 1
                     IntQty = CDbl(dr2(0)("TradeQty").ToString) - IntQty
                     If IntQty < 0 Then
                         For i As Integer = 1 To dr2.Length - 1
-                            SLBMReverseLegTransactions.Rows.RemoveAt(SLBMReverseLegTransactions.Rows.IndexOf(dr2(i)))
                             intBalQty = IntQty
                             If IntQty < 0 Then
                                 IntQty = CDbl(dr2(i)("TradeQty").ToString) - IntQty * (-1)
@@ -783,6 +789,7 @@ Public Class frmSLBMPosition
                             SLBMReverseLegTransactions.Rows.RemoveAt(SLBMReverseLegTransactions.Rows.IndexOf(dr2(i)))
 
                         Next
+                        Exit For
                     End If
                 Next
             Next
