@@ -168,7 +168,7 @@ Partial Module modGeneral
                     End If
                 End If
 
-                If Trim(File_To_DataTable.Rows(iRowCount)(17)) = "" Then
+                If Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "" OrElse strmode <> "Modify" Then
                     If strmode <> "Modify" Then
                         If Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "NRI" And Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "NI" And Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "I" And Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "FN" And Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "NDPMS" And Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "PMS" And Trim(File_To_DataTable.Rows(iRowCount)(17)) <> "Non Individual" Then
                             theFileUploadForm.lstValidationError.Items.Add("ClientType to be set to NRI/NI/I/FN/NDPMS/PMS/Non Individual in Row" + strErrorRow)
@@ -182,7 +182,7 @@ Partial Module modGeneral
                     CheckWidth(File_To_DataTable.Rows(iRowCount)(18) & "", 20, "BankAccountNumber", CInt(strErrorRow), False)
                 End If
 
-                If Trim(File_To_DataTable.Rows(iRowCount)(22)) = "" Then
+                If Trim(File_To_DataTable.Rows(iRowCount)(22)) <> "" OrElse strmode <> "Modify" Then
                     If strmode <> "Modify" Then
                         If Trim(File_To_DataTable.Rows(iRowCount)(22)) <> "A" And Trim(File_To_DataTable.Rows(iRowCount)(22)) <> "D" And Trim(File_To_DataTable.Rows(iRowCount)(22)) <> "S" And Trim(File_To_DataTable.Rows(iRowCount)(22)) <> "Q" Then
                             theFileUploadForm.lstValidationError.Items.Add("ClientStatus to be set to A/D/S/Q in Row" + strErrorRow)
@@ -265,7 +265,7 @@ Partial Module modGeneral
                     iErrorRow = iErrorRow + 1
                 End If
 
-                If Trim(File_To_DataTable.Rows(iRowCount)(25)) = "" Then
+                If Trim(File_To_DataTable.Rows(iRowCount)(25)) <> "" OrElse strmode <> "Modify" Then
                     If strmode <> "Modify" Then
                         If Trim(File_To_DataTable.Rows(iRowCount)(25)) <> "Online-Sqroff" And Trim(File_To_DataTable.Rows(iRowCount)(25)) <> "Offline-Sqroff" And Trim(File_To_DataTable.Rows(iRowCount)(25)) <> "Online-NonSqroff" And Trim(File_To_DataTable.Rows(iRowCount)(25)) <> "Offline-NonSqroff" Then
                             theFileUploadForm.lstValidationError.Items.Add("ClientType-2 to be set to Online-Sqroff/Offline-Sqroff/Online-NonSqroff/Offline-NonSqroff in Row" + strErrorRow)
@@ -276,7 +276,7 @@ Partial Module modGeneral
 
 
                 'User access validation
-                If Trim(File_To_DataTable.Rows(iRowCount)(26)) = "" Then
+                If Trim(File_To_DataTable.Rows(iRowCount)(26)) <> "" OrElse strmode <> "Modify" Then
                     If strmode <> "Modify" Then
                         arrValue = Split(File_To_DataTable.Rows(iRowCount)(26), ",")
 
