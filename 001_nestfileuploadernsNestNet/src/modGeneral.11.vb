@@ -32,6 +32,10 @@ Partial Module modGeneral
             ' iErrorRow is reset only here. A blank row and a row without a pipe never reach this
             ' line, so they start from whatever count the caller passed in.
             iErrorRow = 0
+            If UBound(strNew) < 5 Then
+                theFileUploadForm.lstValidationError.Items.Add("No sufficient fields in row " & iline)
+                iErrorRow = iErrorRow + 1
+            End If
             'Check AccountId
             If Trim(strNew(0)) = "" Then
                 theFileUploadForm.lstValidationError.Items.Add("AccountId field blank in Row" & iline)
@@ -63,7 +67,7 @@ Partial Module modGeneral
             If UBound(strNew) >= 3 Then CheckWidth(strNew(3) & "", 20, "BranchID", iline, boolChk)
 
             'Check Password
-            If strNew(4) <> "" Then
+            If UBound(strNew) >= 4 AndAlso strNew(4) <> "" Then
                 ' Compares the first two characters of UserId and password, upper-cased and
                 ' trimmed. For example, UserId "ab123" and password "AB9xyz" both give "AB" and
                 ' are rejected. A one-character value gives a one-character prefix.
@@ -78,7 +82,7 @@ Partial Module modGeneral
                 End If
             End If
             'Check TransPassword
-            If strNew(5) <> "" Then
+            If UBound(strNew) >= 5 AndAlso strNew(5) <> "" Then
                 If Trim(Mid(UCase(strNew(2)), 1, 2)) = Trim(Mid(UCase(strNew(5)), 1, 2)) Then
                     theFileUploadForm.lstValidationError.Items.Add("Transaction Password and LoginId cannot be similar in Row " & iline)
                     iErrorRow = iErrorRow + 1
@@ -461,13 +465,13 @@ Partial Module modGeneral
             End If
 
             'mail
-            If UBound(strNew) >= 47 And UBound(strNew) <= 49 Then
+            If UBound(strNew) >= 49 Then
                 'set events for getting mails
                 'set event frequencies like H,T,EOD
                 'To get mail or sms or both set mail,sms
                 If Trim(strNew(47)) <> "" AndAlso Trim(strNew(48)) <> "" AndAlso Trim(strNew(49)) <> "" Then
-                    ' This block runs only when the row's last index is 47 to 49 and fields 47, 48
-                    ' and 49 are all non-blank. A longer row skips every mail check.
+                    ' This block runs only when the row reaches index 49 and fields 47, 48
+                    ' and 49 are all non-blank.
                     tmparr = Split(strNew(47), ",")
                     ' There is no Exit For here, so each bad event logs its own copy of the
                     ' message. For example, "fill,x,y" adds two errors.
