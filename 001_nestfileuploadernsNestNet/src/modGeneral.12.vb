@@ -129,7 +129,7 @@ Partial Module modGeneral
         ' "A1|NSE,Y|BSE,N".
         Dim bFound As Boolean
         bFound = False
-        If iErrorRow = 0 Then
+        If iErrorRow = 0 AndAlso strRow <> "" Then
             Dim iCnt As Integer
             iCnt = ClientSegmentList.Count
             If iCnt > 0 Then
@@ -222,7 +222,7 @@ L0:
                     MsgBox("Seperator has to be '|'")
                     Exit Function
                 End If
-                If UBound(strArray) >= 1 Then
+                If UBound(strArray) >= 3 Then
                     ' user id
                     If strArray(0) = "" Then
                         theFileUploadForm.lstValidationError.Items.Add("User id field blank in Row " & iline)
@@ -240,6 +240,9 @@ L0:
                         theFileUploadForm.lstValidationError.Items.Add("New Branch field blank in Row " & iline)
                         iErrorRow = iErrorRow + 1
                     End If
+                Else
+                    theFileUploadForm.lstValidationError.Items.Add("No sufficient fields in row " & iline)
+                    iErrorRow = iErrorRow + 1
                 End If
             End If
             If iErrorRow <> 0 Then
