@@ -55,9 +55,9 @@ Partial Module modGeneral
                     iErrorRow += 1
                 End If
 
-                ' The option-type rule is chosen by the first three characters of field 0. Rows
-                ' whose first field starts with neither OPT nor FUT skip the check.
-                If Mid(Trim(a(0)), 1, 3) = "OPT" Then
+                ' The option-type rule is chosen by the first three characters of field 1. Rows
+                ' whose instrument name starts with neither OPT nor FUT skip the check.
+                If Mid(Trim(a(1)), 1, 3) = "OPT" Then
                     ' The value must be one of the four codes exactly. The check is case-sensitive
                     ' and the value is not trimmed, so "pe" or "PE " fails.
                     If a(4) <> "PE" And a(4) <> "PA" And a(4) <> "CE" And a(4) <> "CA" Then
@@ -65,7 +65,7 @@ Partial Module modGeneral
                         iErrorRow += 1
                     End If
                 Else
-                    If Mid(Trim(a(0)), 1, 3) = "FUT" Then
+                    If Mid(Trim(a(1)), 1, 3) = "FUT" Then
                         If a(4) <> "XX" Then
                             theFileUploadForm.lstValidationError.Items.Add("OptionType field has to be XX for FUT in Row" & iline)
                             iErrorRow += 1
@@ -73,9 +73,9 @@ Partial Module modGeneral
                     End If
                 End If
 
-                ' Val reads only leading digits, so a blank or non-numeric field reads as 0 and
-                ' passes as CLI, and "1x" reads as 1 and passes as PRO.
-                If Val(a(5)) <> "0" And Val(a(5)) <> "1" Then
+                ' The field must be numeric and read as 0 or 1, so a blank or non-numeric field
+                ' is rejected.
+                If Not IsNumeric(a(5)) OrElse (Val(a(5)) <> "0" And Val(a(5)) <> "1") Then
                     theFileUploadForm.lstValidationError.Items.Add("For PRO = 1 or CLI = 0 in Row" & iline)
                     iErrorRow += 1
                 End If
@@ -235,8 +235,7 @@ ErrHand:
 
                     For iSegCount As Integer = 1 To UBound(a)
                         ' Each segment entry must be written as "segment,flag". An entry without a
-                        ' comma raises an exception at b(1), and the Catch block ends the check
-                        ' before the row is counted.
+                        ' comma has no flag and is reported as an invalid flag.
                         b = Split(a(iSegCount), ",")
 
                         iIndex = Array.BinarySearch(SegmentList, b(0))
@@ -247,7 +246,7 @@ ErrHand:
                             Exit For
                         End If
 
-                        If (b(1) <> "Y") And (b(1) <> "N") Then
+                        If UBound(b) < 1 OrElse ((b(1) <> "Y") And (b(1) <> "N")) Then
                             theFileUploadForm.lstValidationError.Items.Add("Enabled Flag to be set to Y/N in Row" & iline)
                             iErrorRow += 1
                         End If
@@ -326,7 +325,7 @@ ErrHand:
                         theFileUploadForm.lstValidationError.Items.Add("Account id field blank in Row " & iline)
                         iErrorRow += 1
                     End If
-                    If a(1) = "" AndAlso a(2) = "" Then
+                    If a(1) = "" AndAlso (UBound(a) < 2 OrElse a(2) = "") Then
                         theFileUploadForm.lstValidationError.Items.Add("User id field blank in Row " & iline)
                         iErrorRow += 1
                     End If
