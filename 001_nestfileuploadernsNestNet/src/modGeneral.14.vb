@@ -22,16 +22,20 @@ Partial Module modGeneral
             If strRow <> "" Then
                 aData = Split(strRow, "|")
                 ' Split always returns at least one element, so UBound 0 means the row holds no
-                ' '|'. The exit skips the trailer below, so this row is neither listed nor counted
-                ' in lValidateErrorCount.
+                ' '|'. The exit skips the trailer below, so this row is listed and counted in
+                ' lValidateErrorCount before it.
                 If UBound(aData) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    theFileUploadForm.lstValidationError.Items.Add("Seperator has to be '|'" & " " & "in Row" & iline)
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
+                    theFileUploadForm.lstValidationError.Items.Add(strRow)
+                    theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
                     Exit Function
                 End If
 
-                ' Only a row of exactly four fields is checked. A row of 3 or 5 fields adds no
-                ' message and is not counted.
-                If UBound(aData) = 3 Then
+                ' A row of four or more fields is checked; a shorter one is reported as an error.
+                If UBound(aData) >= 3 Then
                     If aData(0) = "" Then
                         theFileUploadForm.lstValidationError.Items.Add("UserId field blank" & " " & "in Row" & iline)
                         iErrorRow = iErrorRow + 1
@@ -49,6 +53,9 @@ Partial Module modGeneral
                         iErrorRow = iErrorRow + 1
                     End If
 
+                Else
+                    theFileUploadForm.lstValidationError.Items.Add("No sufficient " & " fields in row " & iline)
+                    iErrorRow = iErrorRow + 1
                 End If
 
             End If
@@ -85,9 +92,8 @@ Partial Module modGeneral
                 Exit Function
             End If
 
-            ' As in the dealer mapping, a row with any field count other than two passes with no
-            ' message.
-            If UBound(aData) = 1 Then
+            ' A row of two or more fields is checked.
+            If UBound(aData) >= 1 Then
                 If aData(0) = "" Then
                     theFileUploadForm.lstValidationError.Items.Add("Account id field blank" & " " & "in Row" & iline)
                     iErrorRow = iErrorRow + 1
