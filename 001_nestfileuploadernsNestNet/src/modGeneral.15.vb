@@ -17,11 +17,10 @@ Partial Module modGeneral
             Dim iCounter As Integer
             Dim strArray() As String
             strArray = Split(strRow, "|")
-            ' A row with no '|' at all shows a message box and exits. It is neither listed nor
-            ' counted as an error row.
+            ' A row with no '|' at all shows a message box, then fails the field count below and
+            ' is listed and counted as an error row.
             If UBound(strArray) = 0 Then
                 MsgBox("Seperator has to be '|'")
-                Exit Function
             End If
             ' A row must have 9 to 40 fields (indexes 0-8 are required, 9-39 optional). For
             ' example, "a|b|c" has UBound 2 and is rejected.
