@@ -10,8 +10,8 @@ Partial Module modGeneral
 
     Public Function CheckInvestorClientModify(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer, Optional ByVal boolChk As Boolean = False)
         ' Any runtime error jumps to L0, and this includes reading a missing field such as
-        ' strNew(4) on a short row. The function then shows a message and ends before the counting
-        ' at the bottom, so that row adds to neither lValidateErrorCount nor om_count.
+        ' strNew(4) on a short row. The function then shows a message, adds the row to
+        ' lValidateErrorCount and ends before the counting at the bottom, so it adds nothing to om_count.
         On Error GoTo L0
         Dim f As System.Data.DataRow
         Dim strNew() As String
@@ -639,8 +639,10 @@ Partial Module modGeneral
             om_count = om_count + 1
         End If
         Exit Function
-' The error text is shown and the function returns Nothing without counting the row.
+' The error text is shown and the row is counted as an error.
 L0:     MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
 End Module

@@ -163,6 +163,8 @@ Partial Module modGeneral
         Exit Function
 L0:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     Public Function CheckInvestorClientProductEnabled(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
         On Error GoTo L0
@@ -208,6 +210,8 @@ L0:
         Exit Function
 L0:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -252,6 +256,8 @@ L0:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             GoTo L0
         End Try
 L0:
@@ -290,6 +296,8 @@ L0:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             GoTo L0
         End Try
 L0:
@@ -355,6 +363,8 @@ L0:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
     Public Function CheckInvestorClientUserAccessTypeEnabled(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
@@ -421,6 +431,8 @@ L0:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             GoTo L0
         End Try
 L0:

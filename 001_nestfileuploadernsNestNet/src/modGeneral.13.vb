@@ -139,6 +139,8 @@ Partial Module modGeneral
         Exit Function
 ErrHand:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 #End Region
 
@@ -207,8 +209,10 @@ ErrHand:
             End If
         Catch Err As Exception
             MsgBox(Err.Message)
-            ' The label below is empty, so an exception ends the check for this row without
-            ' counting it.
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
+            ' The row is counted as an error, and the empty label below ends the check for
+            ' it.
             GoTo ErrHand
         End Try
 ErrHand:
@@ -260,6 +264,8 @@ ErrHand:
             End If
         Catch Err As Exception
             MsgBox(Err.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
         End Try
     End Function
@@ -305,6 +311,8 @@ ErrHand:
         Exit Function
 ErrHand:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 #End Region
 
@@ -389,6 +397,8 @@ ErrHand:
             End If
         Catch Err As Exception
             MsgBox(Err.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
         End Try
     End Function
@@ -466,6 +476,8 @@ ErrHand:
             End If
         Catch Err As Exception
             MsgBox(Err.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
         End Try
 
@@ -511,6 +523,8 @@ ErrHand:
             End If
         Catch Err As Exception
             MsgBox(Err.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
         End Try
     End Function

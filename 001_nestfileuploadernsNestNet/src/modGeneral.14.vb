@@ -13,7 +13,7 @@ Partial Module modGeneral
     ''' <summary>
     ''' Checks a dealer-to-firm row of four fields: user id, firm id, account id and exchange
     ''' account id. An empty row is skipped. Any exception, including theFileUploadForm not being
-    ''' set, goes to a message box and is not counted as a row error.
+    ''' set, goes to a message box and is counted as a row error.
     ''' </summary>
     Function CheckDealerFirmIdMapping(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
         Dim aData() As String
@@ -74,6 +74,8 @@ Partial Module modGeneral
 
         Catch exp As Exception
             MsgBox(exp.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
     End Function
@@ -121,6 +123,8 @@ Partial Module modGeneral
 
 lCheckClientExchClientMapping:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
 
     End Function
@@ -150,6 +154,8 @@ lCheckClientExchClientMapping:
 
 lClheckClientDelete:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
 
     End Function
@@ -182,6 +188,8 @@ lClheckClientDelete:
 
         Catch exp As Exception
             MsgBox(exp.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
 
         End Try
@@ -212,6 +220,8 @@ lClheckClientDelete:
 
         Catch exp As Exception
             MsgBox(exp.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
 
         End Try
@@ -384,6 +394,8 @@ lCheckPCode:
 
         Catch exp As Exception
             MsgBox(exp.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
 
         End Try

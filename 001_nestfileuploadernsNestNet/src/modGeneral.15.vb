@@ -372,5 +372,7 @@ Partial Module modGeneral
         Exit Function
 err_handler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 End Module

@@ -14,8 +14,8 @@ Partial Module modGeneral
     ''' so they pass.
     ''' </summary>
     Public Function CheckDealerModify(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
-        ' Any runtime error in the checks below jumps to ErrHandler. The row is then neither
-        ' counted in lValidateErrorCount nor listed.
+        ' Any runtime error in the checks below jumps to ErrHandler. The row is then counted in
+        ' lValidateErrorCount and listed.
         On Error GoTo ErrHandler
         '''-------------------------------------------------------------
         ''' The validation part have to be done according to our need
@@ -51,7 +51,7 @@ Partial Module modGeneral
                     End If
                 End If
             End If
-            If arrRow(3) <> "" Then
+            If UBound(arrRow) >= 3 AndAlso arrRow(3) <> "" Then
                 ' Compares the first two characters of LoginId and password, trimmed and
                 ' upper-cased. For example, LoginId "ab123" and password "AB999" both give "AB"
                 ' and are rejected.
@@ -66,7 +66,7 @@ Partial Module modGeneral
                 End If
             End If
 
-            If arrRow(4) <> "" Then
+            If UBound(arrRow) >= 4 AndAlso arrRow(4) <> "" Then
                 If Trim(Mid(UCase(arrRow(0)), 1, 2)) = Trim(Mid(UCase(arrRow(4)), 1, 2)) Then
                     theFileUploadForm.lstValidationError.Items.Add("Transaction Password and LoginId cannot be similar in Row " & iline)
                     iErrorRow = iErrorRow + 1
@@ -324,8 +324,12 @@ Partial Module modGeneral
         End If
         Exit Function
 ErrHandler:     'General Error Handler
-        ' Only the description is shown. This row's errors are not added to the totals.
+        ' The description is shown, and the row is counted and listed as an error row.
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
+        theFileUploadForm.lstValidationError.Items.Add(strRow)
+        theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
     End Function
 
 End Module

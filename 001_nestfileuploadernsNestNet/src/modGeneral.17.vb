@@ -323,9 +323,11 @@ Partial Module modGeneral
                 theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
             End If
         Catch ex As Exception
-            ' If an exception occurs, the error is shown in a box and the row is not counted as
+            ' If an exception occurs, the error is shown in a box and the row is counted as
             ' failed.
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -371,6 +373,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
         End Try
     End Function

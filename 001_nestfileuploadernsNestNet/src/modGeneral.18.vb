@@ -211,6 +211,8 @@ Partial Module modGeneral
         Exit Function
 Err_Err:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -259,6 +261,8 @@ Err_Err:
         Exit Function
 Err_Err:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -322,6 +326,8 @@ Err_Err:
         Exit Function
 Err_Err:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -388,7 +394,9 @@ Err_Err:
             End If
         Catch ex As Exception
             MsgBox(ex.Message, , "Nest_File_Uploader")
-            ' Leaves the function with nothing counted for this row.
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
+            ' Counts the row as an error and leaves the function.
             GoTo Err_Err
         End Try
 Err_Err:

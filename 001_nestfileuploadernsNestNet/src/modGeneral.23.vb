@@ -291,6 +291,8 @@ Partial Module modGeneral
 
       Catch ex As Exception
          MsgBox(ex.Message)
+         iErrorRow = iErrorRow + 1
+         lValidateErrorCount = lValidateErrorCount + 1
       End Try
    End Sub
 End Module

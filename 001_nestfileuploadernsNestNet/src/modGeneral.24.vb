@@ -92,9 +92,11 @@ Partial Module modGeneral
                 theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
             End If
         Catch ex As Exception
-            ' An exception skips the summary block above, so that row is neither echoed nor
-            ' counted in lValidateErrorCount; only the message box reports it.
+            ' An exception skips the summary block above, so that row is not echoed; the message
+            ' box reports it and the row is counted in lValidateErrorCount.
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
     ''' <summary>
@@ -196,6 +198,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Sub
         End Try
     End Sub
@@ -279,6 +283,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Sub
         End Try
     End Sub
@@ -354,6 +360,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Sub
         End Try
     End Sub
@@ -416,6 +424,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Sub
         End Try
     End Sub

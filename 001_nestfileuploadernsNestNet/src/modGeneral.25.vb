@@ -95,6 +95,8 @@ ErrorCheck:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Sub
 
@@ -148,12 +150,14 @@ ErrorCheck:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Sub
 
     Function CheckRMSRemarks(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
-        ' Errors here go to ErrCode and show a message box. The row is then not listed in the
-        ' error list.
+        ' Errors here go to ErrCode, show a message box and count the row as an error. The row
+        ' is then not listed in the error list.
         On Error GoTo ErrCode
 
         If strRow = "" Then Exit Function
@@ -237,6 +241,8 @@ ErrorCheck:
 
 ErrCode:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -325,6 +331,8 @@ ErrorCheck:
             End If
         Catch ex As Exception
             MsgBox(ex.Message, , "Nest_File_Uploader")
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -399,6 +407,8 @@ ErrorCheck:
             End If
         Catch ex As Exception
             MsgBox(ex.Message, , "Nest_File_Uploader")
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 

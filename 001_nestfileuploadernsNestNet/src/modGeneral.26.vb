@@ -84,6 +84,8 @@ Partial Module modGeneral
 
 ErrHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -424,6 +426,8 @@ ErrHandler:
 
         Catch e As Exception
             MsgBox(e.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
     End Function

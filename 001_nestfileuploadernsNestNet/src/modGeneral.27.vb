@@ -100,9 +100,11 @@ Partial Module modGeneral
                 End If
             End If
         Catch ex As Exception
-            ' An exception skips the row count and echo below, though messages already added stay
-            ' in the list.
+            ' An exception skips the echo below and counts the row as an error; messages already
+            ' added stay in the list.
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -124,7 +126,7 @@ Partial Module modGeneral
                         iErrorRow = iErrorRow + 1
                     End If
                     ' Case-sensitive and untrimmed, so " NSE" or "nse" is not found. A SegmentList
-                    ' of Nothing throws here and the row goes uncounted.
+                    ' of Nothing throws here and the Catch counts the row as an error.
                     Dim res As Integer = Array.BinarySearch(SegmentList, strarray(1))
                     If res < 0 Then
                         theFileUploadForm.lstValidationError.Items.Add("Segemnt Enabled to be " & strSegmentList & " in Row " & iline)
@@ -156,6 +158,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -207,6 +211,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -328,7 +334,7 @@ Partial Module modGeneral
                     If Trim(strarray(1)) <> "" Then
                         Dim MatchedRows() As DataRow
                         ' Doubling single quotes keeps a symbol such as O'X from breaking the
-                        ' filter expression. Otherwise Select throws and the row goes uncounted.
+                        ' filter expression. Otherwise Select throws and the Catch counts the row as an error.
                         MatchedRows = MutualFundTable.Select("Symbol='" & Replace(Trim(strarray(1)), "'", "''") & "' AND Series='" & Replace(Trim(strarray(2)), "'", "''") & "'")
                         If MatchedRows.Length > 0 Then
 
@@ -353,6 +359,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 End Module

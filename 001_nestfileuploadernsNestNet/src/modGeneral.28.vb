@@ -152,6 +152,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
     End Function
@@ -448,6 +450,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
 
         End Try
 

@@ -210,8 +210,10 @@ Partial Module modGeneral
         End If
         Exit Function
 ' Any runtime error, such as ProductList being Nothing, ends the check with a message box. The row
-' is then neither counted nor listed.
+' is then counted as an error but not listed.
 err_Renamed:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 End Module

@@ -406,7 +406,7 @@ Partial Module modGeneral
    ''' even when strRow is empty.
    ''' </summary>
    Public Function CheckClientPositionNSEFO(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
-      ' A runtime error jumps past the failure count at the end, so such a row is not counted.
+      ' A runtime error jumps past the failure count at the end; the handler counts such a row.
       On Error GoTo ErrHandl
       If strRow <> "" Then
          Dim strLine() As String
@@ -514,6 +514,8 @@ Partial Module modGeneral
       Exit Function
 ErrHandl:
       MsgBox(Err.Description)
+      iErrorRow = iErrorRow + 1
+      lValidateErrorCount = lValidateErrorCount + 1
    End Function
 
 End Module

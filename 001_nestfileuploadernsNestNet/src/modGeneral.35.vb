@@ -69,6 +69,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
     ''' <summary>
@@ -148,6 +150,8 @@ Partial Module modGeneral
         Exit Function
 ErrHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -231,7 +235,9 @@ ErrHandler:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
-            ' The handler only exits, so after the message the row is neither counted nor listed.
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
+            ' After the message the row is counted as an error, not listed, and the handler exits.
             GoTo ErrHandler
         End Try
 ErrHandler:
@@ -309,6 +315,8 @@ ErrHandler:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             GoTo ErrHandler
         End Try
 ErrHandler:
@@ -438,6 +446,8 @@ ErrHandler:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 #End Region

@@ -113,10 +113,12 @@ Partial Module modGeneral
             theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
         End If
         Exit Function
-' A runtime error lands here and skips the summary above, so the failing row is neither counted
-' nor echoed.
+' A runtime error lands here and skips the summary above, so the failing row is counted as an
+' error but not echoed.
 ERR_PROC:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     ''' <summary>
     ''' Validates a 10-field row. Buy quantity is in field 4 and sell in field 6. There is no
@@ -185,6 +187,8 @@ ERR_PROC:
         Exit Function
 ERR_PROC:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     ''' <summary>
     ''' Validates a 10-field row. Unlike the NSE row there is no zero-quantity check, and the
@@ -245,6 +249,8 @@ ERR_PROC:
         Exit Function
 ERR_PROC:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     ''' <summary>
     ''' UBound 8 means 9 fields, with the product in the last column.
@@ -297,10 +303,12 @@ ERR_PROC:
         Exit Function
 ERR_PROC:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     ''' <summary>
     ''' Validates an 8-field row with the product in field 7. Try/Catch replaces On Error, but an
-    ''' exception still skips the row summary below.
+    ''' exception still skips the row summary below; the row is counted as an error.
     ''' </summary>
     Function CheckDealerClientPositionDGCX(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
         Try
@@ -344,6 +352,8 @@ ERR_PROC:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
     ''' <summary>
@@ -385,6 +395,8 @@ ERR_PROC:
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
     ''' <summary>

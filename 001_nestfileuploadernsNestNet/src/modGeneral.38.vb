@@ -191,6 +191,8 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message, , "Nest_File_Uploader")
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
     End Function
@@ -201,7 +203,7 @@ Partial Module modGeneral
     ''' </summary>
     Public Function CheckRMSBlockUnBlock_SpreadOrder(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
         ' Any runtime error, including an index past the last field, jumps to err. That shows a
-        ' message box and skips the row summary.
+        ' message box, counts the row as an error and skips the row summary.
         On Error GoTo err
         'check for column number
         Dim str() As String
@@ -335,6 +337,8 @@ Partial Module modGeneral
         Exit Function
 err:
         MsgBox(Err.Description, , "Nest_File_Uploader")
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
 End Module

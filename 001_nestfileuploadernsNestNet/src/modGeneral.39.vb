@@ -378,6 +378,8 @@ ErrHandler:
         Exit Function
 ErrHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
 End Module

@@ -391,10 +391,12 @@ Partial Module modGeneral
         End If
 
         Exit Function
-' Any runtime error lands here and shows a message box. The row is then neither counted nor
-' dumped, even if some of its messages were already listed.
+' Any runtime error lands here and shows a message box. The row is then counted as an error
+' but not dumped, even if some of its messages were already listed.
 PROC_ERR:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
 
@@ -410,9 +412,11 @@ PROC_ERR:
                 str = strRow
                 strInstructions = Split(strRow, "|")
 
-                ' Exit Try also skips the dump below, so such a row is not counted.
+                ' Such a row is counted as an error here; Exit Try skips the dump below.
                 If UBound(strInstructions) <> 0 Then
                     MsgBox("ISIN should be row seperated")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Try
                 End If
 
@@ -435,6 +439,8 @@ PROC_ERR:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 

@@ -86,16 +86,18 @@ Partial Module modGeneral
             End If
 
         Catch ex As Exception
-            ' An exception ends the check here and skips the tally above, so the row is neither
-            ' counted nor echoed.
+            ' An exception ends the check here and skips the tally above, so the row is counted as
+            ' an error but not echoed.
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
     End Function
 
     Public Function CheckAssignRMSScripGroup(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
         ' Runtime errors jump to ErrorHandler, past the tally at the end, so a failing row is
-        ' neither counted nor echoed.
+        ' counted there but not echoed.
         On Error GoTo ErrorHandler
 
 
@@ -145,6 +147,8 @@ Partial Module modGeneral
         Exit Function
 ErrorHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -165,6 +169,8 @@ ErrorHandler:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -235,6 +241,8 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -313,6 +321,8 @@ ErrorHandler:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -384,6 +394,8 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
     Public Function CheckCollateralMasterISIN(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
@@ -396,9 +408,11 @@ ErrorHandler:
 
             strData = Split(strRow, "|")
             ' Only one ISIN is allowed per row. Any '|' stops the check with a message, and the
-            ' row is not counted.
+            ' row is counted as an error.
             If UBound(strData) <> 0 Then
                 MsgBox("ISIN should be row seperated")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -422,6 +436,8 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
 
     End Function

@@ -143,13 +143,15 @@ Partial Module modGeneral
                End If
            Catch ex As Exception
                MsgBox(ex.Message)
+               iErrorRow = iErrorRow + 1
+               lValidateErrorCount = lValidateErrorCount + 1
            End Try
 
 	End Function
 
 	''' <summary>
 	''' Expects at least two fields: field 0 non-empty, field 1 numeric. Any runtime error shows
-	''' a message and leaves without counting the row.
+	''' a message, counts the row as an error and leaves.
 	''' </summary>
 	Function CheckCollateralMultiplierISIN(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
 
@@ -196,6 +198,8 @@ Partial Module modGeneral
            Exit Function
 Err_Handler:
            MsgBox(Err.Description)
+           iErrorRow = iErrorRow + 1
+           lValidateErrorCount = lValidateErrorCount + 1
        End Function
 	
 	''' <summary>

@@ -280,6 +280,8 @@ Partial Module modGeneral
 
         Catch err As Exception
             MsgBox(err.Message())
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 
@@ -343,6 +345,8 @@ Partial Module modGeneral
 
         Catch err As Exception
             MsgBox(err.Message())
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
     End Function
 

@@ -119,6 +119,8 @@ Partial Module modGeneral
 ' Any runtime error ends the row here, so its text and separator line are not added to the list.
 ErrHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     ''' <summary>
     ''' Expects symbol|series followed by one to three limits: broker, account, dealer, in that
@@ -231,6 +233,8 @@ ErrHandler:
 
 ErrHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     ''' <summary>
     ''' Expects scrip code followed by one to three limits: broker, account, dealer, in that order.
@@ -330,6 +334,8 @@ ErrHandler:
 
 ErrHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
 #End Region

@@ -148,6 +148,8 @@ Partial Module modGeneral
         Exit Function
 errHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
     End Function
 
@@ -198,6 +200,8 @@ errHandler:
         Exit Function
 errHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
     End Function
     Public Function CheckNSEScripBasket(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
@@ -257,12 +261,14 @@ errHandler:
         Exit Function
 errHandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
     End Function
     Public Function CheckNFOScripBasket(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
 
-        ' Same rule as the On Error handlers: an exception shows a message box and skips the
-        ' tally, so the row is not counted.
+        ' Same rule as the On Error handlers: an exception shows a message box, counts the row as
+        ' an error and skips the tally.
         Try
             If strRow <> "" Then
                 Dim strArr() As String
@@ -344,6 +350,8 @@ errHandler:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
 
@@ -437,6 +445,8 @@ errHandler:
 
         Catch ex As Exception
             MsgBox("Scrip basket " & ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
 

@@ -240,10 +240,12 @@ Partial Module modGeneral
 
         Exit Function
 
-' Any runtime error, including an unset theFileUploadForm, lands here. The rest of the checks and
-' the faulty-row count are skipped for this row.
+' Any runtime error, including an unset theFileUploadForm, lands here. The rest of the checks are
+' skipped for this row, and it is counted as faulty.
 ErrTrap:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
 
@@ -393,6 +395,8 @@ ErrTrap:
 
 ErrTrap:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
 
     End Function
     ''' <summary>

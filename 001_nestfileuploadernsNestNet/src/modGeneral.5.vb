@@ -246,9 +246,11 @@ Partial Module modGeneral
 
 
         Catch ex As Exception
-            ' Any exception shows its message and returns before the error counting, so the row is
-            ' not added to lValidateErrorCount.
+            ' Any exception shows its message, adds the row to lValidateErrorCount and returns
+            ' before the error listing.
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
         End Try
 

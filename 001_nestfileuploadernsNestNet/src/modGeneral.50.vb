@@ -414,6 +414,8 @@ Partial Module modGeneral
         Exit Function
 Errorhandler:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
     '###############################################################################################
     Public Function CheckResearchFileUpload(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
@@ -483,6 +485,8 @@ Errorhandler:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
     End Function
@@ -609,6 +613,8 @@ Errorhandler:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
         End Try
 
     End Function

@@ -386,8 +386,10 @@ Partial Module modGeneral
 
 L0:
         ' Any runtime error in this function shows its description and leaves the function. The
-        ' line is then neither counted nor listed.
+        ' line is then counted as an error but not listed.
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
 

@@ -440,6 +440,8 @@ Partial Module modGeneral
         Exit Function
 Err1:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
     End Function
 
 End Module

@@ -178,11 +178,13 @@ Partial Module modGeneral
 
         Exit Function
 
-' Any runtime error shows its text and returns. iErrorRow keeps the count reached so far, the
+' Any runtime error shows its text and returns. The row is counted as an error, the
 ' remaining checks for the row are skipped, and the row is not echoed.
 theError:
 
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
 
     End Function
@@ -272,6 +274,8 @@ theError:
 theError:
 
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
 
     End Function
@@ -402,6 +406,8 @@ theError:
 theError:
 
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
 
     End Function

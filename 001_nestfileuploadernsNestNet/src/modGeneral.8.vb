@@ -478,6 +478,8 @@ Partial Module modGeneral
         Exit Function
 L0:
         MsgBox(Err.Description)
+        iErrorRow = iErrorRow + 1
+        lValidateErrorCount = lValidateErrorCount + 1
         Exit Function
     End Function
 
