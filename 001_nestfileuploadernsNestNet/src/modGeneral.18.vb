@@ -178,7 +178,7 @@ Partial Module modGeneral
                 If UBound(UseseparatedList) >= 6 Then
                     CheckWidth(UseseparatedList(6) & "", 50, " NCFM details", iline, False)
                 End If
-                If UBound(UseseparatedList) = 7 Then
+                If UBound(UseseparatedList) = 7 Or (UBound(UseseparatedList) > 7 AndAlso UseseparatedList(7) <> "") Then
                     If Not IsNumeric(UseseparatedList(7)) Then
                         theFileUploadForm.lstValidationError.Items.Add("Days of warning field to be Numeric in Row" & iline)
                         iErrorRow = iErrorRow + 1
@@ -381,6 +381,9 @@ Err_Err:
                         iErrorRow = iErrorRow + 1
                     End If
 
+                ElseIf UBound(UseseparatedList) >= 1 Then
+                    theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iline)
+                    iErrorRow = iErrorRow + 1
                 End If
             End If
 
