@@ -219,9 +219,9 @@ Partial Module modGeneral
 
                     If modDataset.File_To_DataTable.Rows(iLoop)(55) >= 17 Then
                         If Trim(modDataset.File_To_DataTable.Rows(iLoop)(17)) <> "" Then
-                            ' The blank test trims, but this comparison uses the value untrimmed.
-                            ' "YES" and "No" pass; "yes " with a trailing space does not.
-                            If LCase(modDataset.File_To_DataTable.Rows(iLoop)(17)) <> "yes" And LCase(modDataset.File_To_DataTable.Rows(iLoop)(17)) <> "no" Then
+                            ' The blank test trims, and so does this comparison.
+                            ' "YES", "No" and "yes " with a trailing space all pass.
+                            If LCase(Trim(modDataset.File_To_DataTable.Rows(iLoop)(17))) <> "yes" And LCase(Trim(modDataset.File_To_DataTable.Rows(iLoop)(17))) <> "no" Then
                                 theFileUploadForm.lstValidationError.Items.Add("Group wise validation indicator should be yes or no in Row " & iRowNo)
                                 iErrorRow = iErrorRow + 1
                             End If
@@ -440,8 +440,9 @@ Partial Module modGeneral
                     End If
 
                 Else
-                    ' This branch does not set iRowNo from column 56, so the message carries
-                    ' whatever iRowNo already holds.
+                    ' This branch also sets iRowNo from column 56, so the message names the
+                    ' file's row.
+                    iRowNo = modDataset.File_To_DataTable.Rows(iLoop)(56)
                     theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iRowNo)
                     iErrorRow = iErrorRow + 1
                 End If
