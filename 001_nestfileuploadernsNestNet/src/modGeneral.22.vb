@@ -45,6 +45,7 @@ Partial Module modGeneral
             iTotalRows = File_To_DataTable.Rows.Count
 
             For i = 0 To iTotalRows - 1
+                Try
                 ' Column 77 holds the row's field count and column 78 its row number. Rows with
                 ' fewer than 3 fields are rejected without any field checks.
                 If File_To_DataTable.Rows(i).Item(77) >= 3 Then
@@ -111,6 +112,7 @@ Partial Module modGeneral
                         End If
                     End If
                 Else
+                    iRowNo = File_To_DataTable.Rows(i).Item(78)
                     theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iRowNo)
                     iErrorRow = iErrorRow + 1
                 End If
@@ -125,6 +127,14 @@ Partial Module modGeneral
                 End If
 
 
+                Catch exRow As Exception
+                    theFileUploadForm.lstValidationError.Items.Add(exRow.Message)
+                    If Convert.ToString(File_To_DataTable.Rows(i).Item(0)) <> "VALIDATE_ERROR" Then
+                        File_To_DataTable.Rows(i).Item(0) = "VALIDATE_ERROR"
+                        lValidateErrorCount += 1
+                    End If
+                    theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
+                End Try
             Next
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -212,6 +222,7 @@ Partial Module modGeneral
                     End If
 
                 Else
+                    iRowNo = File_To_DataTable.Rows(i).Item(6)
                     theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iRowNo)
                     iErrorRow = iErrorRow + 1
                 End If
