@@ -35,6 +35,7 @@ Partial Module modGeneral
                If File_To_DataTable.Rows(iRow).Item(4) <> "" Then CheckWidth(File_To_DataTable.Rows(iRow).Item(4) & "", 6, "Instrument Name", tmpRow, False)
                If File_To_DataTable.Rows(iRow).Item(5) <> "" Then CheckWidth(File_To_DataTable.Rows(iRow).Item(5) & "", 2, "Option Type", tmpRow, False)
             Else
+               tmpRow = File_To_DataTable.Rows(iRow).Item(11)
                theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & tmpRow)
                iErrorRow = iErrorRow + 1
             End If
@@ -76,6 +77,7 @@ Partial Module modGeneral
                   iErrorRow = iErrorRow + 1
                End If
             Else
+               tmpRow = File_To_DataTable.Rows(iRow).Item(3)
                theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & tmpRow)
                iErrorRow = iErrorRow + 1
             End If
