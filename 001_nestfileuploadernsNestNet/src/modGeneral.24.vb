@@ -41,7 +41,7 @@ Partial Module modGeneral
                 Else
                     CheckWidth(strArr(1), 6, "Instrument Name", iline, False)
                 End If
-                If strArr(2) = "" Then
+                If UBound(strArr) < 2 OrElse strArr(2) = "" Then
                     theFileUploadForm.lstValidationError.Items.Add("Symbol field blank in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 Else
@@ -49,7 +49,7 @@ Partial Module modGeneral
                 End If
                 ' The expiry date is optional, and a given one is upper-cased before
                 ' CheckExpiryDate sees it.
-                If strArr(3) <> "" Then
+                If UBound(strArr) >= 3 AndAlso strArr(3) <> "" Then
                     CheckExpiryDate(UCase(strArr(3)), 6, "Expiry Date", iline)
                 End If
                 ' The limit sits in field 4 for "Expirywise" and in field 6 for "Symbolwise", and
