@@ -78,7 +78,7 @@ Partial Module modGeneral
                     theFileUploadForm.lstValidationError.Items.Add("With NRML_FO margin factor set NRML_COM margin factor in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 End If
-                If Trim(strtocheck(20)) <> "" AndAlso Trim(strtocheck(22)) = "" Then
+                If Trim(strtocheck(20)) <> "" AndAlso (iUbound < 22 OrElse Trim(strtocheck(22)) = "") Then
                     theFileUploadForm.lstValidationError.Items.Add("With MIS_FO margin factor set MIS_COM margin factor in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 End If
@@ -127,9 +127,10 @@ ErrorCheck:
                 GoTo ErrorCheck
             End If
 
-            ' A row with more than 30 fields skips the product check. It is listed only if
-            ' iErrorRow was already non-zero.
+            ' A row with more than 30 fields is rejected and skips the product check.
             If iUbound > 29 Then
+                theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iline)
+                iErrorRow = iErrorRow + 1
                 GoTo ErrorCheck
             End If
 
@@ -311,10 +312,9 @@ ErrCode:
                     iErrorRow = iErrorRow + 1
                 End If
 
-                ' Val reads only the leading number and always uses "." as the decimal mark, so
-                ' Val("1,500") is 1. With limit 1000 and client max 1500 the row fails. Equal
-                ' values pass.
-                If Val(strtocheck(5)) > Val(strtocheck(4)) Then
+                ' CDbl reads the whole value as IsNumeric does, so "1,500" is 1500. With limit
+                ' 1000 and client max 1500 the row fails. Equal values pass.
+                If IsNumeric(strtocheck(4)) AndAlso IsNumeric(strtocheck(5)) AndAlso CDbl(strtocheck(5)) > CDbl(strtocheck(4)) Then
                     theFileUploadForm.lstValidationError.Items.Add("Max Branch Adhoc to Client value has to be less then Branch Adhoc Limit in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 End If
