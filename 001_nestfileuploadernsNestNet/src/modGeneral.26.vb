@@ -33,7 +33,7 @@ Partial Module modGeneral
             ' Exactly five fields (UBound 4); any other count is reported as insufficient.
             If UBound(records) = (5 - 1) Then
 
-                If ((Not IsNumeric(Val(records(0))))) Then
+                If ((Trim(records(0)) <> "") And (Not IsNumeric(records(0)))) Then
                     theFileUploadForm.lstValidationError.Items.Add("BSE Scripcode field should have a numeric value in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 End If
@@ -297,7 +297,7 @@ ErrHandler:
                 ElseIf (BSEToken <> "" Or strTempBSE <> "") Then
                     If Not BSEToken = "" Then BSEToken = NSEToken
                     If Not strTempBSE = "" Then strTempBSE = MCXSXToken
-                ElseIf (Trim(view.Item(i)(1)) = "") Then
+                ElseIf (Val(view.Item(i)(1)) = 0) Then
                     theFileUploadForm.lstValidationError.Items.Add("Mismatch with the Contract file uploaded " & view.Item(i)(2) & "," & view.Item(i)(3))
                     iErrorRow = iErrorRow + 1
                 End If
