@@ -12,6 +12,7 @@ Partial Module modGeneral
     Function CheckHoldingsMFBSESTAR(ByVal strRow As String, ByVal iline As Integer, ByRef iErrorRow As Integer)
         Try
             Dim sVals() As String
+            Dim bCounted As Boolean = False
 
             If strRow = "" Then
 
@@ -136,6 +137,7 @@ Partial Module modGeneral
                     ' Counted here as valid and taken back below if any error was recorded for the
                     ' row.
                     om_count = om_count + 1
+                    bCounted = True
                 Else
                     theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iline)
                     iErrorRow = iErrorRow + 1
@@ -144,7 +146,7 @@ Partial Module modGeneral
 
             If iErrorRow <> 0 Then
                 ' Undoes the count added above, so a row with errors is not counted as valid.
-                om_count = om_count - 1
+                If bCounted Then om_count = om_count - 1
                 lValidateErrorCount = lValidateErrorCount + 1
                 ' The raw row is listed after its messages, with a dashed line between rows.
                 theFileUploadForm.lstValidationError.Items.Add(strRow)
@@ -270,9 +272,12 @@ Partial Module modGeneral
                         modConst.iErrorRow = modConst.iErrorRow + 1
 
                     End If
-                Else
+                ElseIf mftrue = True Then
                     om_count = om_count + 1
                     dvCashData.Item(iCount).Item(6) = token
+                Else
+                    theFileUploadForm.lstValidationError.Items.Add("ISIN " & Trim(dvCashData.Item(iCount).Item(1)) & " doesn't exist. Row No. " & ent)
+                    modConst.iErrorRow = modConst.iErrorRow + 1
 
 
                 End If
@@ -309,11 +314,11 @@ Partial Module modGeneral
 
 
                 sVals = Split(strRow, "|")
-                ' A row without '|' stops here with a message box. Nothing goes to the error list,
-                ' and lValidateErrorCount is unchanged unless iErrorRow was already non-zero.
+                ' With no '|' the row has one field, so it also gets the "No sufficient fields"
+                ' message below: two messages for one row.
                 If UBound(sVals) = 0 Then
-                    MsgBox("Seperator has to be '|'")
-                    Exit Function
+                    theFileUploadForm.lstValidationError.Items.Add("Seperator has to be '|' in Row " & iline)
+                    iErrorRow = iErrorRow + 1
                 End If
                 ' 5 to 14 fields are accepted. Each field after the quantity is checked only when
                 ' present and non-blank.
