@@ -22,15 +22,15 @@ Partial Module modGeneral
         If strRow <> "" Then
 
             aRows = Split(strRow, "|")
-            ' No '|' in the row. The message box is shown, and the row is neither counted nor
+            ' No '|' in the row. The message box is shown, and the row is counted and
             ' listed.
             If UBound(aRows) = 0 Then
                 MsgBox("Seperator has to be '|'")
-                Exit Function
-            End If
-            ' Holds 7 to 18 fields. Fields 0 to 6 are required, and every field from 7 up is
-            ' checked only when the row is long enough to have it.
-            If (UBound(aRows) >= 6 And UBound(aRows) <= 17) Then
+                theFileUploadForm.lstValidationError.Items.Add("Seperator has to be '|' in Row " & iline)
+                iErrorRow = iErrorRow + 1
+                ' Holds 7 to 18 fields. Fields 0 to 6 are required, and every field from 7 up is
+                ' checked only when the row is long enough to have it.
+            ElseIf (UBound(aRows) >= 6 And UBound(aRows) <= 17) Then
                 If aRows(0) = "" Then
                     theFileUploadForm.lstValidationError.Items.Add("AccountId field blank in Row" & iline)
                     iErrorRow = iErrorRow + 1
@@ -157,11 +157,12 @@ Partial Module modGeneral
                         End If
                     End If
                 End If
-                ' This runs only when field 15 is filled, so the only pair it reports is field 14
-                ' blank with field 15 set.
-                If (UBound(aRows) >= 15) Then
-                    If Trim(aRows(15)) <> "" Then
-                        If (Trim(aRows(14)) <> "" And Trim(aRows(15)) = "") Or (Trim(aRows(14)) = "" And Trim(aRows(15)) <> "") Then
+                ' This runs when field 14 or 15 is filled, and field 15 counts as blank when the
+                ' row is too short to have it.
+                If (UBound(aRows) >= 14) Then
+                    Dim strSeries As String = If(UBound(aRows) >= 15, Trim(aRows(15)), "")
+                    If Trim(aRows(14)) <> "" Or strSeries <> "" Then
+                        If (Trim(aRows(14)) <> "" And strSeries = "") Or (Trim(aRows(14)) = "" And strSeries <> "") Then
                             theFileUploadForm.lstValidationError.Items.Add("MCXSX-EQ Symbol and Series both should have values in Row" & iline)
                             iErrorRow = iErrorRow + 1
                         End If
@@ -181,14 +182,16 @@ Partial Module modGeneral
                         End If
                     End If
                 End If
-                ' Unlike field 16, this field is searched even when blank.
+                ' Like field 16, this field is searched only when filled.
                 If (UBound(aRows) >= 17) Then
-                    Dim iPtr_Cap As Integer
-                    iPtr_Cap = Array.BinarySearch(ProductList, Trim(aRows(17)))
+                    If Trim(aRows(17)) <> "" Then
+                        Dim iPtr_Cap As Integer
+                        iPtr_Cap = Array.BinarySearch(ProductList, Trim(aRows(17)))
 
-                    If iPtr_Cap < 0 Then
-                        theFileUploadForm.lstValidationError.Items.Add("Target Product Enabled to be " & strProductList & " in Row " & iline)
-                        iErrorRow = iErrorRow + 1
+                        If iPtr_Cap < 0 Then
+                            theFileUploadForm.lstValidationError.Items.Add("Target Product Enabled to be " & strProductList & " in Row " & iline)
+                            iErrorRow = iErrorRow + 1
+                        End If
                     End If
                 End If
 
