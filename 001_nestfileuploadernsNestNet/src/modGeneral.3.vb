@@ -288,10 +288,9 @@ Partial Module modGeneral
         Dim dtFromDateToCompare As Date
         Dim dtToDateToCompare As Date
         Try
-            ' A Nothing provider means the current culture, whose date separator replaces "/" in
-            ' the format.
-            dtFromDateToCompare = Date.ParseExact(sdate1.ToString(), "dd/MM/yyyy", Nothing)
-            dtToDateToCompare = Date.ParseExact(sdate2.ToString(), "dd/MM/yyyy", Nothing)
+            ' The invariant culture keeps "/" as the date separator in the format.
+            dtFromDateToCompare = Date.ParseExact(sdate1.ToString(), "dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
+            dtToDateToCompare = Date.ParseExact(sdate2.ToString(), "dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
             Comparedate = Date.Compare(dtFromDateToCompare, dtToDateToCompare)
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -392,6 +391,7 @@ Partial Module modGeneral
                 strLine = objstreamreader.ReadLine()
                 sizeoffile = sizeoffile + 1
             End While
+            objstreamreader.Close()
             getsizeoffile = sizeoffile
         Catch ex As Exception
             MsgBox(ex.ToString)
