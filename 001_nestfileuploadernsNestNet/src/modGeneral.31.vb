@@ -44,9 +44,9 @@ Partial Module modGeneral
                             iErrorRow = iErrorRow + 1
                         End If
 
-                        ' Val turns non-numeric text into 0, so "abc" passes as 0 and "1abc"
-                        ' passes as 1. Only values that read as some other number fail.
-                        If Val(strRowVariables(3)) <> "0" And Val(strRowVariables(3)) <> "1" Then
+                        ' Non-numeric text such as "abc" or "1abc" fails, as do values that read
+                        ' as some other number; a blank reads as 0.
+                        If (Trim(strRowVariables(3)) <> "" And Not IsNumeric(strRowVariables(3))) Or (Val(strRowVariables(3)) <> "0" And Val(strRowVariables(3)) <> "1") Then
                             theFileUploadForm.lstValidationError.Items.Add("Is Collateral is not set to 1 or 0 in Row" & iline)
                             iErrorRow = iErrorRow + 1
                         End If
@@ -198,7 +198,7 @@ Partial Module modGeneral
                     iErrorRow = iErrorRow + 1
                 End If
 
-                If Val(dv.Item(idx).Item(3)) <> "0" And Val(dv.Item(idx).Item(3)) <> "1" Then
+                If (Trim(dv.Item(idx).Item(3)) <> "" And Not IsNumeric(dv.Item(idx).Item(3))) Or (Val(dv.Item(idx).Item(3)) <> "0" And Val(dv.Item(idx).Item(3)) <> "1") Then
                     theFileUploadForm.lstValidationError.Items.Add("Is Collateral is not set to 1 or 0 in Row " & strcPosition)
                     iErrorRow = iErrorRow + 1
                 End If
@@ -316,10 +316,8 @@ Partial Module modGeneral
                     strScripISIN = ""
                     strTokenISIN = ""
                     strMcxTokenISIN = ""
-                    ' The ISIN is quoted straight into the filter. A single quote inside it makes
-                    ' Select throw, and the Catch below then ends validation of all remaining
-                    ' rows.
-                    drrow = ISINmasTable1.Select("ISIN='" & Trim(strPrevISIN) & "'")
+                    ' The ISIN is quoted into the filter with any single quote doubled.
+                    drrow = ISINmasTable1.Select("ISIN='" & Replace(Trim(strPrevISIN), "'", "''") & "'")
                     If drrow.Length > 0 Then
                         '..Acc update from nse and bse file
                         If drrow(0)("Scripcode").ToString() <> "" Then
@@ -330,7 +328,7 @@ Partial Module modGeneral
                             ' The ranges compare strings, not numbers, so they act as numeric
                             ' ranges only for six-digit codes. For example, '5000000' also sorts
                             ' between '500000' and '600000'.
-                            drrow_1 = ISINBSETable.Select("ISIN='" & Trim(dv.Item(idx).Item(1)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                            drrow_1 = ISINBSETable.Select("ISIN='" & Replace(Trim(dv.Item(idx).Item(1)), "'", "''") & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                             If drrow_1.Length > 0 Then
                                 strScripISIN = drrow_1(0)("Scripcode").ToString()
                                 bIsScripExists = True
@@ -345,7 +343,7 @@ Partial Module modGeneral
                             bIsTokenExists = True
                             dv.Item(idx).Item(15) = strTokenISIN
                         Else
-                            drrow_2 = SecurityTable.Select("ISIN='" & Trim(dv.Item(idx).Item(1)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                            drrow_2 = SecurityTable.Select("ISIN='" & Replace(Trim(dv.Item(idx).Item(1)), "'", "''") & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                             If drrow_2.Length > 0 Then
                                 strTokenISIN = drrow_2(0)("Token").ToString()
                                 bIsTokenExists = True
