@@ -312,7 +312,7 @@ Partial Module modGeneral
                     strNSEToken = ""
                     strMCXSXToken = ""
 
-                    ISINrows = ISINmasTable1.Select("ISIN='" & Trim(strOldISIN) & "'")
+                    ISINrows = ISINmasTable1.Select("ISIN='" & Replace(Trim(strOldISIN), "'", "''") & "'")
 
                     ' An ISIN missing from ISINmasTable1 leaves all three flags False, so it
                     ' always gets the no-match error below.
@@ -324,7 +324,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSEContract = True
                             dv(iCnt)(8) = strNSECode
                         Else
-                            BSEContractrows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(3)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                            BSEContractrows = ISINBSETable.Select("ISIN='" & Replace(Trim(dv.Item(iCnt).Item(3)), "'", "''") & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                             If (BSEContractrows.Length > 0) Then
                                 strNSECode = BSEContractrows(0)("Scripcode").ToString()
                                 bIsScripCodeInNSEContract = True
@@ -340,7 +340,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSESecurity = True
                             dv(iCnt)(9) = strNSEToken
                         Else
-                            BSEContractrows = SecurityTable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(3)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                            BSEContractrows = SecurityTable.Select("ISIN='" & Replace(Trim(dv.Item(iCnt).Item(3)), "'", "''") & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                             If BSEContractrows.Length > 0 Then
                                 strNSEToken = BSEContractrows(0)("Token").ToString()
                                 bIsScripCodeInNSESecurity = True
@@ -540,7 +540,7 @@ Partial Module modGeneral
                     strNSEToken = ""
                     strMCXSXToken = ""
 
-                    ISINrows = ISINmasTable1.Select("ISIN='" & Trim(strOldISIN) & "'")
+                    ISINrows = ISINmasTable1.Select("ISIN='" & Replace(Trim(strOldISIN), "'", "''") & "'")
 
                     If ISINrows.Length > 0 Then
 
@@ -550,7 +550,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSEContract = True
                             dv(iCnt)(7) = strNSECode
                         Else
-                            BSEContractrows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(2)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                            BSEContractrows = ISINBSETable.Select("ISIN='" & Replace(Trim(dv.Item(iCnt).Item(2)), "'", "''") & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                             If (BSEContractrows.Length > 0) Then
                                 strNSECode = BSEContractrows(0)("Scripcode").ToString()
                                 bIsScripCodeInNSEContract = True
@@ -564,7 +564,7 @@ Partial Module modGeneral
                             bIsScripCodeInNSESecurity = True
                             dv(iCnt)(8) = strNSEToken
                         Else
-                            BSEContractrows = SecurityTable.Select("ISIN='" & Trim(dv.Item(iCnt).Item(2)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                            BSEContractrows = SecurityTable.Select("ISIN='" & Replace(Trim(dv.Item(iCnt).Item(2)), "'", "''") & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                             If BSEContractrows.Length > 0 Then
                                 strNSEToken = BSEContractrows(0)("Token").ToString()
                                 bIsScripCodeInNSESecurity = True

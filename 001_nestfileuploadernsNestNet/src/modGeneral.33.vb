@@ -87,7 +87,7 @@ Partial Module modGeneral
                     strTokenMCX = ""
 
                     Dim NameRows() As System.Data.DataRow
-                    NameRows = ISINmasTable1.Select("ISIN='" & Trim(strIsin) & "'")
+                    NameRows = ISINmasTable1.Select("ISIN='" & Replace(Trim(strIsin), "'", "''") & "'")
                     ' All lookups, including the fallbacks, depend on the ISIN being in
                     ' ISINmasTable1. A row is rejected below only when none of the three codes is
                     ' found.
@@ -101,7 +101,7 @@ Partial Module modGeneral
                             ' Fallback accepts scrip codes from 500000 to below 600000, from
                             ' 700000 up to 820000, and 900000 and above. The first row in table
                             ' order wins.
-                            ScripRows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(lSrNo).Item(0)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                            ScripRows = ISINBSETable.Select("ISIN='" & Replace(Trim(dv.Item(lSrNo).Item(0)), "'", "''") & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                             If ScripRows.Length > 0 Then
                                 strScripCode = ScripRows(0).Item("Scripcode").ToString
                                 boolISIN2Name = True
@@ -117,7 +117,7 @@ Partial Module modGeneral
                             Dim ScripRows() As System.Data.DataRow
                             ' Rows with series BL or IL and inactive scrips are excluded. The
                             ' first remaining row supplies the token.
-                            ScripRows = SecurityTable.Select("ISIN='" & Trim(dv.Item(lSrNo).Item(0)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                            ScripRows = SecurityTable.Select("ISIN='" & Replace(Trim(dv.Item(lSrNo).Item(0)), "'", "''") & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                             If ScripRows.Length > 0 Then
                                 strToken = ScripRows(0).Item("Token").ToString
                                 boolISIN2Scrip = True
@@ -351,7 +351,7 @@ ErrHandler:
                         strToken = ""
                         strTokenMCX = ""
                         strIsin = dv.Item(lSrNo).Item(1)
-                        NameRows = ISINmasTable1.Select("ISIN='" & Trim(dv.Item(lSrNo).Item(1)) & "'")
+                        NameRows = ISINmasTable1.Select("ISIN='" & Replace(Trim(dv.Item(lSrNo).Item(1)), "'", "''") & "'")
                         If NameRows.Length > 0 Then
 
                             strScripCode = NameRows(0).Item("Scripcode").ToString
@@ -368,7 +368,7 @@ ErrHandler:
                             boolISIN2Name = True
 
                             If Trim(NameRows(0).Item("Scripcode").ToString) = "" Then
-                                ScripRows = ISINBSETable.Select("ISIN='" & Trim(dv.Item(lSrNo).Item(1)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                                ScripRows = ISINBSETable.Select("ISIN='" & Replace(Trim(dv.Item(lSrNo).Item(1)), "'", "''") & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                                 If ScripRows.Length > 0 Then
                                     strScripCode = ScripRows(0).Item("Scripcode").ToString
                                     dv.Item(lSrNo).Item(10) = ScripRows(0).Item("Scripcode").ToString
@@ -377,7 +377,7 @@ ErrHandler:
                             End If
 
                             If NameRows(0).Item("Token").ToString = "" Then
-                                ScripRows = SecurityTable.Select("ISIN='" & Trim(dv.Item(lSrNo).Item(1)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                                ScripRows = SecurityTable.Select("ISIN='" & Replace(Trim(dv.Item(lSrNo).Item(1)), "'", "''") & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                                 If ScripRows.Length > 0 Then
                                     strToken = ScripRows(0).Item("Token").ToString
                                     dv.Item(lSrNo).Item(11) = ScripRows(0).Item("Token").ToString

@@ -129,9 +129,8 @@ Partial Module modGeneral
                stringScripCode = ""
                stringToken = ""
                stringTokenMCXSXCM = ""
-               ' The ISIN from the file goes straight into the filter text. A quote character in
-               ' it makes Select throw, and the Catch then stops the rest of the rows.
-               ISINRows = ISINmasTable1.Select("ISIN='" & Trim(strISIN) & "'")
+               ' The ISIN from the file goes into the filter text with any quote doubled.
+               ISINRows = ISINmasTable1.Select("ISIN='" & Replace(Trim(strISIN), "'", "''") & "'")
                If ISINRows.Length > 0 Then
                   If ISINRows(0).Item("Scripcode").ToString <> "" Then
                      stringScripCode = ISINRows(0).Item("Scripcode").ToString
@@ -141,7 +140,7 @@ Partial Module modGeneral
 
                      ' These bounds are compared as text, so they order correctly only for
                      ' six-digit codes.
-                     BSERow = ISINBSETable.Select("ISIN='" & Trim(View1.Item(i).Item(1)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
+                     BSERow = ISINBSETable.Select("ISIN='" & Replace(Trim(View1.Item(i).Item(1)), "'", "''") & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'820001') or Scripcode>='900000')")
                      If BSERow.Length > 0 Then
                         stringScripCode = BSERow(0).Item("Scripcode").ToString
                         iissetScripCode = True
@@ -158,7 +157,7 @@ Partial Module modGeneral
                      ' below finds a token, and it is not repeated for later rows with the same
                      ' ISIN.
                      theFileUploadForm.lstValidationError.Items.Add("NSE Token not fetched in  " & View1.Item(i).Item(1))
-                     BSERow = SecurityTable.Select("ISIN='" & Trim(View1.Item(i).Item(1)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                     BSERow = SecurityTable.Select("ISIN='" & Replace(Trim(View1.Item(i).Item(1)), "'", "''") & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                      If BSERow.Length > 0 Then
                         stringToken = BSERow(0).Item("Token").ToString
                         iissetToken = True
@@ -312,7 +311,7 @@ Partial Module modGeneral
                stringTokenMCXSXCM = ""
                strSuffix = ""
 
-               ISINRows = ISINmasTable1.Select("ISIN='" & Trim(strISIN) & "'")
+               ISINRows = ISINmasTable1.Select("ISIN='" & Replace(Trim(strISIN), "'", "''") & "'")
                If ISINRows.Length > 0 Then
                   If ISINRows(0).Item("Scripcode").ToString <> "" Then
                      stringScripCode = ISINRows(0).Item("Scripcode").ToString
@@ -321,7 +320,7 @@ Partial Module modGeneral
                   Else
 
                      ' These bounds are compared as text, like the holdings check.
-                     BSERow = ISINBSETable.Select("ISIN='" & Trim(View1.Item(i).Item(1)) & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'800000') or Scripcode>='900000')")
+                     BSERow = ISINBSETable.Select("ISIN='" & Replace(Trim(View1.Item(i).Item(1)), "'", "''") & "' and ((Scripcode>='500000' and Scripcode<'600000') or (Scripcode>='700000' and Scripcode<'800000') or Scripcode>='900000')")
                      If BSERow.Length > 0 Then
                         stringScripCode = BSERow(0).Item("Scripcode").ToString
                         iissetScripCode = True
@@ -334,7 +333,7 @@ Partial Module modGeneral
                      iissetToken = True
                      View1.Item(i).Item(6) = stringToken
                   Else
-                     BSERow = SecurityTable.Select("ISIN='" & Trim(View1.Item(i).Item(1)) & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
+                     BSERow = SecurityTable.Select("ISIN='" & Replace(Trim(View1.Item(i).Item(1)), "'", "''") & "' AND ActiveScrip='1' AND Series<>'BL' AND Series<>'IL'")
                      If BSERow.Length > 0 Then
                         stringToken = BSERow(0).Item("Token").ToString
                         iissetToken = True
