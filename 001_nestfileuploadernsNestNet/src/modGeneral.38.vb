@@ -76,7 +76,7 @@ Partial Module modGeneral
                         If UBound(str) >= 8 Then
                             ' Compared without Trim and case-sensitively, so " nse_cm" or "NSE_CM"
                             ' is rejected.
-                            If str(8) <> "ALL" And str(8) <> "nse_cm" And str(8) <> "bse_cm" And str(8) <> "mcx_cm" And str(8) <> "nse_fo" And str(8) <> "ncx_fo" And str(8) <> "mcx_fo" And str(8) <> "cde_fo" And str(8) <> "nsel_sm" And str(8) <> "mcx_sx" And str(8) <> "bse_fo" And str(8) <> "mcx_cmfo" And str(8) <> "bcs_fo" And str(8) <> "icx_fo" And str(8) <> "bse_com" And str(8) <> "nse_com" Or str(8) = "binx_fo" Then
+                            If str(8) <> "ALL" And str(8) <> "nse_cm" And str(8) <> "bse_cm" And str(8) <> "mcx_cm" And str(8) <> "nse_fo" And str(8) <> "ncx_fo" And str(8) <> "mcx_fo" And str(8) <> "cde_fo" And str(8) <> "nsel_sm" And str(8) <> "mcx_sx" And str(8) <> "bse_fo" And str(8) <> "mcx_cmfo" And str(8) <> "bcs_fo" And str(8) <> "icx_fo" And str(8) <> "bse_com" And str(8) <> "nse_com" And str(8) <> "binx_fo" Then
                                 theFileUploadForm.lstValidationError.Items.Add("Exchange field to be set to ALL/nse_cm/bse_cm/mcx_cm/nse_fo/bse_fo/ncx_fo/mcx_fo/cde_fo/nsel_sm/mcx_sx/mcx_cmfo/bcs_fo/icx_fo/bse_com/nse_com/binx_fo" & " in Row " & iline)
                                 iErrorRow = iErrorRow + 1
                             End If
@@ -105,7 +105,7 @@ Partial Module modGeneral
                         End If
                         If UBound(str) >= 10 Then
                             If (str(8) = "nse_cm" Or str(8) = "mcx_cm") And Trim(str(10)) <> "" Then
-                                CheckWidth(str(11) & "", 2, "Series", iline, False)
+                                CheckWidth(str(10) & "", 2, "Series", iline, False)
                             ElseIf str(8) = "nse_fo" Or str(8) = "ncx_fo" Or str(8) = "mcx_fo" Or str(8) = "cde_fo" Or str(8) = "nsel_sm" Or str(8) = "mcx_sx" Or str(8) = "mcx_cmfo" Or str(8) = "bcs_fo" Then
                                 CheckWidth(str(10) & "", 6, "Instrument name ", iline, False)
                             End If
@@ -282,7 +282,7 @@ Partial Module modGeneral
                         ' Only nse_cm rows get the Series width check here. mcx_cm is not
                         ' included.
                         If str(8) = "nse_cm" And Trim(str(10)) <> "" Then
-                            CheckWidth(str(11) & "", 2, "Series", iline, False)
+                            CheckWidth(str(10) & "", 2, "Series", iline, False)
                         Else
                             If str(8) = "nse_fo" Or str(8) = "ncx_fo" Or str(8) = "mcx_fo" Or str(8) = "cde_fo" Or str(8) = "nsel_sm" Or str(8) = "mcx_sx" Or str(8) = "bse_fo" Then
                                 CheckWidth(str(10) & "", 6, "Instrument name ", iline, False)
@@ -294,7 +294,7 @@ Partial Module modGeneral
                         CheckWidth(str(11) & "", 2, "Option Type ", iline, False)
                     End If
                     'Strike price is not validated
-                    If str(15) <> "Y" And str(15) <> "N" Then
+                    If UBound(str) < 15 OrElse (str(15) <> "Y" And str(15) <> "N") Then
                         theFileUploadForm.lstValidationError.Items.Add("Block/UnBlock to be set to Y/N in Row " & iline)
                         iErrorRow = iErrorRow + 1
                     End If
