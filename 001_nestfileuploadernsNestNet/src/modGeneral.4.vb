@@ -248,7 +248,7 @@ Partial Module modGeneral
                 End If
 
 
-                If UBound(strInstructions) >= 40 And UBound(strInstructions) <= 42 Then
+                If UBound(strInstructions) >= 42 Then
                     If (Trim(strInstructions(40))) <> "" AndAlso (Trim(strInstructions(41))) <> "" AndAlso (Trim(strInstructions(42))) <> "" Then
 
                         Dim strSplittedValues() As String
