@@ -18,7 +18,7 @@ Partial Module modGeneral
                     MsgBox("Seperator has to be '|'")
                     Exit Function
                 End If
-                If UBound(strData) >= 1 Then
+                If UBound(strData) >= 2 Then
                     If strData(0) = "" Then
                         theFileUploadForm.lstValidationError.Items.Add("Group Name field blank in Row" & iline)
                         iErrorRow = iErrorRow + 1
@@ -195,14 +195,14 @@ ErrorHandler:
                 End If
 
                 If Trim(strData(1)) <> "" Then
-                    If Trim(strData(1)) <> "NSE" And Trim(strData(1)) <> "BSE" And Trim(strData(1)) <> "MFSS" And strData(1) <> "ICEX" And strData(1) <> "MCX" Then
+                    If Trim(strData(1)) <> "NSE" And Trim(strData(1)) <> "BSE" And Trim(strData(1)) <> "MFSS" And Trim(strData(1)) <> "ICEX" And Trim(strData(1)) <> "MCX" Then
                         theFileUploadForm.lstValidationError.Items.Add("The Exchange field to be NSE/BSE/MFSS/ICEX/MCX in Row" & iline)
                         iErrorRow = iErrorRow + 1
                     End If
                 End If
 
                 If Trim(strData(2)) <> "" Then
-                    If Trim(strData(2)) <> "FO" And Trim(strData(2)) <> "COM" And Trim(strData(2)) <> "CASH" And strData(2) <> "MF" And strData(2) <> "SPOT" And strData(2) <> "CUR" And strData(2) <> "SLBM" Then
+                    If Trim(strData(2)) <> "FO" And Trim(strData(2)) <> "COM" And Trim(strData(2)) <> "CASH" And Trim(strData(2)) <> "MF" And Trim(strData(2)) <> "SPOT" And Trim(strData(2)) <> "CUR" And Trim(strData(2)) <> "SLBM" Then
                         theFileUploadForm.lstValidationError.Items.Add("The Segment field to be FO/COM/CASH/MF/SPOT/CUR/SLBM in Row" & iline)
                         iErrorRow = iErrorRow + 1
                     End If
@@ -341,7 +341,7 @@ ErrorHandler:
             If UBound(strData) >= 2 Then
 
 
-                If Not IsNumeric(Val(strData(0))) Then
+                If Trim(strData(0)) <> "" And Not IsNumeric(strData(0)) Then
                     theFileUploadForm.lstValidationError.Items.Add("Scripcode to be numeric in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 End If
