@@ -56,6 +56,7 @@ Partial Module modGeneral
                        End If
 
 				Else
+					iline = File_To_DataTable.Rows.Item(i).Item(7)
                        theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iline)
 					iErrorRow = iErrorRow + 1
 				End If
