@@ -153,9 +153,9 @@ ErrHandler:
                     CheckWidth(Trim(arrRow(1)), 2, "Series", iline, False)
                 End If
 
-                ' Limits are read only for three, four or five fields. With six or more, only
-                ' symbol and series are checked.
-                If UBound(arrRow) = 4 Then
+                ' Limits are read for three or more fields. Fields after the dealer limit are not
+                ' checked.
+                If UBound(arrRow) >= 4 Then
 
                     ' At least one of broker, account and dealer limit must be given, and each
                     ' non-blank one must be numeric. For example, "ABC|EQ||500|" passes with only
@@ -256,7 +256,7 @@ ErrHandler:
                     theFileUploadForm.lstValidationError.Items.Add("Scripcode value has to be numeric in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 End If
-                If UBound(arrRow) = 3 Then
+                If UBound(arrRow) >= 3 Then
 
                     ' BSE rows have no symbol or series, so the limits start at field 1 instead of
                     ' field 2.
