@@ -22,10 +22,12 @@ Partial Module modGeneral
 
         If strRow <> "" Then
             strNew = Split(strRow, "|")
-            ' A row with no "|" has one element (UBound 0). The function stops here with a message
-            ' box, before any field check or counting.
+            ' A row with no "|" has one element (UBound 0). It is counted as an error after the
+            ' message box, and the function stops before any field check.
             If UBound(strNew) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 

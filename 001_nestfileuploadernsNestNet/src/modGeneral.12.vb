@@ -8,10 +8,12 @@ Partial Module modGeneral
         ' splt the file record
         If strRow <> "" Then
             strArray = Split(strRow, "|")
-            ' A single field means the row has no '|'. The function returns with no error counted
-            ' and no row listed.
+            ' A single field means the row has no '|'. The function counts the error and returns
+            ' without listing the row.
             If UBound(strArray) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             ' A row must have 7 or 8 fields; the optional eighth is the proxy user id.
@@ -174,6 +176,8 @@ L0:
             strArray = Split(strRow, "|")
             If UBound(strArray) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             ' Fields from index 2 onward are product codes. A row with only a user and an account
@@ -224,6 +228,8 @@ L0:
                 strArray = Split(strRow, "|")
                 If UBound(strArray) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(strArray) >= 3 Then
@@ -270,6 +276,8 @@ L0:
                 strArray = Split(strRow, "|")
                 If UBound(strArray) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(strArray) >= 1 Then
@@ -375,6 +383,8 @@ L0:
                 strArray = Split(strRow, "|")
                 If UBound(strArray) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(strArray) >= 1 Then

@@ -15,10 +15,12 @@ Partial Module modGeneral
         If strRow <> "" Then
             Dim a As String()
             a = Split(strRow, "|")
-            ' A row without any "|" shows a message box and returns. It is neither listed nor
-            ' added to lValidateErrorCount.
+            ' A row without any "|" shows a message box, is added to lValidateErrorCount and
+            ' returns. It is not listed.
             If UBound(a) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -280,6 +282,8 @@ ErrHand:
             a = Split(strRow, "|")
             If UBound(a) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -327,6 +331,8 @@ ErrHand:
                     a = Split(strRow, "|")
                     If UBound(a) = 0 Then
                         MsgBox("Seperator has to be '|'")
+                        iErrorRow = iErrorRow + 1
+                        lValidateErrorCount = lValidateErrorCount + 1
                         Exit Function
                     End If
                     If a(0) = "" Then
@@ -357,6 +363,8 @@ ErrHand:
                     a = Split(strRow, "|")
                     If UBound(a) = 0 Then
                         MsgBox("Seperator has to be '|'")
+                        iErrorRow = iErrorRow + 1
+                        lValidateErrorCount = lValidateErrorCount + 1
                         Exit Function
                     End If
                     If UBound(a) >= 1 Then
@@ -415,6 +423,8 @@ ErrHand:
                 a = Split(strRow, "|")
                 If UBound(a) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 ' Any row with up to 11 fields is accepted. Optional fields are checked only when
@@ -492,6 +502,8 @@ ErrHand:
                 a = Split(strRow, "|")
                 If UBound(a) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

@@ -91,6 +91,8 @@ Partial Module modGeneral
             aData = Split(strRow, "|")
             If UBound(aData) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -239,6 +241,8 @@ lClheckClientDelete:
             aData = Split(strRow, "|")
             If UBound(aData) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -341,6 +345,8 @@ lCheckPCode:
                 aData = Split(strRow, "|")
                 If UBound(aData) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

@@ -30,10 +30,12 @@ Partial Module modGeneral
             ' the value passed in.
             iErrorRow = 0
 
-            ' UBound 0 means no "|" was found. The row is dropped after the message, without being
-            ' counted as an error row or a data row.
+            ' UBound 0 means no "|" was found. The row is counted as an error row after the message
+            ' and dropped, not counted as a data row.
             If UBound(arrRow) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 

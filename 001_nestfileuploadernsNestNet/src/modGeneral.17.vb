@@ -22,10 +22,12 @@ Partial Module modGeneral
         Try
             If strRow <> "" Then
                 arrRow = Split(strRow, "|")
-                ' A row with no "|" stops here with a message box. It returns before the error
-                ' count below, so it adds nothing to lValidateErrorCount.
+                ' A row with no "|" stops here with a message box and is counted as an error. It
+                ' returns before the error count below.
                 If UBound(arrRow) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 ' UBound counts separators, so this accepts 9 to 29 fields. For example

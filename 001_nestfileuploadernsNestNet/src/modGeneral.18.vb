@@ -88,11 +88,13 @@ Partial Module modGeneral
         If strRow <> "" Then
             Dim UseseparatedList() As String
 
-            ' A row with no "|" splits into one element. The function then returns with only a
-            ' message box, leaving iErrorRow and lValidateErrorCount untouched.
+            ' A row with no "|" splits into one element. The function then returns after a
+            ' message box, counting the row as an error.
             UseseparatedList = Split(strRow, "|")
             If UBound(UseseparatedList) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -223,10 +225,12 @@ Err_Err:
             Dim UseseparatedList() As String
 
             UseseparatedList = Split(strRow, "|")
-            ' As in the segment check, a row without "|" only shows a message box and is not
-            ' counted as an error.
+            ' As in the segment check, a row without "|" shows a message box and is counted as an
+            ' error.
             If UBound(UseseparatedList) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -275,6 +279,8 @@ Err_Err:
             UseseparatedList = Split(strRow, "|")
             If UBound(UseseparatedList) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 

@@ -208,10 +208,12 @@ Partial Module modGeneral
          ' An empty line is skipped without being counted as an error.
          If strRow <> "" Then 'Not carraige return
             strRowFields = Split(strRow, "|")
-            ' A line with no "|" gives a single element. A message box is shown and the sub exits
-            ' without counting an error or listing the line.
+            ' A line with no "|" gives a single element. A message box is shown, the error is
+            ' counted and the sub exits without listing the line.
             If UBound(strRowFields) = 0 Then
                MsgBox("Seperator has to be '|'")
+               iErrorRow = iErrorRow + 1
+               lValidateErrorCount = lValidateErrorCount + 1
                Exit Sub
             End If
             ' At least four fields are needed: Instrument Name, Symbol, Expiry Date and the Fut

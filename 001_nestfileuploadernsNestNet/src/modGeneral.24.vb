@@ -16,10 +16,12 @@ Partial Module modGeneral
             Dim i As Integer
             If strRow <> "" Then
                 strArr = Split(strRow, "|")
-                ' A row with no "|" splits into a single element (UBound 0). It gets a message box
-                ' and an early exit, so it is not listed, not counted and does not raise iDataRow.
+                ' A row with no "|" splits into a single element (UBound 0). It gets a message box,
+                ' is counted as an error and exits early, so it is not listed and does not raise iDataRow.
                 If UBound(strArr) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 ElseIf UBound(strArr) >= 4 Then
                     ' The exchange code must equal one of the six listed values as a whole string,
@@ -113,6 +115,8 @@ Partial Module modGeneral
                 strArr = Split(strRow, "|")
                 If (UBound(strArr) = 0) Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Sub
                 ElseIf (UBound(strArr) >= 6) AndAlso Not (UBound(strArr) > 11) Then
                     ' Only rows of 7 to 12 fields (UBound 6 to 11) get here. A 13-field row gets
@@ -215,6 +219,8 @@ Partial Module modGeneral
                 strArr = Split(strRow, "|")
                 If (UBound(strArr) = 0) Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Sub
                 ElseIf (UBound(strArr) >= 3) AndAlso Not (UBound(strArr) > 7) Then
                     If strArr(0) = "" Then
@@ -299,6 +305,8 @@ Partial Module modGeneral
                 strArr = Split(strRow, "|")
                 If (UBound(strArr) = 0) Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Sub
                 ElseIf (UBound(strArr) >= 2) AndAlso Not (UBound(strArr) > 6) Then
                     If strArr(0) = "" Then
@@ -377,6 +385,8 @@ Partial Module modGeneral
                 strArr = Split(strRow, "|")
                 If UBound(strArr) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Sub
                 ElseIf UBound(strArr) = 6 Then
                     ' Array.BinarySearch only works if SegmentList is sorted in the default string

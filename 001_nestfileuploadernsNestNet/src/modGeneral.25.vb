@@ -28,10 +28,12 @@ Partial Module modGeneral
             iUbound = UBound(strtocheck)
 
             ' Split on a non-empty string always returns at least one element. UBound 0 therefore
-            ' means the row has no "|" at all. Such a row shows a message box and returns without
-            ' being listed or counted.
+            ' means the row has no "|" at all. Such a row shows a message box, is counted as an error
+            ' and returns without being listed.
             If iUbound = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Sub
             End If
 
@@ -120,6 +122,8 @@ ErrorCheck:
 
             If iUbound = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Sub
             End If
 
@@ -169,6 +173,8 @@ ErrorCheck:
 
         If iUbound = 0 Then
             MsgBox("Seperator has to be '|'")
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
         End If
 

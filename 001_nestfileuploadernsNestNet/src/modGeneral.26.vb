@@ -23,10 +23,12 @@ Partial Module modGeneral
 
             records = Split(strRow, "|")
 
-            ' No '|' in the row. The function leaves without adding to iErrorRow or
-            ' lValidateErrorCount.
+            ' No '|' in the row. The function adds to iErrorRow and lValidateErrorCount and
+            ' leaves.
             If UBound(records) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -364,6 +366,8 @@ ErrHandler:
 
                 If UBound(records) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

@@ -417,9 +417,11 @@ Partial Module modGeneral
          Dim iCheckDate As Date
          'Do validations
          strLine = Split(strRow, ",")
-         ' A row with no comma shows a message and returns without being counted as an error.
+         ' A row with no comma shows a message, is counted as an error and returns.
          If UBound(strLine) = 0 Then
             MsgBox("Seperator has to be ','")
+            iErrorRow = iErrorRow + 1
+            lValidateErrorCount = lValidateErrorCount + 1
             Exit Function
          End If
          ' Fields 0 to 11 are needed, which is 12 values. A shorter row gets this one error, and

@@ -18,10 +18,12 @@ Partial Module modGeneral
 
             If strRow <> "" Then
                 strFields = Split(strRow, ",")
-                ' A bound of 0 means no comma was found. The row exits before the counting block,
-                ' so it is neither listed nor counted.
+                ' A bound of 0 means no comma was found. The row is counted as an error and exits
+                ' before the counting block, so it is not listed.
                 If UBound(strFields) = 0 Then
                     MsgBox("Seperator has to be ','")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
             End If
@@ -83,6 +85,8 @@ Partial Module modGeneral
             strFields = Split(strRow, ",")
             If UBound(strFields) = 0 Then
                 MsgBox("Seperator has to be ','")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
         End If
@@ -168,6 +172,8 @@ ErrHandler:
                 strFields = Split(strRow, ",")
                 If UBound(strFields) = 0 Then
                     MsgBox("Seperator has to be ','")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(strFields) >= 8 Then
@@ -257,6 +263,8 @@ ErrHandler:
                 strFields = Split(strRow, ",")
                 If UBound(strFields) = 0 Then
                     MsgBox("Seperator has to be ','")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(strFields) >= 7 Then
@@ -333,6 +341,8 @@ ErrHandler:
                 strFields = Split(strRow, ",")
                 If UBound(strFields) = 0 Then
                     MsgBox("Seperator has to be ','")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

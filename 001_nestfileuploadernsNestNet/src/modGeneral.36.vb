@@ -14,10 +14,12 @@ Partial Module modGeneral
 
         If strRow <> "" Then
             sString = Split(strRow, ",")
-            ' With no comma the row is one field. A message box appears for every such row and the
-            ' function leaves before the row is counted.
+            ' With no comma the row is one field. A message box appears for every such row, the
+            ' error is counted and the function leaves.
             If UBound(sString) = 0 Then
                 MsgBox("Seperator has to be ','")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             ' UBound 12 means exactly 13 fields. Both more and fewer fall to the "No sufficient
@@ -132,6 +134,8 @@ ERR_PROC:
             sString = Split(strRow, ",")
             If UBound(sString) = 0 Then
                 MsgBox("Seperator has to be ','")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(sString) = 9 Then
@@ -202,6 +206,8 @@ ERR_PROC:
             sString = Split(strRow, ",")
             If UBound(sString) = 0 Then
                 MsgBox("Seperator has to be ','")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(sString) = 9 Then
@@ -263,6 +269,8 @@ ERR_PROC:
             sString = Split(strRow, ",")
             If UBound(sString) = 0 Then
                 MsgBox("Seperator has to be ','")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(sString) = 8 Then
@@ -318,6 +326,8 @@ ERR_PROC:
                 sString = Split(strRow, ",")
                 If UBound(sString) = 0 Then
                     MsgBox("Seperator has to be ','")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(sString) = 7 Then

@@ -13,10 +13,12 @@ Partial Module modGeneral
             Dim str() As String
             If strRow <> "" Then
                 str = Split(strRow, "|")
-                ' A row with no "|" splits into one element. The message box stops the method
-                ' before the row summary, and iErrorRow is left unchanged.
+                ' A row with no "|" splits into one element. The error is counted and the message
+                ' box stops the method before the row summary.
                 If UBound(str) = 0 Then
                     MsgBox("Seperator has to be '|'", , "Nest_File_Uploader")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 Else
                     ' UBound 14 to 18 means 15 to 19 fields. Inside this branch str(0) to str(14)
@@ -211,6 +213,8 @@ Partial Module modGeneral
             str = Split(strRow, "|")
             If UBound(str) = 0 Then
                 MsgBox("Seperator has to be '|'", , "Nest_File_Uploader")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             Else
                 If UBound(str) >= 14 And UBound(str) <= 18 Then

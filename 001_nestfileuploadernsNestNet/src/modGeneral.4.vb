@@ -21,10 +21,12 @@ Partial Module modGeneral
 
             strInstructions = Split(strRow, "|")
 
-            ' UBound 0 means the row has no "|". The function leaves without listing the row or
-            ' changing any count.
+            ' UBound 0 means the row has no "|". The function counts the error and leaves without
+            ' listing the row.
             If UBound(strInstructions) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 

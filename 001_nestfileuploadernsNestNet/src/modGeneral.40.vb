@@ -13,9 +13,11 @@ Partial Module modGeneral
                 strData = Split(strRow, "|")
 
                 ' Split always yields at least one element, so UBound 0 means the row has no '|'.
-                ' Exiting here skips the tally below, so such a row is not counted.
+                ' Such a row is counted as an error here, and exiting skips the tally below.
                 If UBound(strData) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(strData) >= 2 Then
@@ -110,6 +112,8 @@ Partial Module modGeneral
 
             If UBound(strData) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(strData) >= 1 Then
@@ -183,6 +187,8 @@ ErrorHandler:
 
             If UBound(strData) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -262,6 +268,8 @@ ErrorHandler:
 
                 If UBound(strData) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 
@@ -336,6 +344,8 @@ ErrorHandler:
 
             If UBound(strData) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(strData) >= 2 Then

@@ -99,10 +99,12 @@ Partial Module modGeneral
 			If strRow <> "" Then
 				sField = Split(strRow, "|")
 
-				' No '|' gives one field. This exits before the counting below, so the row is
-				' neither counted nor listed.
+				' No '|' gives one field. The error is counted and this exits before the counting
+				' below, so the row is not listed.
 				If UBound(sField) = 0 Then
 					MsgBox("Seperator has to be '|'")
+					iErrorRow = iErrorRow + 1
+					lValidateErrorCount = lValidateErrorCount + 1
 					Exit Function
 				ElseIf UBound(sField) = 3 Then
 
@@ -166,6 +168,8 @@ Partial Module modGeneral
 
 			If UBound(sField) = 0 Then
 				MsgBox("Seperator has to be '|'")
+				iErrorRow = iErrorRow + 1
+				lValidateErrorCount = lValidateErrorCount + 1
 				Exit Function
                ElseIf UBound(sField) < 1 Then
                    theFileUploadForm.lstValidationError.Items.Add("No sufficient  fields in row " & iline)
@@ -308,6 +312,8 @@ Err_Handler:
 
 				If UBound(sField) = 0 Then
 					MsgBox("Seperator has to be '|'")
+					iErrorRow = iErrorRow + 1
+					lValidateErrorCount = lValidateErrorCount + 1
 					Exit Function
 				ElseIf UBound(sField) >= 1 Then
 					If Trim(sField(0)) = "" Then

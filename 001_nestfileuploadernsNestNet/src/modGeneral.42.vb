@@ -218,10 +218,12 @@ Partial Module modGeneral
                 Dim asDetails() As String
                 asDetails = Split(strRow, "|")
 
-                ' A line without any '|' shows a message box and leaves without touching iErrorRow
-                ' or lValidateErrorCount, so that row is never counted as rejected.
+                ' A line without any '|' shows a message box, is counted as rejected in iErrorRow and
+                ' lValidateErrorCount, and leaves.
                 If UBound(asDetails) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 
@@ -299,6 +301,8 @@ Partial Module modGeneral
 
                 If UBound(asDetails) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

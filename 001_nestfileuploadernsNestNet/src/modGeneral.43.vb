@@ -20,10 +20,12 @@ Partial Module modGeneral
             Dim arrRow() As String
 
             arrRow = Split(strRow, delimFUp)
-            ' With no separator the row is one field. It is neither counted in lValidateErrorCount
-            ' nor listed, and this box appears again for every such row.
+            ' With no separator the row is one field. It is counted in lValidateErrorCount but not
+            ' listed, and this box appears again for every such row.
             If UBound(arrRow) = 0 Then
                 MsgBox("Seperator has to be '" & delimFUp & "'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(arrRow) >= 6 Then
@@ -133,6 +135,8 @@ ErrHandler:
             arrRow = Split(strRow, delimFUp)
             If UBound(arrRow) = 0 Then
                 MsgBox("Seperator has to be '" & delimFUp & "'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             Dim iMatch As Boolean
@@ -246,6 +250,8 @@ ErrHandler:
             arrRow = Split(strRow, delimFUp)
             If UBound(arrRow) = 0 Then
                 MsgBox("Seperator has to be '" & delimFUp & "'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(arrRow) >= 1 Then

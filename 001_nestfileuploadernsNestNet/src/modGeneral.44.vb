@@ -17,11 +17,16 @@ Partial Module modGeneral
         If strRow <> "" Then
             Dim strArr() As String
             strArr = Split(strRow, "|")
-            ' A row with no '|' at all only shows a message box and leaves the function. Nothing
-            ' goes into the error list, iErrorRow is not raised and lValidateErrorCount is not
-            ' increased, so that row is not counted as bad.
+            ' A row with no '|' at all shows a message box, goes into the error list, raises
+            ' iErrorRow and lValidateErrorCount, so that row is counted as bad, and then leaves
+            ' the function.
             If UBound(strArr) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                theFileUploadForm.lstValidationError.Items.Add("Seperator has to be '|' in Row" & iline)
+                iErrorRow += 1
+                lValidateErrorCount = lValidateErrorCount + 1
+                theFileUploadForm.lstValidationError.Items.Add(strRow)
+                theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
                 Exit Function
             End If
             ' At least six fields are needed: instrument, symbol, expiry, strike, option type and
@@ -77,7 +82,7 @@ Partial Module modGeneral
 
 
                 'check that broker limit, account limit and dealer limit are numeric
-                If UBound(strArr) = 7 Then
+                If UBound(strArr) >= 7 Then
                     ' IsNumeric("") is False, so all-blank limits also fail each check below. With
                     ' eight blank-limit fields the row gets four messages and iErrorRow rises by
                     ' 4.
@@ -162,6 +167,8 @@ errHandler:
             strArr = Split(strRow, "|")
             If UBound(strArr) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -212,6 +219,8 @@ errHandler:
             strArr = Split(strRow, "|")
             If UBound(strArr) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -275,6 +284,8 @@ errHandler:
                 strArr = Split(strRow, "|")
                 If UBound(strArr) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 
@@ -364,6 +375,8 @@ errHandler:
                 strArr = Split(strRow, "|")
                 If UBound(strArr) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

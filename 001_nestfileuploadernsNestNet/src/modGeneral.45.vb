@@ -115,6 +115,8 @@ Partial Module modGeneral
                 strLine = Split(strRow, "|")
                 If UBound(strLine) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
                 If UBound(strLine) = 1 Then
@@ -300,6 +302,8 @@ Partial Module modGeneral
                 strLine = Split(strRow, "|")
                 If UBound(strLine) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 Else
                     If UBound(strLine) >= 3 Then

@@ -10,12 +10,13 @@ Partial Module modGeneral
         If strRow <> "" Then
             StrData = Split(strRow, "|")
 
-            ' With no '|' the split gives one element. The row is then abandoned after the message
-            ' box, with no list entry, no change to iErrorRow and no change to the faulty-row
-            ' count.
+            ' With no '|' the split gives one element. The row is then counted in iErrorRow and the
+            ' faulty-row count and abandoned after the message box, with no list entry.
             If UBound(StrData) = 0 Then
 
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -258,6 +259,8 @@ ErrTrap:
 
             If UBound(StrData) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 

@@ -17,10 +17,12 @@ Partial Module modGeneral
             If strRow <> "" Then
                 Data = Split(strRow, "|")
 
-                ' A row with no pipe stops here with a message box. The row is never counted as
-                ' failed, and iErrorRow keeps the value the caller passed.
+                ' A row with no pipe stops here with a message box, and the row is counted as
+                ' failed.
                 If UBound(Data) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

@@ -353,10 +353,12 @@ Partial Module modGeneral
 
             strRecs = Split(strRow, "|")
 
-            ' A row with no '|' shows a message box and returns before the logging below, so it
-            ' never reaches lValidateErrorCount or the error list.
+            ' A row with no '|' shows a message box, is counted in lValidateErrorCount and returns
+            ' before the logging below, so it never reaches the error list.
             If (UBound(strRecs) = 0) Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -432,6 +434,8 @@ Errorhandler:
 
                 If (UBound(strRecs) = 0) Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 
@@ -503,6 +507,8 @@ Errorhandler:
 
                 If (UBound(strRecs) = 0) Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 End If
 

@@ -14,10 +14,12 @@ Partial Module modGeneral
         Try
             If strRow <> "" Then
                 arrLine = Split(strRow, "|")
-                ' A row with no pipe only shows a message box and returns before the error tally
-                ' below, so it is not counted in lValidateErrorCount.
+                ' A row with no pipe shows a message box, is counted in lValidateErrorCount and
+                ' returns before the error tally below.
                 If UBound(arrLine) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 ElseIf UBound(arrLine) >= 1 Then
                     ' With the broker postfix option on, the category must exist as
@@ -125,6 +127,8 @@ Partial Module modGeneral
                 arrLine = Split(strRow, "|")
                 If UBound(arrLine) = 0 Then
                     MsgBox("Seperator has to be '|'")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 ElseIf UBound(arrLine) >= 1 Then
                     If arrLine(0) = "" Then

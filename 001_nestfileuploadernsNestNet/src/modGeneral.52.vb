@@ -18,11 +18,13 @@ Partial Module modGeneral
             If strRow = "" Then
             Else
                 strData = Split(strRow, ",")
-                ' A non-empty row with no comma stops with a message box only. iErrorRow and
-                ' lValidateErrorCount are left unchanged and nothing goes to the error list.
+                ' A non-empty row with no comma stops with a message box and is counted in iErrorRow
+                ' and lValidateErrorCount; nothing goes to the error list.
                 If UBound(strData) = 0 Then
                     ' Seperator has not been registered
                     MsgBox("Seperator has to be ','")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Sub
                 Else
                     ' A valid row has exactly seven fields: name, description, exchange, trading
@@ -259,11 +261,13 @@ Partial Module modGeneral
 
             Else
                 strData = Split(strRow, ",")
-                ' Same rule as in CheckDistributionData: no comma means a message box only, with
-                ' no counts changed.
+                ' Same rule as in CheckDistributionData: no comma means a message box and a counted
+                ' error.
                 If UBound(strData) = 0 Then
                     ' Seperator has not been registered
                     MsgBox("Seperator has to be ','")
+                    iErrorRow = iErrorRow + 1
+                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Sub
                 Else
                     If UBound(strData) = 6 Then

@@ -20,10 +20,12 @@ Partial Module modGeneral
         If strRow <> "" Then
             Dim strSplit() As String = Split(strRow, "|")
             Dim i As Integer = 0
-            ' A non-empty row with no '|' stops here, before iErrorRow is reset and before
-            ' iDataRow is counted, so it is counted as neither a data row nor an error row.
+            ' A non-empty row with no '|' is counted as an error row and stops here, before
+            ' iErrorRow is reset and before iDataRow is counted.
             If UBound(strSplit) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             ' The caller's value is discarded for every non-empty row. The empty-row branch below

@@ -36,9 +36,11 @@ Partial Module modGeneral
             'Code Revision 1.1 10/4/2002
             strfields = Split(strRow, "|")
             ' Split always yields at least one element, so a single element means no pipe was
-            ' found. The function leaves here without changing iErrorRow or lValidateErrorCount.
+            ' found. The function counts the error in iErrorRow and lValidateErrorCount and leaves.
             If UBound(strfields) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -208,6 +210,8 @@ theError:
             strfields = Split(strRow, "|")
             If UBound(strfields) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 
@@ -301,6 +305,8 @@ theError:
             strfields = Split(strRow, "|")
             If UBound(strfields) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 

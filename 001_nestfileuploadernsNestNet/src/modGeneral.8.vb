@@ -14,10 +14,12 @@ Partial Module modGeneral
         If strRow <> "" Then
 
             Dim aryRow() As String = Split(strRow, "|")
-            ' UBound 0 means the row has no "|" at all. The function exits at once, so iErrorRow
-            ' and both counters are left untouched.
+            ' UBound 0 means the row has no "|" at all. The function counts the error in iErrorRow
+            ' and lValidateErrorCount and exits at once.
             If UBound(aryRow) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             ' At least 27 fields (indexes 0 to 26) are required. Every field after index 26 is
