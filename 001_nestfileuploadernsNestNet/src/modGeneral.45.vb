@@ -29,11 +29,11 @@ Partial Module modGeneral
                 Dim strLine() As String
                 strLine = Split(strRow, "|")
                 ' Split returns a single element when the row has no '|', so UBound 0 means a
-                ' wrong separator. Exit Function leaves before the logging block, so such a row is
-                ' never added to the error list or to lValidateErrorCount.
+                ' wrong separator. Such a row is counted as an error, so it is added to the error
+                ' list and to lValidateErrorCount.
                 If UBound(strLine) = 0 Then
                     MsgBox("Seperator has to be '|'")
-                    Exit Function
+                    iErrorRow = iErrorRow + 1
                 Else
                     ' UBound >= 3 means at least four fields. Everything from index 3 onward is
                     ' treated as a category name, so a row may carry any number of categories.
