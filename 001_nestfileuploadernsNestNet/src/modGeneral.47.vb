@@ -24,8 +24,7 @@ Partial Module modGeneral
         Dim arr As Object
 
         arr = Split(StrField, "-")
-        ' A field with fewer than three parts is reported here and again by the check below, which
-        ' adds two to iErrorRow.
+        ' A field with fewer than three parts is reported here; the check below skips it.
         If UBound(arr) < 2 Then
             theFileUploadForm.lstValidationError.Items.Add("Date format has to be dd-MMM-yyyy for " & StrFieldName & " in Row" & irow)
             iErrorRow = iErrorRow + 1
@@ -38,7 +37,8 @@ Partial Module modGeneral
         End If
 
 
-        If UBound(arr) <> 2 Then
+        If UBound(arr) < 2 Then
+        ElseIf UBound(arr) <> 2 Then
             theFileUploadForm.lstValidationError.Items.Add("Date format has to be dd-MMM-yyyy for " & StrFieldName & " in Row" & irow)
             iErrorRow = iErrorRow + 1
         ElseIf Len(arr(0)) <> 2 Or Len(arr(1)) <> 3 Or Len(arr(2)) <> 4 Then
@@ -152,7 +152,7 @@ Partial Module modGeneral
 
     'uploading NSE
     Public Function contractmaster()
-        ' Any runtime error jumps to L0 and leaves without a message. This includes a line with
+        ' Any runtime error jumps to L0 and shows its message. This includes a line with
         ' fewer than 69 fields. boolContract then stays unset, and AcceptChanges is skipped for
         ' rows already added.
         On Error GoTo L0
@@ -222,8 +222,10 @@ Partial Module modGeneral
         ContractTable.AcceptChanges()
         boolContract = True
         WriteLog("Contract File Uploaded", "")
-        theFileUploadForm.lstProcessingMsgs.Items.Add("Contract File Uploaded")
+        If Not theFileUploadForm Is Nothing Then theFileUploadForm.lstProcessingMsgs.Items.Add("Contract File Uploaded")
 L0:
+        If Err.Number <> 0 Then MsgBox(Err.Description)
+        If Not sr Is Nothing Then sr.Close()
         Exit Function
     End Function
 
@@ -231,8 +233,8 @@ L0:
     'uploading MCXFO
     Public Function contractmaster_MCXFO()
 
+        Dim sr As StreamReader = Nothing
         Try
-            Dim sr As StreamReader
             Dim strLine As String
             Dim hdrArr() As String
             CreateContracttableMCXFO()
@@ -314,6 +316,8 @@ L0:
             ' The message box is the only report. boolContractMCXFO stays unset, and rows added so
             ' far stay in the table without AcceptChanges.
             MsgBox(ex.Message)
+        Finally
+            If Not sr Is Nothing Then sr.Dispose()
         End Try
 
     End Function
@@ -321,8 +325,8 @@ L0:
 
     'uploading BFO Contract 
     Public Function BFOcontractmaster2()
+        Dim sr As StreamReader = Nothing
         Try
-            Dim sr As StreamReader
             Dim strLine As String
             Dim hdrArr() As String
 
@@ -388,6 +392,8 @@ L0:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If Not sr Is Nothing Then sr.Close()
         End Try
 
     End Function
@@ -395,8 +401,8 @@ L0:
 
     'uploading BCX_CO_Contract.csv
     Public Function BCX_CO_ContractMaster()
+        Dim sr As StreamReader = Nothing
         Try
-            Dim sr As StreamReader
             Dim strLine As String
             Dim hdrArr() As String
 
@@ -483,6 +489,8 @@ L0:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If Not sr Is Nothing Then sr.Close()
         End Try
 
     End Function
@@ -490,8 +498,8 @@ L0:
 
     'uploading co_contract.txt
     Public Function NSE_CO_ContractMaster()
+        Dim sr As StreamReader = Nothing
         Try
-            Dim sr As StreamReader
             Dim strLine As String
             Dim hdrArr() As String
             Dim str1Date As String
@@ -558,6 +566,8 @@ L0:
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If Not sr Is Nothing Then sr.Close()
         End Try
 
     End Function

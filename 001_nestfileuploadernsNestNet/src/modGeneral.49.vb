@@ -65,6 +65,7 @@ Partial Module modGeneral
                 End If
                 strFileLine = objStreamReader.ReadLine
             Loop
+            objStreamReader.Close()
             ' AcceptChanges marks the loaded rows as Unchanged, so the table holds no pending
             ' changes.
             BINXContractTable.AcceptChanges()
@@ -123,6 +124,7 @@ Partial Module modGeneral
                 End If
                 strFileLine = objStreamReader.ReadLine
             Loop
+            objStreamReader.Close()
             SLBMContractTable.AcceptChanges()
             boolSLBMContract = True
             Call WriteLog("SLBM Security File Uploaded", "")
@@ -249,6 +251,7 @@ CL:
                 strFileLine = objStreamReader.ReadLine
 L:
             Loop
+            objStreamReader.Close()
             CrossCurrencyTable.AcceptChanges()
             boolCrossCurrencyt = True
             Call WriteLog("ccrsett_prce File Uploaded", "")
@@ -326,6 +329,7 @@ L:
                 End If
                 strFileLine = objStreamReader.ReadLine
             Loop
+            objStreamReader.Close()
             bse_CDContractTable.AcceptChanges()
             boolContractBSECD = True
             Call WriteLog("bse_cd Contract File Uploaded", "")
@@ -394,6 +398,7 @@ L:
                 End If
                 strFileLine = objStreamReader.ReadLine
             Loop
+            objStreamReader.Close()
             DGCXContractTable.AcceptChanges()
             boolContractDGCX = True
             Call WriteLog("DGCX ContractMaster.csv File Uploaded", "")
@@ -434,6 +439,7 @@ L:
             EquityTable.Rows.Add(drContract)
             strFileLine = objStreamReader.ReadLine
         Loop
+        objStreamReader.Close()
         EquityTable.AcceptChanges()
         boolEquity = True
         Call WriteLog("EQUITY_L.csv File Uploaded", "")
@@ -472,6 +478,7 @@ CL:
             EquityTable.Rows.Add(drContract)
             strFileLine = objStreamReader.ReadLine
         Loop
+        objStreamReader.Close()
         EquityTable.AcceptChanges()
         boolSecurity = True
         Exit Function

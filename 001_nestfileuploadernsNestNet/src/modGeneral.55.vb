@@ -90,6 +90,7 @@ Partial Module modGeneral
                 strNestAttributesAction.Add(ts)
                 ts = st.ReadLine()
             End While
+            st.Close()
         Catch ex As Exception
             MsgBox("AttributesFile " + ex.Message)
         End Try
@@ -175,6 +176,7 @@ Partial Module modGeneral
                 End If
                 ts = st.ReadLine()
             End While
+            st.Close()
         Catch ex As Exception
             MsgBox("NameConvention " + ex.Message)
         End Try
@@ -215,6 +217,7 @@ Partial Module modGeneral
                     ts = st.ReadLine
 
                 End While
+                st.Close()
                 ContractSizeTable.AcceptChanges()
             Else
                 Exit Function
@@ -248,6 +251,7 @@ Partial Module modGeneral
                 End If
                 ts = stBhavCopy.ReadLine()
             End While
+            stBhavCopy.Close()
             BhavcopyTable.AcceptChanges()
 
         Catch ex As Exception
