@@ -75,6 +75,7 @@ Partial Module modGeneral
                 End If
                 filecontent = contractStreamreader.ReadLine
             End While
+            contractStreamreader.Close()
 
             NMCEContractTable.AcceptChanges()
             ' The flag is set only after every line has been read. A missing file, a failed size
@@ -97,7 +98,7 @@ Partial Module modGeneral
 
             CreateNMCEPricetable()
             ' The path comes from the form's first browse box, not from sAppPath, so
-            ' theFileUploadForm must be set before this runs. Otherwise the empty Catch swallows
+            ' theFileUploadForm must be set before this runs. Otherwise the Catch shows
             ' the error and nothing is loaded.
             If System.IO.File.Exists(theFileUploadForm.txtBrowse1.Text) = True Then
                 WriteLog("Uploading the " & theFileUploadForm.txtBrowse1.Text & " File dated " & Format(System.IO.File.GetLastWriteTime(theFileUploadForm.txtBrowse1.Text), "dd-MM-yyyy hh:mm:ss tt"))
@@ -132,18 +133,20 @@ Partial Module modGeneral
 
                 filecontent = contractStreamreader.ReadLine
             End While
+            contractStreamreader.Close()
             ' No loaded flag is kept for the price table.
             NMCEPriceTable.AcceptChanges()
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Function
     Public Function BFOcontractmaster()
+        Dim contractStreamreader As System.IO.StreamReader
         Try
 
             Dim iID As Integer = 0
             Dim filecontent As String
-            Dim contractStreamreader As System.IO.StreamReader
             Dim arr_contract() As String
 
             CreateBFOContracttable()
@@ -165,7 +168,7 @@ Partial Module modGeneral
             While Not filecontent Is Nothing
 
                 arr_contract = Split(filecontent, ",")
-                If UBound(arr_contract) >= 21 Then
+                If UBound(arr_contract) >= 65 Then
                     Dim drBFOContractTable As DataRow
                     drBFOContractTable = BFOContractTable.NewRow()
                     drBFOContractTable("Token") = Trim(arr_contract(0))
@@ -204,11 +207,13 @@ Partial Module modGeneral
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If Not contractStreamreader Is Nothing Then contractStreamreader.Close()
         End Try
     End Function
     ''' <summary>
     ''' Reads every line with no header skip and keeps the raw line in PS03row. Each line needs at
-    ''' least 11 comma-separated fields. There is no Try, so a missing file or a short line raises
+    ''' least 11 comma-separated fields. There is no Catch, so a missing file or a short line raises
     ''' the error to the caller.
     ''' </summary>
     Public Function PS03file(ByVal strfilepath As String)
@@ -220,6 +225,7 @@ Partial Module modGeneral
         CreatePS03table()
 
         contractStreamreader = System.IO.File.OpenText(strfilepath)
+        Try
 
         filecontent = contractStreamreader.ReadLine
 
@@ -236,6 +242,9 @@ Partial Module modGeneral
             filecontent = contractStreamreader.ReadLine
 
         End While
+        Finally
+            contractStreamreader.Close()
+        End Try
         PS03Table.AcceptChanges()
     End Function
 
@@ -298,6 +307,7 @@ Partial Module modGeneral
                 filecontent = contractStreamreader.ReadLine
 
             End While
+            contractStreamreader.Close()
 
             ncdexContractTable.AcceptChanges()
             boolncdexContract = True
@@ -573,6 +583,7 @@ Partial Module modGeneral
                 End If
                 filecontent = contractStreamreader.ReadLine
             End While
+            contractStreamreader.Close()
 
             ACEContractTable.AcceptChanges()
             boolACEContract = True
@@ -621,6 +632,7 @@ Partial Module modGeneral
                 filecontent = contractStreamreader.ReadLine
 
             End While
+            contractStreamreader.Close()
 
             ICEXContractTable.AcceptChanges()
             boolICEXContract = True
