@@ -12,6 +12,7 @@ Partial Module modGeneral
 
     '#####################################################
     Public Function nnfsecurity()
+        Dim sr As StreamReader = Nothing
 
         Try
 
@@ -23,7 +24,6 @@ Partial Module modGeneral
                 End If
             End If
 
-            Dim sr As StreamReader
             Dim strRow As String
             Dim j, k As Integer
             Dim iatpnt As Integer
@@ -88,7 +88,7 @@ Partial Module modGeneral
 
                 SecurityTable.Rows.Add(rowSecurity)
 
-                If Not Trim(strRec(53)) = "" Then
+                If UBound(strRec) >= 53 AndAlso Not Trim(strRec(53)) = "" Then
                     Dim ISINActiveScrip As String
                     ISINActiveScrip = 0
                     ' Same activity tests as ActiveScrip without the BL/field 10 rule; BL rows are
@@ -151,14 +151,16 @@ Partial Module modGeneral
             End If
 
         Catch ex As Exception
+        Finally
+            If Not sr Is Nothing Then sr.Close()
         End Try
 
     End Function
     '##########################################################
     Public Function bse_scrip()
+        Dim sr As StreamReader = Nothing
 
         Try
-            Dim sr As StreamReader
             Dim strRow As String
             Dim strRec() As String
             Dim ClosedItStatus As String
@@ -201,14 +203,16 @@ Partial Module modGeneral
             Call WriteLog("SCRIP.TXT File Uploaded", "")
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If Not sr Is Nothing Then sr.Close()
         End Try
 
     End Function
     '#############################################################################################
     Public Function MCXSX_EQ_ScripMaster()
+        Dim sr As StreamReader = Nothing
 
         Try
-            Dim sr As StreamReader
             Dim Strow As String
             Dim j, k As Integer
             Dim exstr() As String
@@ -277,6 +281,8 @@ Partial Module modGeneral
             Call WriteLog("MCX-SX-EQ_SCRIP.csv File Uploaded", "")
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If Not sr Is Nothing Then sr.Close()
         End Try
 
     End Function
@@ -333,6 +339,7 @@ Partial Module modGeneral
 
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Function
@@ -388,6 +395,7 @@ Partial Module modGeneral
                 End If
 
                 If (UBound(strRecs) >= 4) Then
+                    If UBound(strRecs) = 4 Then ReDim Preserve strRecs(5)
 
                     ' And binds tighter than Or, so this flags a row when exactly one of the
                     ' MCXSX-EQ symbol and series is filled; both blank or both filled passes.
