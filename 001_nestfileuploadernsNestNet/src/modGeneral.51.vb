@@ -276,7 +276,7 @@ Partial Module modGeneral
     ''' Writes one line per array element and replaces any existing file. Returns False if any
     ''' exception occurs.
     ''' </summary>
-    Public Function SaveTextToFile(ByVal arrRow() As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
+    Public Function SaveTextToFile(ByVal arrRow() As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
         Dim i As Long
         Dim filewrite As System.IO.StreamWriter
         Dim bAns As Boolean
@@ -353,6 +353,8 @@ Partial Module modGeneral
         Catch ex As Exception
             WriteLog("MutualFundMaster " & ex.Message)
             Exit Function
+        Finally
+            If FileReader IsNot Nothing Then FileReader.Close()
         End Try
     End Function
     ''' <summary>
@@ -412,6 +414,8 @@ Partial Module modGeneral
             WritetoFullLog("schemecodemaster.txt File Uploaded")
         Catch ex As Exception
             Exit Function
+        Finally
+            If FileReader IsNot Nothing Then FileReader.Close()
         End Try
     End Function
 End Module
