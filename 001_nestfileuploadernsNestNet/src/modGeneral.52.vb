@@ -123,6 +123,13 @@ Partial Module modGeneral
                                 Catch ex As Exception
 
                                 End Try
+                            Else
+                                Dim iSegment As Integer
+                                iSegment = Array.BinarySearch(SegmentList, strData(2))
+                                If iSegment < 0 Then
+                                    theFileUploadForm.lstValidationError.Items.Add("Segment Enabled to be " & strSegmentList & " in Row " & iline)
+                                    iErrorRow = iErrorRow + 1
+                                End If
                             End If
                         Else
                             If strData(2) <> "BOTH" Then
@@ -189,12 +196,12 @@ Partial Module modGeneral
                                         ' and a non-numeric field adds 0. The sum is written back
                                         ' into the String slot, so the running total is kept as
                                         ' text.
-                                        DistributionList.Item(Indx)(1) = Val(DistributionList.Item(Indx)(1)) + Val(strData(6))
+                                        DistributionList.Item(Indx)(1) = (Val(DistributionList.Item(Indx)(1)) + Val(strData(6))).ToString(System.Globalization.CultureInfo.InvariantCulture)
                                         ' Exactly 100 passes. The overflowing row is still added
                                         ' to the total. With 60 then 50 the second row reports
                                         ' 110, and a later 10 for the same key reports 120 as
                                         ' well.
-                                        If DistributionList.Item(Indx)(1) > 100 Then
+                                        If Val(DistributionList.Item(Indx)(1)) > 100 Then
                                             theFileUploadForm.lstValidationError.Items.Add("Volume total Percentage exceeds 100% in Row " & iline)
                                             iErrorRow = iErrorRow + 1
                                         End If
@@ -207,9 +214,17 @@ Partial Module modGeneral
 
                                 If iAdded = False Then
                                     DistributionList.Add(strArr)
+                                    If Val(strData(6)) > 100 Then
+                                        theFileUploadForm.lstValidationError.Items.Add("Volume total Percentage exceeds 100% in Row " & iline)
+                                        iErrorRow = iErrorRow + 1
+                                    End If
                                 End If
                             Else
                                 DistributionList.Add(strArr)
+                                If Val(strData(6)) > 100 Then
+                                    theFileUploadForm.lstValidationError.Items.Add("Volume total Percentage exceeds 100% in Row " & iline)
+                                    iErrorRow = iErrorRow + 1
+                                End If
                             End If
                         End If
                     Else
@@ -393,7 +408,7 @@ Partial Module modGeneral
                                 End Try
                             ElseIf strData(2) <> "BOTH" Then
                                 Dim iDisplay As Integer
-                                ' Unlike CheckDistributionData, this runs for non-DEFAULT rows
+                                ' As in CheckDistributionData, this runs for non-DEFAULT rows
                                 ' whose exchange is not NSE, BSE or BOTH. DEFAULT rows get no
                                 ' segment check here. SegmentList must be sorted for this search
                                 ' too.
@@ -483,9 +498,17 @@ Partial Module modGeneral
 
                                 If iAdded = False Then
                                     DistributionList.Add(strArr)
+                                    If Val(strData(6)) > 100 Then
+                                        theFileUploadForm.lstValidationError.Items.Add("Volume total Percentage exceeds 100% in Row " & iline)
+                                        iErrorRow = iErrorRow + 1
+                                    End If
                                 End If
                             Else
                                 DistributionList.Add(strArr)
+                                If Val(strData(6)) > 100 Then
+                                    theFileUploadForm.lstValidationError.Items.Add("Volume total Percentage exceeds 100% in Row " & iline)
+                                    iErrorRow = iErrorRow + 1
+                                End If
                             End If
                         End If
                     Else
