@@ -22,7 +22,7 @@ Partial Module modGeneral
         Try
             Dim fileArray() As String
             ' Field positions depend on the selected exchange. A row with too few fields throws,
-            ' shows a message box, and lands in neither list.
+            ' shows a message box, and is reported in the error list.
             fileArray = Split(strRow, "|")
             Dim rowFields() As String
             Dim result As String
@@ -60,6 +60,10 @@ Partial Module modGeneral
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            theFileUploadForm.lstValidationError.Items.Add("Error in row " & iline & ": " & ex.Message)
+            theFileUploadForm.lstValidationError.Items.Add(strRow)
+            theFileUploadForm.lstValidationError.Items.Add("------------------------------------------")
+            iErrorRow = iErrorRow + 1
         End Try
 
     End Function
