@@ -338,10 +338,11 @@ Partial Module modGeneral
             Dim sData() As String
             sData = Split(strRow, "|")
 
-            ' A line with no pipe shows a message box and leaves without adding to
-            ' lValidateErrorCount.
+            ' A line with no pipe shows a message box, is counted as an error and leaves.
             If UBound(sData) = 0 Then
                 MsgBox("Seperator has to be '|'")
+                iErrorRow = iErrorRow + 1
+                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             If UBound(sData) >= 1 Or UBound(sData) <= 2 Then
