@@ -50,7 +50,8 @@ Module modGeneral
 
 
         Catch ex As Exception
-
+            WriteLog("Size check of the file " & filename & " failed: " & ex.Message, "")
+            Return False
         End Try
     End Function
 
