@@ -51,6 +51,10 @@ Partial Module modGeneral
                     End If
                     iErrorRow = iErrorRow + 1
                 Case Else
+                    If CheckSpace(Trim(strSplit(0))) = True Then
+                        theFileUploadForm.lstValidationError.Items.Add("AccountId cannot have space in Row" & iline)
+                        iErrorRow = iErrorRow + 1
+                    End If
             End Select
             ' Each UBound guard skips columns a short row lacks. Without it, an out-of-range index
             ' would jump to Err1 and abandon the row.
@@ -218,6 +222,7 @@ Partial Module modGeneral
                             Case "CDSL"
                             Case Else
                                 theFileUploadForm.lstValidationError.Items.Add("Depository to be set to NSDL/CDSL in Row" & iline)
+                                iErrorRow = iErrorRow + 1
                         End Select
                 End Select
             End If
@@ -294,7 +299,7 @@ Partial Module modGeneral
             End If
             ' The event checks run only when all three event columns are non-blank. If any one is
             ' blank, none of them is checked.
-            If UBound(strSplit) >= 40 And UBound(strSplit) <= 42 Then
+            If UBound(strSplit) >= 42 Then
                 If Trim(strSplit(40)) <> "" AndAlso Trim(strSplit(41)) <> "" AndAlso Trim(strSplit(42)) <> "" Then
                     Dim EventSplit() As String = Split(strSplit(40), ",")
                     Dim k As Integer
@@ -354,7 +359,7 @@ Partial Module modGeneral
                         If IsNumeric(strSplit(54)) = False Then
 
                             theFileUploadForm.lstValidationError.Items.Add("Turnover Limit to be Numeric in Row " & iline)
-                            iErrorRow = iErrorRow + 18
+                            iErrorRow = iErrorRow + 1
                         End If
                 End Select
             End If
