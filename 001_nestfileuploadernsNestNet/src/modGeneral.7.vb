@@ -216,7 +216,7 @@ theError:
             End If
 
 
-            If UBound(strfields) >= 1 Then
+            If UBound(strfields) >= 3 Then
 
 
                 If strfields(0) = "" Then
@@ -362,7 +362,7 @@ theError:
                         iErrorRow = iErrorRow + 1
                     Else
 
-                        If Not (Len(strExpart(1)) = 2) Then
+                        If UBound(strExpart) < 1 OrElse Not (Len(strExpart(1)) = 2) Then
                             theFileUploadForm.lstValidationError.Items.Add("Month format has to be MMM-yy for " & iline)
                             iErrorRow = iErrorRow + 1
                         End If
