@@ -153,9 +153,8 @@ Partial Module modGeneral
                     theFileUploadForm.lstValidationError.Items.Add("Decimal Preference field blank in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 End If
-                ' The blank test here is untrimmed while the inner test is trimmed. A PAN of only
-                ' spaces passes both and adds no message.
-                If aryRow(16) = "" Then
+                ' The blank test here is trimmed, so a PAN of only spaces is reported as blank.
+                If Trim(aryRow(16)) = "" Then
                     theFileUploadForm.lstValidationError.Items.Add("PAN Number field is blank in Row" & iline)
                     iErrorRow = iErrorRow + 1
                 Else
@@ -231,8 +230,8 @@ Partial Module modGeneral
                         iErrorRow = iErrorRow + 1
                     End If
                 End If
-                ' Not trimmed, so a role name of spaces passes.
-                If aryRow(24) = "" Then theFileUploadForm.lstValidationError.Items.Add("Role Name cannot be blank in Row" & iline) : iErrorRow = iErrorRow + 1
+                ' Trimmed, so a role name of spaces is reported as blank.
+                If Trim(aryRow(24)) = "" Then theFileUploadForm.lstValidationError.Items.Add("Role Name cannot be blank in Row" & iline) : iErrorRow = iErrorRow + 1
 
                 If aryRow(25) <> "Online-Sqroff" And aryRow(25) <> "Offline-Sqroff" And aryRow(25) <> "Online-NonSqroff" And aryRow(25) <> "Offline-NonSqroff" Then theFileUploadForm.lstValidationError.Items.Add("ClientType-2 to be set to Online-Sqroff/Offline-Sqroff/Online-NonSqroff/Offline-NonSqroff in Row" & iline) : iErrorRow = iErrorRow + 1
 
@@ -340,9 +339,9 @@ Partial Module modGeneral
                     End If
                 End If
 
-                ' Checked only when the row's last field index is between 47 and 49 and all three
+                ' Checked only when the row has fields up to index 49 and all three
                 ' fields are filled. If any one of them is blank, none is checked.
-                If UBound(aryRow) >= 47 And UBound(aryRow) <= 49 Then
+                If UBound(aryRow) >= 49 Then
                     If Trim(aryRow(47)) <> "" AndAlso Trim(aryRow(48)) <> "" AndAlso Trim(aryRow(49)) <> "" Then
                         Dim arr_notif() As String = Split(aryRow(47), ",")
                         Dim j As Integer
