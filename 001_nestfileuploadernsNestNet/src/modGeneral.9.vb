@@ -71,7 +71,7 @@ Partial Module modGeneral
                 Else
                     CheckWidth(strField(1), 100, "AccountName", iline, boolChk)
                 End If
-                If Trim(strField(2)) = "" Then
+                If UBound(strField) < 2 OrElse Trim(strField(2)) = "" Then
                     If boolChk = True Then
                         errTable = ErrorTable.NewRow
                         errTable("ErrorRows") = "1 | UserId field blank in Row " & iline & " | " & strField(0)
@@ -99,7 +99,8 @@ Partial Module modGeneral
                         If UBound(strField) >= 3 Then CheckWidth(strField(3), 20, "BranchID", iline, boolChk)
                     End If
                 End If
-                If strField(4) <> "" Then
+                If UBound(strField) >= 4 AndAlso strField(4) <> "" Then
+                    CheckWidth(strField(4), 12, "Password", iline, boolChk)
                     ' Both values are trimmed before comparing, so surrounding spaces do not hide
                     ' a match with the LoginId.
                     If Trim(strField(2)) = Trim(strField(4)) Then
@@ -112,10 +113,9 @@ Partial Module modGeneral
                         End If
                         iErrorRow = iErrorRow + 1
                     End If
-                Else
-                    CheckWidth(strField(4), 12, "Password", iline, boolChk)
                 End If
-                If strField(5) <> "" Then
+                If UBound(strField) >= 5 AndAlso strField(5) <> "" Then
+                    CheckWidth(strField(5), 12, "Password", iline, boolChk)
                     ' The transaction password is compared to the LoginId in the same trimmed way
                     ' as the password.
                     If Trim(strField(2)) = Trim(strField(5)) Then
@@ -128,8 +128,6 @@ Partial Module modGeneral
                         End If
                         iErrorRow = iErrorRow + 1
                     End If
-                Else
-                    CheckWidth(strField(5), 12, "Password", iline, boolChk)
                 End If
                 If UBound(strField) >= 6 Then
                     If Trim(strField(6)) = "" And ModifyType <> "Modify" Then
@@ -191,16 +189,22 @@ Partial Module modGeneral
                     End If
                 End If
                 'DPAccountPANNo - 16
-                If Trim(strField(16)) <> "" Then
+                If UBound(strField) >= 16 AndAlso Trim(strField(16)) <> "" Then
                     ' From here on, several checks list their error on the form only, never in
                     ' ErrorTable, whatever boolChk is. They still raise iErrorRow.
                     If PAN_validation(strField(16)) = False Then
-                        theFileUploadForm.lstValidationError.Items.Add("PAN number entered is invalid in Row" & iline)
+                        If boolChk = True Then
+                            errTable = ErrorTable.NewRow
+                            errTable("ErrorRows") = "1 | PAN number entered is invalid in Row" & iline & " | " & strField(0)
+                            ErrorTable.Rows.Add(errTable)
+                        Else
+                            theFileUploadForm.lstValidationError.Items.Add("PAN number entered is invalid in Row" & iline)
+                        End If
                         iErrorRow = iErrorRow + 1
                     End If
                 End If
                 If UBound(strField) >= 17 Then
-                    If Trim(strField(17)) = "" And ModifyType <> "Modify" Then 'BPPlusClientType
+                    If Trim(strField(17)) <> "" Or ModifyType <> "Modify" Then 'BPPlusClientType
                         If strField(17) <> "NRI" And strField(17) <> "NI" And strField(17) <> "I" And strField(17) <> "FN" Then
                             If boolChk = True Then
                                 errTable = ErrorTable.NewRow
@@ -219,7 +223,7 @@ Partial Module modGeneral
                     End If
                 End If
                 If UBound(strField) >= 22 Then
-                    If Trim(strField(22)) = "" And ModifyType <> "Modify" Then
+                    If Trim(strField(22)) <> "" Or ModifyType <> "Modify" Then
                         If strField(22) <> "A" And strField(22) <> "D" And strField(22) <> "S" And strField(22) <> "Q" Then
                             If boolChk = True Then
                                 errTable = ErrorTable.NewRow
@@ -239,7 +243,7 @@ Partial Module modGeneral
                     End If
                 End If
                 If UBound(strField) >= 25 Then
-                    If Trim(strField(25)) = "" And ModifyType <> "Modify" Then 'OfflineClientType
+                    If Trim(strField(25)) <> "" Or ModifyType <> "Modify" Then 'OfflineClientType
                         If strField(25) <> "Online-Sqroff" And strField(25) <> "Offline-Sqroff" And strField(25) <> "Online-NonSqroff" And strField(25) <> "Offline-NonSqroff" Then
                             If boolChk = True Then
                                 errTable = ErrorTable.NewRow
@@ -253,7 +257,7 @@ Partial Module modGeneral
                     End If
                 End If
                 If UBound(strField) >= 26 Then
-                    If Trim(strField(26)) = "" And ModifyType <> "Modify" Then
+                    If Trim(strField(26)) <> "" Or ModifyType <> "Modify" Then
                         ClientType11_13 = Split(strField(26), ",")
                         If UBound(ClientType11_13) = 0 Then
                             If strField(26) <> "TWS" And strField(26) <> "WEB" And strField(26) <> "WEBS" And strField(26) <> "WEBE" And strField(26) <> "MOB" And strField(26) <> "COMAPI" And strField(26) <> "AMB" And strField(26) <> "XMLAPI" And strField(26) <> "JAPI" And strField(26) <> "COMAPIA" Then
@@ -452,9 +456,9 @@ Partial Module modGeneral
                     End If
                 End If
 
-                ' This block is checked only when the last index is exactly 82, 83 or 84. A row
-                ' that also carries field 85 skips these checks.
-                If UBound(strField) = 84 Or UBound(strField) = 83 Or UBound(strField) = 82 Then
+                ' This block is checked only when the row reaches field 84. Shorter rows skip
+                ' these checks.
+                If UBound(strField) >= 84 Then
                     ' AndAlso stops at the first blank. All three notification fields must be
                     ' non-blank before any of them is validated.
                     If Trim(strField(82)) <> "" AndAlso Trim(strField(83)) <> "" AndAlso Trim(strField(84)) <> "" Then
