@@ -158,7 +158,7 @@ Partial Module modRequest
             Next
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
