@@ -56,18 +56,18 @@ Partial Module modRequest
 
                 If strAdd = "Add" Then
 
-                    If UBound(arrInfo) > 0 Then
+                    If UBound(arrInfo) >= 0 Then
                         If Trim(arrInfo(0)) <> "" Then
                             objNm.OMaddData(31003, Trim(arrInfo(0)))    'User Id
                         End If
                     End If
-                    If UBound(arrInfo) > 1 Then
+                    If UBound(arrInfo) >= 1 Then
                         If Trim(arrInfo(1)) <> "" Then
                             objNm.OMaddData(30001, Trim(arrInfo(1)))   'First Name
                         End If
                     End If
 
-                    If UBound(arrInfo) > 2 Then
+                    If UBound(arrInfo) >= 2 Then
                         If Trim(arrInfo(2)) <> "" Then
                             If theFileUploadForm.chkPostFixBroker.Checked = True Then
                                 ' With the postfix option the last name is upper-cased and
