@@ -138,9 +138,9 @@ Partial Module modRequest
             End If
 los:
         Next
-        ' om_count drops by one here however many rows were skipped.
+        ' om_count drops here by the number of rows that were skipped.
         If Client_Approvedcount > 0 Then
-            om_count = om_count - 1
+            om_count = om_count - Client_Approvedcount
             WriteLog("Buy and Sell Qty are ZERO in " & Client_Approvedcount & " rows", "")
         End If
     End Function
