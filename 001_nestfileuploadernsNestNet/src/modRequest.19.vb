@@ -56,6 +56,10 @@ Partial Module modRequest
                 theFileUploadForm.lstValidationError.Items.Add("Buy and Sell Qty are ZERO")
                 theFileUploadForm.lstValidationError.Items.Add(theFileUploadForm.lstValidationFine.Items.Item(i))
                 theFileUploadForm.lstValidationError.Items.Add("----------------------------------------------")
+                If (i + 1) = total Then
+                    UpdateLog(i & "," & total)
+                    WritetoFullLog("Upload")
+                End If
                 GoTo Skiprecord
             End If
 

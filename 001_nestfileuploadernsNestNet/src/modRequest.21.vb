@@ -39,6 +39,10 @@ Partial Module modRequest
                 theFileUploadForm.lstValidationError.Items.Add("Buy and Sell Qty are ZERO")
                 theFileUploadForm.lstValidationError.Items.Add(theFileUploadForm.lstValidationFine.Items(rowCount))
                 theFileUploadForm.lstValidationError.Items.Add("----------------------------------------------")
+                If rowCount + 1 = icount Then
+                    UpdateLog(rowCount & "," & icount)
+                    WritetoFullLog("Upload")
+                End If
             Else
                 ' Futures are matched with strike -1 and option type "XX" in place of the file's
                 ' fields 8 and 9. The contract table must hold futures under those values, or no
@@ -302,6 +306,10 @@ Partial Module modRequest
                 theFileUploadForm.lstValidationError.Items.Add("Buy and Sell Qty are ZERO")
                 theFileUploadForm.lstValidationError.Items.Add(theFileUploadForm.lstValidationFine.Items(rowCount))
                 theFileUploadForm.lstValidationError.Items.Add("----------------------------------------------")
+                If rowCount + 1 = icount Then
+                    UpdateLog(rowCount & "," & icount)
+                    WritetoFullLog("Upload")
+                End If
             Else
                 If Mid(arrNEWdata(5), 1, 3) = "FUT" Then
                     strExpiry = -1
