@@ -550,9 +550,10 @@ Partial Module modRequest
                     Next
                 End If
                 ' Tag 64056 falls back to UserIdBroker unless a SUPER_ADMIN row supplies column
-                ' 33. For Modify, column 33 itself goes through the generic mapping above.
+                ' 33. For Modify, column 33 itself goes through the generic mapping above. For Add,
+                ' a row reaching column 33 already set the tag in the loop.
                 If UBound(mVarUserSplit) >= 33 Then
-                    If Str_UserType = "SUPER_ADMIN" And Trim(mVarUserSplit(33)) <> "" Then
+                    If (Str_UserType = "SUPER_ADMIN" And Trim(mVarUserSplit(33)) <> "") Or strAdd = "Add" Then
                     Else
                         routemsg.OMaddData(64056, UserIdBroker)
                     End If
