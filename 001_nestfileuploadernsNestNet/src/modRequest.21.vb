@@ -63,23 +63,23 @@ Partial Module modRequest
                     '=====Price Num Denom Percise============================
                     Dim iPriceNum, iPriceDen, iGenNum, iGenDen As Double
                     Dim iPrecise As Integer
-                    If drContractRow(0)("PriceNum") = "" Or drContractRow(0)("PriceNum") = 0 Then
+                    If drContractRow(0)("PriceNum") = "" OrElse drContractRow(0)("PriceNum") = 0 Then
                         iPriceNum = 1
                     Else
                         iPriceNum = drContractRow(0)("PriceNum")
                     End If
-                    If drContractRow(0)("PriceDen") = "" Or drContractRow(0)("PriceDen") = 0 Then
+                    If drContractRow(0)("PriceDen") = "" OrElse drContractRow(0)("PriceDen") = 0 Then
                         iPriceDen = 1
                     Else
                         iPriceDen = drContractRow(0)("PriceDen")
                     End If
 
-                    If drContractRow(0)("GeneralNum") = "" Or drContractRow(0)("GeneralNum") = 0 Then
+                    If drContractRow(0)("GeneralNum") = "" OrElse drContractRow(0)("GeneralNum") = 0 Then
                         iGenNum = 1
                     Else
                         iGenNum = drContractRow(0)("GeneralNum")
                     End If
-                    If drContractRow(0)("GeneralDen") = "" Or drContractRow(0)("GeneralDen") = 0 Then
+                    If drContractRow(0)("GeneralDen") = "" OrElse drContractRow(0)("GeneralDen") = 0 Then
                         iGenDen = 1
                     Else
                         iGenDen = drContractRow(0)("GeneralDen")
@@ -87,7 +87,7 @@ Partial Module modRequest
 
                     ' An empty or zero Precision becomes 1, so prices from such contracts are
                     ' scaled by 10.
-                    If drContractRow(0)("Precision") = "" Or drContractRow(0)("Precision") = 0 Then
+                    If drContractRow(0)("Precision") = "" OrElse drContractRow(0)("Precision") = 0 Then
                         iPrecise = 1
                     Else
                         iPrecise = drContractRow(0)("Precision")
@@ -205,29 +205,29 @@ Partial Module modRequest
                     '=====Price Num Denom Percise============================
                     Dim iPriceNum, iPriceDen, iGenNum, iGenDen As Double
                     Dim iPrecise As Integer
-                    If drContractRow(0)("PriceNum") = "" Or drContractRow(0)("PriceNum") = 0 Then
+                    If drContractRow(0)("PriceNum") = "" OrElse drContractRow(0)("PriceNum") = 0 Then
                         iPriceNum = 1
                     Else
                         iPriceNum = drContractRow(0)("PriceNum")
                     End If
-                    If drContractRow(0)("PriceDen") = "" Or drContractRow(0)("PriceDen") = 0 Then
+                    If drContractRow(0)("PriceDen") = "" OrElse drContractRow(0)("PriceDen") = 0 Then
                         iPriceDen = 1
                     Else
                         iPriceDen = drContractRow(0)("PriceDen")
                     End If
 
-                    If drContractRow(0)("GeneralNum") = "" Or drContractRow(0)("GeneralNum") = 0 Then
+                    If drContractRow(0)("GeneralNum") = "" OrElse drContractRow(0)("GeneralNum") = 0 Then
                         iGenNum = 1
                     Else
                         iGenNum = drContractRow(0)("GeneralNum")
                     End If
-                    If drContractRow(0)("GeneralDen") = "" Or drContractRow(0)("GeneralDen") = 0 Then
+                    If drContractRow(0)("GeneralDen") = "" OrElse drContractRow(0)("GeneralDen") = 0 Then
                         iGenDen = 1
                     Else
                         iGenDen = drContractRow(0)("GeneralDen")
                     End If
 
-                    If drContractRow(0)("Precision") = "" Or drContractRow(0)("Precision") = 0 Then
+                    If drContractRow(0)("Precision") = "" OrElse drContractRow(0)("Precision") = 0 Then
                         iPrecise = 1
                     Else
                         iPrecise = drContractRow(0)("Precision")
