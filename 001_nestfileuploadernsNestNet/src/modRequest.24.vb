@@ -53,10 +53,10 @@ Partial Module modRequest
                 If (Val(strArr(24)) = 0 And Val(strArr(26)) = 0) Then
                     filterCount = filterCount + 1
                 Else
-                    If Mid(strArr(5), 1, 3) = "FUT" Then
+                    If Mid(Trim(strArr(5)), 1, 3) = "FUT" Then
                         strStrikePrice = -1
                         strArr(9) = "XX"
-                    ElseIf Mid(strArr(5), 1, 3) = "OPT" Then
+                    ElseIf Mid(Trim(strArr(5)), 1, 3) = "OPT" Then
                         ' Val gives a Double, and assigning it to a Long rounds to the nearest
                         ' whole number, so a strike of 1250.5 becomes 125050.
                         strStrikePrice = Val(strArr(8)) * 100
@@ -209,10 +209,10 @@ Partial Module modRequest
                 If (Val(strArr(24)) = 0 And Val(strArr(26)) = 0) Then
                     Continue For
                 End If
-                If Mid(strArr(5), 1, 3) = "FUT" Then
+                If Mid(Trim(strArr(5)), 1, 3) = "FUT" Then
                     strStrikePrice = -1
                     strArr(9) = "XX"
-                ElseIf Mid(strArr(5), 1, 3) = "OPT" Then
+                ElseIf Mid(Trim(strArr(5)), 1, 3) = "OPT" Then
                     strStrikePrice = Val(strArr(8)) * 100
                 End If
                 If Mid(Trim(strArr(5)), 1, 3) = "FUT" Then
@@ -331,10 +331,10 @@ Partial Module modRequest
                 If (Val(strArr(24)) = 0 And Val(strArr(26)) = 0) Then
                     filterCount = filterCount + 1
                 Else
-                    If Mid(strArr(5), 1, 3) = "FUT" Then
+                    If Mid(Trim(strArr(5)), 1, 3) = "FUT" Then
                         strStrikePrice = -1
                         strArr(9) = "XX"
-                    ElseIf Mid(strArr(5), 1, 3) = "OPT" Then
+                    ElseIf Mid(Trim(strArr(5)), 1, 3) = "OPT" Then
                         strStrikePrice = Val(strArr(8)) * 100
                     End If
                     If Mid(Trim(strArr(5)), 1, 3) = "FUT" Then
