@@ -203,7 +203,7 @@ Partial Module modRequest
                     ' CDbl throws on blank or non-numeric text, unlike Val. That exception is
                     ' caught below and stops every remaining row. The scale here is 10^4, so 12.5
                     ' becomes 125000.
-                    Strikeprice = CDbl(LineArray(8)) * (10 ^ pricefigure)
+                    If Mid((Trim(LineArray(5))), 1, 3) <> "FUT" Then Strikeprice = CDbl(LineArray(8)) * (10 ^ pricefigure)
 
 
                     If Mid((Trim(LineArray(5))), 1, 3) = "FUT" Then
@@ -366,7 +366,7 @@ Partial Module modRequest
                     pricefigure = 4
                     ' Scaled by 10^4 to match the StrikePrice column. Non-numeric text throws and
                     ' aborts the remaining rows.
-                    Strikeprice = CDbl(LineArray(8)) * (10 ^ pricefigure)
+                    If Mid((Trim(LineArray(5))), 1, 3) <> "FUT" Then Strikeprice = CDbl(LineArray(8)) * (10 ^ pricefigure)
 
 
                     If Mid((Trim(LineArray(5))), 1, 3) = "FUT" Then
