@@ -341,9 +341,9 @@ endingLoop:
             strContractCode = Trim(strTemp(7))
 
             If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                ' Only 54001 is upper-cased here, and the account in 64050 keeps the file's case.
+                ' Both 54001 and the account in 64050 are upper-cased here.
                 Call oNm.OMaddData(54001, Trim(UCase(strTemp(3))) & "-" & BrokerCode)
-                Call oNm.OMaddData(64050, "account-" & Trim(strTemp(3)) & "-" & BrokerCode)
+                Call oNm.OMaddData(64050, "account-" & Trim(UCase(strTemp(3))) & "-" & BrokerCode)
             Else
                 Call oNm.OMaddData(54001, Trim(UCase(strTemp(3))))
                 Call oNm.OMaddData(64050, "account-" & Trim(UCase(strTemp(3))))
