@@ -239,7 +239,7 @@ Partial Module modRequest
 
             dtatbl = FilesTable.Select()
 
-            initmsgseq = dtatbl.Length - 1
+            initmsgseq = dtatbl.Length
 
         ElseIf strAutoLoad = False Then
 
@@ -534,11 +534,11 @@ Partial Module modRequest
 
                 End If
 
-                ' With a column 33 override nothing is added here; otherwise UserIdBroker is added
-                ' as 64056.
+                ' With a column 33 override nothing is added here; otherwise, outside Add mode
+                ' (whose loop already added it), UserIdBroker is added as 64056.
                 If UBound(arrtarget) >= 33 AndAlso Str_UserType = "SUPER_ADMIN" AndAlso Trim(arrtarget(33)) <> "" Then
 
-                Else
+                ElseIf strAdd <> "Add" Then
 
                     OMNM2.OMaddData(64056, UserIdBroker)
 
