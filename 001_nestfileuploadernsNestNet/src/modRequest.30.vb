@@ -263,7 +263,7 @@ Partial Module modRequest
                 End If
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
                     oNm1.OMaddData(54001, Trim(UCase(arrTranLine(1))) & "-" & BrokerCode)
-                    oNm1.OMaddData(64050, "account" & "-" & Trim(arrTranLine(1)) & "-" & BrokerCode)
+                    oNm1.OMaddData(64050, "account" & "-" & Trim(UCase(arrTranLine(1))) & "-" & BrokerCode)
                 Else
                     oNm1.OMaddData(54001, Trim(UCase(arrTranLine(1))))
                     oNm1.OMaddData(64050, "account" & "-" & Trim(UCase(arrTranLine(1))))
@@ -344,10 +344,10 @@ Partial Module modRequest
                 Dim arrTranLine() As String = Split(FO_posline, "|")
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
                     oNm1.OMaddData(54001, Trim(UCase(arrTranLine(4))) & "-" & BrokerCode)
-                    oNm1.OMaddData(64050, "account" & "-" & Trim(arrTranLine(4)) & "-" & BrokerCode)
+                    oNm1.OMaddData(64050, "account" & "-" & Trim(UCase(arrTranLine(4))) & "-" & BrokerCode)
                 Else
                     oNm1.OMaddData(54001, Trim(UCase(arrTranLine(4))))
-                    oNm1.OMaddData(64050, "account" & "-" & Trim(arrTranLine(4)))
+                    oNm1.OMaddData(64050, "account" & "-" & Trim(UCase(arrTranLine(4))))
 
                 End If
 
@@ -434,7 +434,7 @@ Partial Module modRequest
             Dim arrTranLine() As String = Split(FO_posline, "|")
             If theFileUploadForm.chkPostFixBroker.Checked = True Then
                 oNm1.OMaddData(54001, Trim(UCase(arrTranLine(4))) & "-" & BrokerCode)
-                oNm1.OMaddData(64050, "account" & "-" & Trim(arrTranLine(4)) & "-" & BrokerCode)
+                oNm1.OMaddData(64050, "account" & "-" & Trim(UCase(arrTranLine(4))) & "-" & BrokerCode)
             Else
                 oNm1.OMaddData(54001, Trim(arrTranLine(4)))
                 oNm1.OMaddData(64050, "account" & "-" & Trim(arrTranLine(4)))
