@@ -314,12 +314,11 @@ Partial Module modRequest
                     End If
                 End If
                 'ADDING TOKEN USING INSTRUMENT DETAIL
-                If UBound(strRMSLimit) > 19 Then
-                    ' This check only looks past index 19, yet the lookups below read indexes 45
-                    ' to 49. A line with a non-blank field 19 and a matching exchange must
-                    ' therefore have at least 50 fields (47 for NSE CASH). A shorter line raises
-                    ' an exception, which ends the whole upload.
-                    If Trim(strRMSLimit(19)) <> "" Then
+                If UBound(strRMSLimit) >= 46 Then
+                    ' The lookups below read indexes 45 to 49. NSE CASH needs at least 47 fields
+                    ' and the other exchanges at least 50. A shorter line skips the lookup. The
+                    ' lookup runs only when field 19 is blank.
+                    If Trim(strRMSLimit(19)) = "" Then
                         Dim strToken As String = ""
 
                         ' Exchange and segment are compared untrimmed and case-sensitively, unlike
@@ -330,7 +329,7 @@ Partial Module modRequest
                                     strToken = GetToken("NSE", Trim(strRMSLimit(45)), Trim(strRMSLimit(46)), "", "", 0, "", "", "", "", "", "")
                                 End If
                             End If
-                        ElseIf strRMSLimit(1) = "NSE" And strRMSLimit(2) = "FO" Then
+                        ElseIf strRMSLimit(1) = "NSE" And strRMSLimit(2) = "FO" And UBound(strRMSLimit) >= 49 Then
 
                             If Trim(strRMSLimit(45)) <> "" Then
                                 If Trim(strRMSLimit(46)) <> "" Then
@@ -346,7 +345,7 @@ Partial Module modRequest
                                     End If
                                 End If
                             End If
-                        ElseIf strRMSLimit(1) = "NCX" Then
+                        ElseIf strRMSLimit(1) = "NCX" And UBound(strRMSLimit) >= 49 Then
                             If Trim(strRMSLimit(45)) <> "" Then
                                 If Trim(strRMSLimit(46)) <> "" Then
                                     If Trim(strRMSLimit(47)) <> "" Then
@@ -366,7 +365,7 @@ Partial Module modRequest
                                     End If
                                 End If
                             End If
-                        ElseIf strRMSLimit(1) = "MCX" Then
+                        ElseIf strRMSLimit(1) = "MCX" And UBound(strRMSLimit) >= 49 Then
                             If Trim(strRMSLimit(45)) <> "" Then
                                 If Trim(strRMSLimit(46)) <> "" Then
                                     If Trim(strRMSLimit(47)) <> "" Then
@@ -384,8 +383,8 @@ Partial Module modRequest
                                 End If
                             End If
                         End If
-                        ' A found token is added under 10100 after any raw field 19 value, so such
-                        ' a request can carry two 10100 entries.
+                        ' A found token is added under 10100 only when field 19 was blank, so a
+                        ' request carries at most one 10100 entry.
                         If strToken <> "" Then
                             oCtRQMsg.OMaddData(10100, Trim(strToken))
                         End If
