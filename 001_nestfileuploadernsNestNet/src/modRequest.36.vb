@@ -243,7 +243,7 @@ Partial Module modRequest
                     End If
                     If File_To_DataTable.Rows(i).Item(77) >= 31 Then
                         If Trim(File_To_DataTable.Rows(i).Item(31)) <> "" Then
-                            msg.OMaddData(64035, Val(File_To_DataTable.Rows(i).Item(31) * Val(File_To_DataTable.Rows(i).Item(32))))
+                            msg.OMaddData(64035, Val(File_To_DataTable.Rows(i).Item(31)) * Val(File_To_DataTable.Rows(i).Item(32)))
                         End If
                     End If
                     If File_To_DataTable.Rows(i).Item(77) >= 32 AndAlso Trim(File_To_DataTable.Rows(i).Item(32)) <> "" Then
@@ -285,7 +285,7 @@ Partial Module modRequest
                     End If
                     If File_To_DataTable.Rows(i).Item(77) >= 39 Then
                         If Trim(File_To_DataTable.Rows(i).Item(39)) <> "" Then
-                            msg.OMaddData(64466, Trim(File_To_DataTable.Rows(i).Item(39)) * Val(File_To_DataTable.Rows(i).Item(40)))
+                            msg.OMaddData(64466, Val(File_To_DataTable.Rows(i).Item(39)) * Val(File_To_DataTable.Rows(i).Item(40)))
                         End If
                     End If
                     If File_To_DataTable.Rows(i).Item(77) >= 40 Then
