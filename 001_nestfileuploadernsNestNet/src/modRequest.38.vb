@@ -35,13 +35,13 @@ Partial Module modRequest
                 Dim nestMessage As OMNM = New OMNM(nestRequest.OMgetRqMsg())
 
 
-                ' Only the first three characters of column 3 decide between futures and options.
+                ' Only the first three characters of column 2 decide between futures and options.
                 ' A futures contract is matched with a strike of -1.
-                If (Mid(lineString(3), 1, 3) = "FUT") Then
+                If (Mid(lineString(2), 1, 3) = "FUT") Then
 
                     QtyFreeze = -1
 
-                ElseIf (Mid(lineString(3), 1, 3) = "OPT") Then
+                ElseIf (Mid(lineString(2), 1, 3) = "OPT") Then
 
                     ' Option strikes are scaled by 100 and stored as a Long. For example, a strike
                     ' of 1234.5 becomes 123450.
