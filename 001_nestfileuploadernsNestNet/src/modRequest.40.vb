@@ -149,9 +149,8 @@ Partial Module modRequest
                         ' Column 9 is read as day/month/year, so parts 0, 1 and 2 are the day,
                         ' month and year.
                         strExpiryDate = Split(Trim(modDataset.File_To_DataTable.Rows(value)(9)), "/")
-                        ' A bad date only shows a message here and leaves convert_date unset.
-                        ' CDate below then throws, and the outer handler ends the loop, so later
-                        ' rows are not sent.
+                        ' A bad date shows a message here and the row is skipped and taken off
+                        ' om_count. Later rows are still sent.
                         Try
                             date_time = New Date(CInt(strExpiryDate(2)), CInt(twoDigit(strExpiryDate(1))), CInt(twoDigit(strExpiryDate(0))))
                             ' This turns the date into text in the current culture. CDate below
@@ -159,6 +158,8 @@ Partial Module modRequest
                             convert_date = date_time
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            om_count = om_count - 1
+                            Continue For
                         End Try
 
                         ' BFO sends getDateBOE unchanged. MCX and MCXSX add 106199. All other
