@@ -90,8 +90,8 @@ Partial Module modRequest
                         date1 = Split(Trim(File_To_DataTable.Rows(intCounter).Item(7)), "/")
                         Dim dateFinal As String
 
-                        ' If the date cannot be built, the message is shown but dateFinal stays
-                        ' Nothing, so the CDate below fails and the outer Catch ends the upload.
+                        ' If the date cannot be built, the message is shown and this row is not
+                        ' sent and is taken off om_count, while the remaining rows continue.
                         Try
                             Dim dt1 As New DateTime(date1(2), twoDigit(date1(1)), twoDigit(date1(0)))
                             ' The date goes to a String and back through CDate, and both steps use
@@ -99,6 +99,8 @@ Partial Module modRequest
                             dateFinal = dt1
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            om_count = om_count - 1
+                            Continue For
                         End Try
 
 
@@ -176,9 +178,9 @@ Partial Module modRequest
                     If UBound(scripgroups) >= 0 Then
                         For co = 0 To UBound(scripgroups)
                             If Trim(scripgroups(co)) <> "" Then
-                                ' The entry is sent untrimmed, so spaces after a comma reach the
+                                ' The entry is trimmed, so spaces after a comma do not reach the
                                 ' server.
-                                omNm_Tag_Address_FU.OMaddData(64283, scripgroups(co))
+                                omNm_Tag_Address_FU.OMaddData(64283, Trim(scripgroups(co)))
                             End If
                         Next co
                     End If
@@ -294,6 +296,8 @@ Partial Module modRequest
                             dateFinal = dt1
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            om_count = om_count - 1
+                            Continue For
                         End Try
                         ' Uses the same expiry offsets per segment as ReqStrategyAddScripGroup,
                         ' and every segment other than BFO, MCX and MCXSX takes the last branch.
