@@ -13,6 +13,7 @@ Partial Module modRequest
             Dim oGroupKey As New Object
             Dim IntRowUpls As Integer, IntRowCnt1 As Double
             Dim i As Integer
+            Dim IntRowsSent As Integer = 0
             Dim strValues As String
             Dim strSplitVal() As String
             Dim strToken As String
@@ -91,9 +92,10 @@ Partial Module modRequest
                 oNetPosition.OMaddData(Data.Fields.om_text, i & "," & IntRowUpls)
                 Dim oResponse As OMRequest = oNestNexusEngine.addRq(oNetPosition, oCallBack, oGroupKey)
                 oNetPosition = Nothing
+                IntRowsSent += 1
 DoneNext:
             Next
-            WriteLog(theFileUploadForm.cboOptions.Text & " : " & i & " Rows Uploaded", "")
+            WriteLog(theFileUploadForm.cboOptions.Text & " : " & IntRowsSent & " Rows Uploaded", "")
         Catch ex As Exception
             ' Any exception stops the upload at the current row. Rows already passed to addRq
             ' stay queued, and the remaining rows are not sent.
