@@ -121,25 +121,25 @@ Partial Module modRequest
 
                         ' Blank or zero scaling values become 1, so the price divisors below are
                         ' never zero.
-                        If (datarow_n(0).Item("PriceNum") = "" Or datarow_n(0).Item("PriceNum") = 0) Then
+                        If (datarow_n(0).Item("PriceNum") = "" OrElse datarow_n(0).Item("PriceNum") = 0) Then
                             l_PNum = 1
                         Else
                             l_PNum = CDbl(datarow_n(0).Item("PriceNum"))
                         End If
 
-                        If (datarow_n(0).Item("PriceDen") = "" Or datarow_n(0).Item("PriceDen") = 0) Then
+                        If (datarow_n(0).Item("PriceDen") = "" OrElse datarow_n(0).Item("PriceDen") = 0) Then
                             l_PDen = 1
                         Else
                             l_PDen = CDbl(datarow_n(0).Item("PriceDen"))
                         End If
 
-                        If (datarow_n(0).Item("GeneralNum") = "" Or datarow_n(0).Item("GeneralNum") = 0) Then
+                        If (datarow_n(0).Item("GeneralNum") = "" OrElse datarow_n(0).Item("GeneralNum") = 0) Then
                             l_GNum = 1
                         Else
                             l_GNum = CDbl(datarow_n(0).Item("GeneralNum"))
                         End If
 
-                        If (datarow_n(0).Item("GeneralDen") = "" Or datarow_n(0).Item("GeneralDen") = 0) Then
+                        If (datarow_n(0).Item("GeneralDen") = "" OrElse datarow_n(0).Item("GeneralDen") = 0) Then
                             l_GDen = 1
                         Else
                             l_GDen = CDbl(datarow_n(0).Item("GeneralDen"))
