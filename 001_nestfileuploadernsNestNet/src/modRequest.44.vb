@@ -181,10 +181,10 @@ Partial Module modRequest
 
                     End If
                 End If
-                Dim dr() As DataRow
+                Dim dr() As DataRow = Nothing
                 tempToken = ""
-                ' Column 1 must be one of these six segments, because dr is only assigned inside
-                ' these branches.
+                ' dr is only assigned inside these branches, so a row whose column 1 is none of
+                ' these six segments finds no contract.
                 If strvalues1(1) = "nse_fo" Then
                     dr = modDataset.ContractTable.Select("InstrumentName='" & Trim(strvalues1(3)) & " ' AND Symbol='" & Trim(strvalues1(2)) & "' AND ExpiryDate='" & Trim(strvalues1(4)) & "' AND StrikePrice ='" & Val(strikeprice) & "' and OptionType='" & Trim(strvalues1(6)) & "'")
                 ElseIf strvalues1(1) = "ncx_fo" Then
@@ -199,29 +199,29 @@ Partial Module modRequest
                     dr = modDataset.NSELContractTable.Select("InstrumentName='" & Trim(strvalues1(3)) & " ' AND Symbol='" & Trim(strvalues1(2)) & "'")
                 End If
 
-                If dr.Length > 0 Then
+                If dr IsNot Nothing AndAlso dr.Length > 0 Then
                     tempToken = dr(0).Item("Token").ToString()
                     If strvalues1(1) = "mcx_fo" Or strvalues1(1) = "ncx_fo" Or strvalues1(1) = "mcx_sx" Or strvalues1(1) = "nsel_sm" Then
                         lotsize = dr(0).Item("LotSize")
                         ' A blank or zero divisor field falls back to 1, which keeps the price
                         ' division below from dividing by zero.
-                        If dr(0).Item("PriceNum") = "" Or dr(0).Item("PriceNum") = 0 Then
+                        If dr(0).Item("PriceNum").ToString() = "" OrElse dr(0).Item("PriceNum") = 0 Then
                             pos1 = 1
                         Else
                             pos1 = dr(0).Item("PriceNum")
                         End If
-                        If dr(0).Item("PriceDen") = "" Or dr(0).Item("PriceDen") = 0 Then
+                        If dr(0).Item("PriceDen").ToString() = "" OrElse dr(0).Item("PriceDen") = 0 Then
                             pos2 = 1
                         Else
                             pos2 = dr(0).Item("PriceDen")
                         End If
 
-                        If dr(0).Item("GeneralNum") = "" Or dr(0).Item("GeneralNum") = 0 Then
+                        If dr(0).Item("GeneralNum").ToString() = "" OrElse dr(0).Item("GeneralNum") = 0 Then
                             pos3 = 1
                         Else
                             pos3 = dr(0).Item("GeneralNum")
                         End If
-                        If dr(0).Item("GeneralDen") = "" Or dr(0).Item("GeneralDen") = 0 Then
+                        If dr(0).Item("GeneralDen").ToString() = "" OrElse dr(0).Item("GeneralDen") = 0 Then
                             pos4 = 1
                         Else
                             pos4 = dr(0).Item("GeneralDen")
