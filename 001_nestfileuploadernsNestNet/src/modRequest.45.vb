@@ -410,6 +410,7 @@ Partial Module modRequest
                 End If
 
                 theToken = ""
+                dr = New System.Data.DataRow() {}
                 If arr(1) = "bse_fo" Then
                     ' Every text value is quote-escaped before it goes into the Select filter.
                     dr = BFOContractTable.Select("InstrumentName='" & Replace(Trim(arr(3)), "'", "''") & " '" & " AND Symbol='" & Replace(Trim(arr(2)), "'", "''") & "' AND ExpiryDate='" & Replace(Trim(arr(4)), "'", "''") & "' AND StrikePrice ='" & Trim(strikethree) & "' and OptionType='" & Replace(Trim(arr(6)), "'", "''") & "'")
