@@ -128,22 +128,22 @@ Partial Module modRequest
                     ' never divides by zero.
                     If ArrSplitFileData(2) = "mcx_fo" Or ArrSplitFileData(2) = "mcx_sx" Or ArrSplitFileData(2) = "ncx_fo" Then
                         Qty = CLng(ArrContractDetail(0)("LotSize"))
-                        If ArrContractDetail(0)("PriceNum") = "" Or ArrContractDetail(0)("PriceNum") = 0 Then
+                        If ArrContractDetail(0)("PriceNum") = "" OrElse ArrContractDetail(0)("PriceNum") = 0 Then
                             PriceNum = 1
                         Else
                             PriceNum = ArrContractDetail(0)("PriceNum")
                         End If
-                        If ArrContractDetail(0)("PriceDen") = "" Or ArrContractDetail(0)("PriceDen") = 0 Then
+                        If ArrContractDetail(0)("PriceDen") = "" OrElse ArrContractDetail(0)("PriceDen") = 0 Then
                             PriceDen = 1
                         Else
                             PriceDen = ArrContractDetail(0)("PriceDen")
                         End If
-                        If ArrContractDetail(0)("GeneralNum") = "" Or ArrContractDetail(0)("GeneralNum") = 0 Then
+                        If ArrContractDetail(0)("GeneralNum") = "" OrElse ArrContractDetail(0)("GeneralNum") = 0 Then
                             GeneralNum = 1
                         Else
                             GeneralNum = ArrContractDetail(0)("GeneralNum")
                         End If
-                        If ArrContractDetail(0)("GeneralDen") = "" Or ArrContractDetail(0)("GeneralDen") = 0 Then
+                        If ArrContractDetail(0)("GeneralDen") = "" OrElse ArrContractDetail(0)("GeneralDen") = 0 Then
                             GeneralDen = 1
                         Else
                             GeneralDen = ArrContractDetail(0)("GeneralDen")
