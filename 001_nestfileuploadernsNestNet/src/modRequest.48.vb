@@ -158,22 +158,22 @@ Partial Module modRequest
           ' use them. An empty or zero factor becomes 1 so the price divisor is never zero.
           If commodityString(2) = "mcx_fo" Or commodityString(2) = "mcx_sx" Or commodityString(2) = "ncx_fo" Then
             LotSize = DrContract(0)("LotSize")
-            If DrContract(0)("PriceNum") = "" Or DrContract(0)("PriceNum") = 0 Then
+            If DrContract(0)("PriceNum") = "" OrElse DrContract(0)("PriceNum") = 0 Then
               PriceNum = 1
             Else
               PriceNum = DrContract(0)("PriceNum")
             End If
-            If DrContract(0)("PriceDen") = "" Or DrContract(0)("PriceDen") = 0 Then
+            If DrContract(0)("PriceDen") = "" OrElse DrContract(0)("PriceDen") = 0 Then
               PriceDen = 1
             Else
               PriceDen = DrContract(0)("PriceDen")
             End If
-            If DrContract(0)("GeneralNum") = "" Or DrContract(0)("GeneralNum") = 0 Then
+            If DrContract(0)("GeneralNum") = "" OrElse DrContract(0)("GeneralNum") = 0 Then
               GeneralNum = 1
             Else
               GeneralNum = DrContract(0)("GeneralNum")
             End If
-            If DrContract(0)("GeneralDen") = "" Or DrContract(0)("GeneralDen") = 0 Then
+            If DrContract(0)("GeneralDen") = "" OrElse DrContract(0)("GeneralDen") = 0 Then
               GeneralDen = 1
             Else
               GeneralDen = DrContract(0)("GeneralDen")
