@@ -368,6 +368,7 @@ Partial Module modRequest
                     ' VB fixes the For bound when the loop starts, so this does not shorten the
                     ' loop. It only lowers the total sent in the 32760 tag of later rows.
                     TotalRows -= 1
+                    Continue For
                 End If
 
             End If
