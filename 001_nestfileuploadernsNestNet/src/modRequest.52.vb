@@ -121,6 +121,7 @@ Partial Module modRequest
         Dim RowCount As Double
 
         Dim ISINCode As String
+        Dim HaircutColumn As String
         Dim Value As Double
 
         Dim Margin_status() As System.Data.DataRow
@@ -154,6 +155,7 @@ Partial Module modRequest
             Margin_status = ISINmasTable.Select("ISIN='" & Trim(strTemp(1)) & "'")
             If Margin_status.Length > 0 Then
                 ISINCode = Margin_status(0)("Scripcode").ToString
+                HaircutColumn = "Scripcode"
                 oNM.OMaddData(63001, "bse_cm")
                 oNM.OMaddData(10100, ISINCode)
             End If
@@ -161,6 +163,7 @@ Partial Module modRequest
             Margin_status = SecurityTable.Select("ISIN='" & Trim(strTemp(1)) & "' AND ActiveScrip='1'")
             If Margin_status.Length > 0 Then
                 ISINCode = SecurityTable.Select("ISIN='" & Trim(strTemp(1)) & "' AND ActiveScrip='1'")(0)("Token").ToString
+                HaircutColumn = "Token"
                 oNM.OMaddData(63001, "nse_cm")
                 oNM.OMaddData(10100, ISINCode)
             End If
@@ -179,11 +182,11 @@ Partial Module modRequest
                         ' without a haircut tag.
                         theFileUploadForm.lstUpdationFailure.Items.Add("Collateral Multiplier file is not uploaded " & Trim(strTemp(2)) & "," & Trim(strTemp(3)))
                     Else
-                        ' The lookup uses the Token column even when ISINCode came from the BSE
-                        ' table.
-                        Margin_status = HaircutTable.Select("Token='" & ISINCode & "'")
+                        ' The lookup uses the Scripcode column when ISINCode came from the BSE
+                        ' table, and the Token column when it came from the NSE table.
+                        Margin_status = HaircutTable.Select(HaircutColumn & "='" & ISINCode & "'")
                         If Margin_status.Length > 0 Then
-                            Value = HaircutTable.Select("Token='" & ISINCode & "'")(0)("Haircut").ToString
+                            Value = HaircutTable.Select(HaircutColumn & "='" & ISINCode & "'")(0)("Haircut").ToString
                             oNM.OMaddData(64172, CStr(Value))
                         Else
                             ' When the haircut table has no entry, a multiplier of 1 is sent.
