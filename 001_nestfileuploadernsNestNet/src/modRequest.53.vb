@@ -204,10 +204,9 @@ continueoutterloop:
                     If Val(File_To_DataTable.Rows(lngReqId)(3)) = 1 Then
                         Dim Haircut As Double = 0.0
                         Dim isHFound As Boolean = False
-                        ' Val gives 0 for empty text, so an empty field 6 passes this test and
-                        ' sends 0. The table lookup runs only for a negative value, unlike the
-                        ' list path, which needs a value above 0.
-                        If (Val(File_To_DataTable.Rows(lngReqId)(6)) >= 0) Then
+                        ' A positive haircut in field 6 overrides the table, as on the list
+                        ' path. An empty, zero or negative value falls back to the table.
+                        If (Val(File_To_DataTable.Rows(lngReqId)(6)) > 0) Then
                             objrssom.OMaddData(64436, Val(File_To_DataTable.Rows(lngReqId)(6)))
                             isHFound = True
                         Else
