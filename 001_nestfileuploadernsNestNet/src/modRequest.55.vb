@@ -154,6 +154,7 @@ Partial Module modRequest
                 System.Windows.Forms.Application.DoEvents()
                 Call Progress_Bar(total, i + 1)
                 fotoken = ""
+                ismaintoken = ""
                 hairCut = 0.0
                 FileRecord = ArrValidationFine.Item(i)
                 UploaHoldCollaData = Split(FileRecord, "|")
