@@ -96,6 +96,8 @@ Partial Module modRequest
                                         drHaircuts = HaircutTable.Select("Token='" & File_To_DataTable.Rows(i).Item(16) & "'")
                                     ElseIf File_To_DataTable.Rows(i).Item(17) <> "" Then
                                         drHaircuts = HaircutTable.Select("MCXToken='" & File_To_DataTable.Rows(i).Item(17) & "'")
+                                    Else
+                                        drHaircuts = New DataRow() {}
                                     End If
                                     If drHaircuts.Length > 0 Then
                                         dblHairCut = Val(drHaircuts(0).Item(1))
