@@ -384,11 +384,11 @@ Partial Module modRequest
 
 
         ' Each comma-separated product type in column 33 becomes its own 64030 entry, and blank
-        ' items are skipped. MIS and CNC defaults go out on Add only when the row stops before
-        ' column 33. An empty column 33 still splits into one blank item, which is skipped.
+        ' items are skipped. MIS and CNC defaults go out on Add when column 33 is blank or the
+        ' row stops before it.
         If UBound(arr_strrow) >= 33 Then
             arr_strMarketSeg = Split(arr_strrow(33), ",")
-            If UBound(arr_strMarketSeg) >= 0 Then
+            If Trim(arr_strrow(33)) <> "" Then
                 For j = 0 To (UBound(arr_strMarketSeg))
                     If Trim(arr_strMarketSeg(j)) <> "" Then
                         oOMNM.OMaddData(64030, arr_strMarketSeg(j))

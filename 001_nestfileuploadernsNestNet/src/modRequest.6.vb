@@ -411,7 +411,7 @@ Partial Module modRequest
                 If UBound(strEachItemList) >= 33 Then   '[32] IPV_SCRIP_TYPE_ALLOWED
                     ' Each non-blank comma-separated product type becomes its own 64030 value.
                     Dim strarray As String() = Split(strEachItemList(33), ",")
-                    If UBound(strarray) >= 0 Then
+                    If Trim(strEachItemList(33)) <> "" Then
                         For k = 0 To UBound(strarray)
                             If Trim(strarray(k)) <> "" Then
                                 nm.OMaddData(64030, strarray(k))       '[32]"
