@@ -335,14 +335,16 @@ Partial Module modRequest
 
                     If Trim(SymbolExpArr(13)) <> "" Then
                         ' The date is split as day/month/year, with ExpArr(2) as the year,
-                        ' ExpArr(1) as the month and ExpArr(0) as the day. If it fails, only a
-                        ' message is shown and the row is still sent.
+                        ' ExpArr(1) as the month and ExpArr(0) as the day. If it fails, a
+                        ' message is shown and the row is listed as a failure and not sent.
                         ExpArr = Split(Trim(SymbolExpArr(13)), "/")
                         Try
                             Dim tmp = New DateTime(ExpArr(2), twoDigit(ExpArr(1)), twoDigit(ExpArr(0)))
                             ExpSymbol = tmp
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            theFileUploadForm.lstUpdationFailure.Items.Add("Invalid expiry date : " & SymbolExpArr(13) & ", Row no. " & intLoop + 1 & ", " & strMsg)
+                            GoTo nextr
                         End Try
 
                         If Trim(SymbolExpArr(8)) = "mcx_fo" Or Trim(SymbolExpArr(8)) = "mcx_sx" Or Trim(SymbolExpArr(8)) = "mcx_cmfo" Then
@@ -393,6 +395,8 @@ Partial Module modRequest
                             ExpSymbol = tmp
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            theFileUploadForm.lstUpdationFailure.Items.Add("Invalid expiry date : " & SymbolExpArr(14) & ", Row no. " & intLoop + 1 & ", " & strMsg)
+                            GoTo nextr
                         End Try
 
                         If Trim(SymbolExpArr(8)) = "mcx_fo" Or Trim(SymbolExpArr(8)) = "mcx_sx" Or Trim(SymbolExpArr(8)) = "mcx_cmfo" Then
