@@ -49,10 +49,10 @@ Module modRequest
             ' field 1 itself, because it already splits the row.
             oRqMsgx.OMaddData(10025, Replace(strInputs(1), ",", "|"))
             oRqMsgx.OMaddData(63001, Trim(strInputs(2)))
-            ' And does not short-circuit, so a bse_cm row needs at least 4 fields. Field 3 is a
+            ' For a bse_cm row with at least 4 fields, field 3 is a
             ' Scripcode that is swapped for its TradingSymbol. An unknown code is reported and the
             ' row is skipped.
-            If Trim(strInputs(2)) = "bse_cm" And Trim(strInputs(3)) <> "" Then
+            If Trim(strInputs(2)) = "bse_cm" AndAlso UBound(strInputs) >= 3 AndAlso Trim(strInputs(3)) <> "" Then
                 drRes = SCRIPmasTable.Select("Scripcode='" + Trim(strInputs(3)) + "'")
                 If drRes.Length > 0 Then
                     strTradeSymbol = drRes(0)("TradingSymbol")
@@ -63,7 +63,7 @@ Module modRequest
                     theFileUploadForm.lstUpdationFailure.Items.Add("Invalid Scripcode : Row no. " & (dblProcessedCount + 1) & ", " & strInputLine)
                     GoTo Next_Row
                 End If
-            ElseIf Trim(strInputs(2)) = "nse_cm" And Trim(strInputs(3)) <> "" And Trim(strInputs(4)) <> "" Then
+            ElseIf Trim(strInputs(2)) = "nse_cm" AndAlso UBound(strInputs) >= 4 AndAlso Trim(strInputs(3)) <> "" AndAlso Trim(strInputs(4)) <> "" Then
                 ' The symbol and series are joined with a hyphen, so "ABC" and "EQ" give "ABC-EQ".
                 oRqMsgx.OMaddData(63100, (Trim(strInputs(3)) + "-" + Trim(strInputs(4))))
                 blnNext = True
@@ -192,14 +192,16 @@ Module modRequest
                     If Trim(strInputs(5)) <> "" Then
                         strDateArr = Split(Trim(strInputs(5)), "/")
                         Try
-                            ' The date is built as year, month, day. On failure only a message is
-                            ' shown, and the code carries on with whatever strIDX already holds.
+                            ' The date is built as year, month, day. On failure a message is
+                            ' shown, and the row is reported and skipped.
                             timestamp = New DateTime(CInt(strDateArr(2)), CInt(twoDigit(strDateArr(1))), CInt(twoDigit(strDateArr(0))))
                             ' Assigning the DateTime to a String formats it with the current
                             ' culture, and getDateBOE receives that text.
                             strIDX = timestamp
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            theFileUploadForm.lstUpdationFailure.Items.Add("Invalid Expiry Date : Row no. " & (dblProcessedCount + 1) & ", " & strInputLine)
+                            GoTo Next_Row
                         End Try
                         ' Each segment adds its own fixed offset to the getDateBOE result. Any
                         ' segment other than bse_fo and mcx_fo takes the last branch.
@@ -214,10 +216,10 @@ Module modRequest
                 End If
 
                 ' FUT takes precedence with -1. For bse_fo, IF and SF send 0, while IO and SO send
-                ' the strike times 100. Any other instrument code leaves lngIndex at whatever it
-                ' held before.
+                ' the strike times 100. Any other instrument code sends 0, as on the first row.
                 If UBound(strInputs) >= 9 Then
                     If Trim(strInputs(9)) <> "" Then
+                        lngIndex = 0
                         If Mid(strInputs(4), 1, 3) = "FUT" Then
                             lngIndex = -1
                         ElseIf Trim(strInputs(2)) = "bse_fo" Then
