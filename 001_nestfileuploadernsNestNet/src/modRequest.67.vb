@@ -604,11 +604,15 @@ Partial Module modRequest
             onmCombo.OMaddData(10100, Trim$(strFields(strField)))
 
         Next
+        If intRowCount = 0 Then
+            WriteLog("No Rows to upload", "")
+            Exit Function
+        End If
         onmCombo.OMaddData(63001, "bse_cm")
-        ' These two fields come from the last row read, since strFields keeps its value after the
-        ' loop. With no rows strFields is still Nothing and this line throws.
-        onmCombo.OMaddData(64029, Trim$(strFields(1)))
-        onmCombo.OMaddData(64030, Trim$(strFields(2)))
+        ' The basket name and product come from the form, as for the other restricted baskets. With
+        ' no rows nothing is sent and only a log line is written.
+        onmCombo.OMaddData(64029, Trim$(theFileUploadForm.txtBasketName.Text))
+        onmCombo.OMaddData(64030, Trim$(theFileUploadForm.cmbProductCode.Text))
 
 
         onmCombo.OMaddData(64056, UserIdBroker)
