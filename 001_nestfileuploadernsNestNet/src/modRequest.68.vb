@@ -60,10 +60,9 @@ Partial Module modRequest
         End If
 
         om_nm1.OMaddData(63001, "nse_cm")
-        ' Fields 2 and 3 come from the last row read by the loop, so every row should carry the
-        ' same values in these columns.
-        om_nm1.OMaddData(64029, Trim(arr1(2)))
-        om_nm1.OMaddData(64030, Trim(arr1(3)))
+        ' The basket name and product come from the form, as for the other restricted baskets.
+        om_nm1.OMaddData(64029, Trim(theFileUploadForm.txtBasketName.Text))
+        om_nm1.OMaddData(64030, Trim(theFileUploadForm.cmbProductCode.Text))
         om_nm1.OMaddData(64056, UserIdBroker)
         om_nm1.OMaddData(54247, Trim(SourceUserId))
         ' After the loop i equals intcount, so for ten rows this sends "10,10".
