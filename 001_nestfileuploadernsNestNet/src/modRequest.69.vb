@@ -48,7 +48,8 @@ Partial Module modRequest
                 End If
             ElseIf strType = "BSE" Then
                 objRejnm1.OMaddData(63001, "bse_cm")
-                objRejnm1.OMaddData(10100, Trim(strValidateFine(0)))
+                s_Token = Trim(strValidateFine(0))
+                objRejnm1.OMaddData(10100, s_Token)
                 If UBound(strValidateFine) >= 1 Then objRejnm1.OMaddData(64185, strValidateFine(1))
                 If UBound(strValidateFine) >= 2 Then objRejnm1.OMaddData(64042, strValidateFine(2))
 
@@ -264,6 +265,9 @@ Partial Module modRequest
                         objRejnm1.OMaddData(10100, Trim(s_Token))
                         objRejnm1.OMaddData(63023, strValidateFine(5))
                         objRejnm1.OMaddData(63022, strValidateFine(6))
+                    Else
+                        theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the contract file uploaded " & strValidateFine(1))
+                        Continue For
                     End If
                 End If
 
