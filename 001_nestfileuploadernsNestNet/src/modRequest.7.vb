@@ -8,9 +8,8 @@ Imports System.Security.Cryptography.X509Certificates
 Partial Module modRequest
     ''' <summary>
     ''' Builds one add or modify request per spreadsheet row and hands each to the engine. strAdd
-    ''' must be "Add" or "Modify"; any other value leaves mode unset. The Try wraps the whole loop,
-    ''' so the first exception on any row stops every later row, and those later rows are never
-    ''' sent.
+    ''' must be "Add" or "Modify"; any other value leaves mode unset. An exception on a row is
+    ''' logged and that row is not sent; later rows are still processed.
     ''' </summary>
     Public Function ReqInvestorClientInformation_MFSS(ByVal strAdd As String)
         Try
@@ -46,8 +45,9 @@ Partial Module modRequest
 
             ' Every row must have at least 103 columns, because cells up to index 102 are read.
             ' Cells are used as text. A short row, or a DBNull cell passed to Trim, raises an
-            ' exception that ends the batch through the Catch below.
+            ' exception that is logged for that row, and the loop goes on with the next row.
             For i = 0 To tot_count - 1
+                Try
                 ' Column 0 holds either the customer id or the marker "VALIDATE_ERROR" from
                 ' earlier validation. Marked rows get no message at all and are only counted out
                 ' below.
@@ -459,7 +459,7 @@ Partial Module modRequest
                     If File_To_DataTable.Rows(i)(44) <> "" Then
                         ' Select Case compares the cell to numbers, so text such as "3" matches
                         ' Case 3. A cell that is not numeric fails conversion; the Catch logs it
-                        ' and the rest of the batch is not sent. Codes outside 1 to 8 send no
+                        ' and that row is not sent. Codes outside 1 to 8 send no
                         ' occupation.
                         Select Case File_To_DataTable.Rows(i)(44)
                             Case 1
@@ -866,10 +866,13 @@ Partial Module modRequest
                     ' Rows marked by validation only lower count1. Nothing is sent for them.
                     count1 = count1 - 1
                 End If
+                Catch rowEx As Exception
+                    WriteLog("Row " & (i + 1) & ": " & rowEx.Message, "")
+                End Try
             Next
         Catch ex As Exception
-            ' Only the exception message is logged, with no row number. Rows before the failing
-            ' one have already been passed to addRq. Rows after it are skipped.
+            ' Only the exception message is logged. Errors raised outside the per-row handling
+            ' end the call here.
             WriteLog(ex.Message, "")
         End Try
     End Function
