@@ -44,6 +44,7 @@ Partial Module modRequest
 
             For lngSecCount = 0 To lngRowCount - 1
                 OMNMObj = New OMNM
+                dr = Nothing
                 Dim strline As String
                 strline = theFileUploadForm.lstValidationFine.Items.Item(lngSecCount)
                 strtoken = CStr(0)
@@ -81,10 +82,10 @@ Partial Module modRequest
                     ' split gave enough parts.
                     If UBound(strRowValue) >= 3 Then
                         If Trim(strRowValue(3)) <> "" Then
-                            ' A new summary row starts only when symbol and series are blank;
+                            ' A new summary row starts only when no NSE row was built for this line;
                             ' otherwise the scrip code is written onto the row already built for
                             ' the NSE token, giving one row per input line.
-                            If Trim(strRowValue(0)) = "" And Trim(strRowValue(1)) = "" Then
+                            If dr Is Nothing Then
                                 dr = HaircutTable.NewRow
                                 dr("Token") = Trim(strRowValue(3))
                                 dr("Haircut") = strRowValue(2)
@@ -98,7 +99,7 @@ Partial Module modRequest
                             OMNMObj = Nothing
                         End If
                     End If
-                    If UBound(strRowValue) >= 4 Then
+                    If UBound(strRowValue) >= 5 Then
                         If (Trim(strRowValue(4)) <> "" And Trim(strRowValue(5)) <> "") Then
                             strtoken = ""
                             strtoken = GetToken("MCXSX-EQ", Trim(strRowValue(4)), Trim(strRowValue(5)), "", "", 0L, "", "", "", "", "", "")
@@ -106,7 +107,7 @@ Partial Module modRequest
                                 ' The MCX token gets its own row only when neither an NSE row nor
                                 ' a BSE row was started for this line; otherwise it is added to
                                 ' that row.
-                                If (Trim(strRowValue(0)) = "" And Trim(strRowValue(1)) = "" And Trim(strRowValue(3)) = "") Then
+                                If dr Is Nothing Then
                                     dr = HaircutTable.NewRow
                                     dr("MCXToken") = strtoken
                                     dr("Haircut") = strRowValue(2)
@@ -121,9 +122,9 @@ Partial Module modRequest
                             End If
                         End If
                     End If
-                    ' One summary row is added per input line that has a haircut, holding
-                    ' whichever of Token, Scripcode and MCXToken were found.
-                    HaircutTable.Rows.Add(dr)
+                    ' One summary row is added per input line that has a haircut and a match,
+                    ' holding whichever of Token, Scripcode and MCXToken were found.
+                    If Not dr Is Nothing Then HaircutTable.Rows.Add(dr)
                 End If
             Next
         Catch ex As Exception
@@ -187,6 +188,7 @@ Partial Module modRequest
                 ' the logged count.
                 If File_To_DataTable.Rows(lngColu).Item(0) <> "VALIDATE_ERROR" Then
                     OMNMObj = New OMNM
+                    dr = Nothing
                     strtoken = CStr(0)
                     Call Progress_Bar(dblPercentage, lngColu + 1)
                     If Trim(File_To_DataTable.Rows(lngColu).Item(2)) <> "" Then
@@ -216,7 +218,7 @@ Partial Module modRequest
 
                     'apply if ScripCode field is not blank. Apply Scripcode and haircut for all securities
                     If Trim(File_To_DataTable.Rows(lngColu).Item(3)) <> "" Then
-                        If Trim(File_To_DataTable.Rows(lngColu).Item(0)) = "" And Trim(File_To_DataTable.Rows(lngColu).Item(1)) = "" Then
+                        If dr Is Nothing Then
                             dr = HaircutTable.NewRow
                             dr("Token") = Trim(File_To_DataTable.Rows(lngColu).Item(3))
                             dr("Haircut") = File_To_DataTable.Rows(lngColu).Item(2)
@@ -234,7 +236,7 @@ Partial Module modRequest
                         strtoken = ""
                         strtoken = GetToken("MCXSX-EQ", Trim(File_To_DataTable.Rows(lngColu).Item(4)), Trim(File_To_DataTable.Rows(lngColu).Item(5)), "", "", 0L, "", "", "", "", "", "")
                         If strtoken <> "" Then
-                            If (Trim(File_To_DataTable.Rows(lngColu).Item(0)) = "" And Trim(File_To_DataTable.Rows(lngColu).Item(1)) = "" And Trim(File_To_DataTable.Rows(lngColu).Item(3)) = "") Then
+                            If dr Is Nothing Then
                                 dr = HaircutTable.NewRow
                                 dr("MCXToken") = strtoken
                                 dr("Haircut") = File_To_DataTable.Rows(lngColu).Item(2)
@@ -253,7 +255,7 @@ Partial Module modRequest
                             Continue For
                         End If
                     End If
-                    HaircutTable.Rows.Add(dr)
+                    If Not dr Is Nothing Then HaircutTable.Rows.Add(dr)
                 Else
                     totaldataentriesinfile = totaldataentriesinfile - 1
                 End If
