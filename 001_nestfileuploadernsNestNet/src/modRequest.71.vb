@@ -205,21 +205,23 @@ Partial Module modRequest
             Dim dr As DataRow
             Dim strScrip As String
             Dim lngStrikePrice As Integer
+            Dim strBaseExchange As String = strExchange
             For i = 0 To intRowNo - 1
 
                 mn = New OMNM
 
                 strString = modGeneral.theFileUploadForm.lstValidationFine.Items.Item(i)
-                strToken = 0
+                strToken = ""
 
                 modGeneral.Progress_Bar(dblCount, i + 1)
                 arrString = Split(strString, "|")
 
                 If Trim(arrString(0)) <> "" Then
+                    strExchange = strBaseExchange
                     If UBound(arrString) >= 11 Then
                         If Trim(arrString(11)) <> "" Then
-                            ' This assigns to the parameter and is never reset. A later row with
-                            ' an empty column 11 keeps the exchange of the last row that set one.
+                            ' This assigns to the parameter for this row only. Each row starts
+                            ' again from the exchange that was passed in.
                             strExchange = arrString(11)
                         End If
                     End If
@@ -484,8 +486,7 @@ Partial Module modRequest
                 modGeneral.Progress_Bar(dblCount, i + 1)
                 arrString = Split(strString, "|")
 
-                ' Rows for any other segment skip the lookup, so strToken keeps the "0" set
-                ' earlier.
+                ' Rows for any other segment skip the lookup and are listed as a mismatch.
                 If Trim(arrString(0)) = "NSEFO" Then
                     lngStrike = 0
                     If Mid(arrString(1), 1, 3) = "FUT" Then
@@ -495,6 +496,8 @@ Partial Module modRequest
                     End If
 
                     strToken = GetToken(Trim(arrString(0)), arrString(2), "", arrString(1), arrString(3), lngStrike, arrString(5))
+                Else
+                    strToken = ""
                 End If
                 If strToken <> "" Then
                     arrString2 = Split(strToken, ",")
