@@ -332,15 +332,14 @@ Partial Module modRequest
                     If UBound(confirmData) >= 7 Then
                         If Trim(confirmData(7)) <> "" Then
                             Expiry = Split(Trim(confirmData(7)), "/")
-                            ' On a bad date the message box is shown and ExpiryFormat keeps its
-                            ' value from an earlier row. On the first row that value is Nothing,
-                            ' so the CDate below throws and the outer Catch ends the whole upload.
+                            ' On a bad date the message box is shown and the row is not sent.
                             Try
                                 ' Expiry is read as day/month/year.
                                 Dim dtExpDate As New Date(CInt(Expiry(2)), CInt(twoDigit(Expiry(1))), CInt(twoDigit(Expiry(0))))
                                 ExpiryFormat = CStr(dtExpDate)
                             Catch ex As Exception
                                 MsgBox(ex.Message)
+                                Continue For
                             End Try
                             ' mcx_fo and the other segments apply different fixed offsets to the
                             ' same converted expiry.
