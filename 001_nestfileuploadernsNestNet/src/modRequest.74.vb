@@ -90,11 +90,12 @@ Partial Module modRequest
                             Try
                                 ' The date field is read as day/month/year: part 0 is the day,
                                 ' part 1 the month, part 2 the year. If it cannot be parsed, a
-                                ' message box appears and the row is still sent.
+                                ' message box appears and the row is not sent.
                                 newDate = New Date(CInt(arrtemp(2)), CInt(twoDigit(arrtemp(1))), CInt(twoDigit(arrtemp(0))))
                                 strDate = newDate
                             Catch ex As Exception
                                 MsgBox(ex.Message)
+                                Continue For
                             End Try
                             If Trim(strGroupName) <> "mcx_fo" Then
                                 ' Groups other than mcx_fo get a net shift of -315460800
