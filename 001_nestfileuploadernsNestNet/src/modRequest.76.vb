@@ -36,19 +36,19 @@ Partial Module modRequest
                 If iRpCount > 0 Then
                     ' If you requested for multiple clients, Consider selecting just one
 
-                    Dim oRpMsgs As IList = oRq.OMgetRp(0).OMgetRpMsgs
+                    Dim oRpMsgs As IList = oRq.OMgetRp(iRpCount - 1).OMgetRpMsgs
 
                     ' An empty message list adds nothing.
                     If Not oRpMsgs.Count < 1 Then
                         Dim oRpMsg As OMNM = oRpMsgs.Item(0)
-                        ' Only the first message of the first response is added to ArrClntList,
+                        ' Only the first message of the latest response is added to ArrClntList,
                         ' even when several clients were requested.
                         ArrClntList.Add(oRpMsg.OMgetDataString(54001, 0))
                     Else
                     End If
 
                     'Get the text from the message
-                    Dim oRpMsg1 As OMNM = oRq.OMgetRp(0).OMgetRpCodeMsg
+                    Dim oRpMsg1 As OMNM = oRq.OMgetRp(iRpCount - 1).OMgetRpCodeMsg
 
                     ' The field is checked before it is read, so a reply without text leaves
                     ' sRpText as Nothing and the "LAST" test below fails.
