@@ -274,9 +274,9 @@ Partial Module modRequest
                         End If
                     End If
                 End If
-                ' The second optional field is sent only when the row has exactly three fields. A
-                ' row with four or more fields skips 64056 even if that field is filled.
-                If UBound(strDetails) = 2 Then
+                ' The second optional field is sent only when present and not blank, as with
+                ' field 1.
+                If UBound(strDetails) >= 2 Then
                     If Trim(strDetails(2)) <> "" Then
                         If theFileUploadForm.chkPostFixBroker.Checked = True Then
                             omntData.OMaddData(64056, Trim(UCase(strDetails(2))) + "-" + BrokerCode)
@@ -560,7 +560,6 @@ Partial Module modRequest
                     strDetails1 = Split(strRow, "|")
 
                     omntPosi.OMaddData(54247, Trim(SourceUserId))
-                    omntPosi.OMaddData(31003, Trim(strDetails1(0)))
                     If theFileUploadForm.chkPostFixBroker.Checked = True Then
                         omntPosi.OMaddData(31003, Trim(strDetails1(0)) + "-" + BrokerCode)
                     Else
