@@ -44,10 +44,12 @@ Public Class FileUploadTests
     Public Sub AClientFileValidatesRowByRowAndItsGoodRowsAreAdded()
         Dim sId As String = NewId()
         Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            ' the fifth row has no '|': a box tells so, and the row is an error, not uploaded
             Dim f = Validate(oSession, "Client Information - Addition", sId & ".txt",
-                             Client(sId & "A", "Alpha"), Client(sId & "B", "Beta"), Client(sId & "C", "Gamma"), Client(sId & "D", ""))
+                             Client(sId & "A", "Alpha"), Client(sId & "B", "Beta"), Client(sId & "C", "Gamma"), Client(sId & "D", ""), sId & "E")
             Assert.Equal({Client(sId & "A", "Alpha"), Client(sId & "B", "Beta"), Client(sId & "C", "Gamma")}, f.lstValidationFine.Items.Cast(Of String)())
             Assert.Contains("AccountName field blank in Row4", f.lstValidationError.Items.Cast(Of String)())
+            Assert.Contains(oSession.Dialogs.Texts, Function(s) s.Contains("Seperator has to be '|'"))
             Upload(f, Function() oSession.Form.txt_om_response.Text = "Upload Count = 3")
             Assert.Equal("Upload Count = 3", oSession.Form.txt_om_response.Text)
             For Each s In {"A=Alpha", "B=Beta", "C=Gamma"}
@@ -110,6 +112,38 @@ Public Class FileUploadTests
             Assert.Single(Sent("om_add_holdings_fu", "54001=" & sId, "63001=bse_cm", "10100=500325", "63001=nse_cm", "10100=2885", "64044=100", "64300=40", "64030=CNC"))
             ' a BSE code found only in SCRIP.TXT, by the ISIN
             Assert.Single(Sent("om_add_holdings_fu", "54001=" & sId, "63001=bse_cm", "10100=500209", "63001=nse_cm", "10100=1594", "64044=7"))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestrictedScripBasketsAreSentUnderTheBasketNameAndProductOfTheForm()
+        Dim sId As String = NewId()
+        Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            LoadScripMasters(oSession)
+            For Each a In {({"NSE Restricted Scrip Basket", "RELIANCE|EQ", "63001=nse_cm", "10100=2885"}),
+                           ({"BSE Restricted Scrip Basket", "500325", "63001=bse_cm", "10100=500325"})}
+                Dim f = Validate(oSession, a(0), sId & ".txt", a(1))
+                Assert.Equal({a(1)}, f.lstValidationFine.Items.Cast(Of String)())
+                f.txtBasketName.Text = sId & a(2)
+                f.cmbProductCode.Text = "CNC"
+                Upload(f, Function() Sent("om_add_rest_scrip_basket", "64029=" & sId & a(2)).Length > 0)
+                Assert.Single(Sent("om_add_rest_scrip_basket", "64029=" & sId & a(2), "64030=CNC", a(2), a(3)))
+                f.Close()
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ABseScripMarginRowIsSentForItsScripcode()
+        Dim sId As String = NewId()
+        Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            Dim sCode As String = (500000 + Now.Ticks Mod 99999).ToString()
+            Dim f = Validate(oSession, "BSE Adhoc/Scrip Margin", sId & ".txt", sCode & "|10|5")
+            Assert.Equal({sCode & "|10|5"}, f.lstValidationFine.Items.Cast(Of String)())
+            Upload(f, Function() Sent("om_set_scrip_margin_fu", "10100=" & sCode).Length > 0)
+            Assert.Single(Sent("om_set_scrip_margin_fu", "63001=bse_cm", "10100=" & sCode, "64185=10", "64042=5"))
+            Assert.Empty(f.lstUpdationFailure.Items)
             f.Close()
         End Using
     End Sub
