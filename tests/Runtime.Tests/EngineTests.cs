@@ -91,5 +91,14 @@ namespace Runtime.Tests
             Assert.NotNull(oResolver.OMresolveAddr("runtime_tests"));
             Assert.Throws<OMException>(() => oResolver.OMresolveAddr("no_such_name"));
         }
+
+        [Fact]
+        public void AnEngineOrVerseRefusedForItsSettingsIsFinalizedWithoutEndingTheProcess()
+        {
+            Assert.ThrowsAny<System.Exception>(() => new OmneStreamEngine("runtime_tests", ""));
+            Assert.ThrowsAny<System.Exception>(() => new OMNEVerse("runtime_tests", null, null, null, null, null, null, null, null, false, false, false));
+            System.GC.Collect();
+            System.GC.WaitForPendingFinalizers();
+        }
     }
 }

@@ -29,6 +29,14 @@ namespace Runtime.Tests
         public void statusChange(OMConnectionEvent oEvent) { add("event " + oEvent.getType()); }
     }
 
+    /// <summary>A watch callback that removes its own watch.</summary>
+    class RemoveSelf : WatchCb
+    {
+        readonly OmneStreamEngine PRI_oOse;
+        public RemoveSelf(OmneStreamEngine oOse) { PRI_oOse = oOse; }
+        public void notify(OMNM oNM, int iType, WatchInfo oWatch, object oContext) { PRI_oOse.removeWatch(oWatch); }
+    }
+
     /// <summary>Every notify of a request: whether it came with a reply record and the request was done.</summary>
     class Notes : RqCb
     {
@@ -130,6 +138,15 @@ namespace Runtime.Tests
             logged("DD.log", 1, "13004=w2 value", "32762=10303", "0=unsubscribe");
             push("13004", "w2 value", "10303", "any");
             Assert.Single(oCb.Got);
+
+            // a watch that removes itself on an update leaves the other watches of the same fields that update
+            Calls oFirst = new Calls(), oLast = new Calls();
+            foreach (WatchCb oWatchCb in new WatchCb[] { oFirst, new RemoveSelf(PRI_oOse), oLast })
+                PRI_oOse.addWatch(new[] { 13004, 10303 }, new[] { "w2 again", null }, oWatchCb, null, false, 0, true);
+            push("13004", "w2 again", "10303", "any");
+            Assert.Contains("2 w2 again", oFirst.Got);
+            Assert.Equal(oFirst.Got, oLast.Got);
+            PRI_oOse.removeAllWatches();
         }
 
         [Fact]
