@@ -755,7 +755,6 @@ Public Class frmSLBMPosition
             Next
             dr = SLBMFirstLegTransactions.Select("SettlementType= 'R'", "TradeNo")
             For intcnt = 0 To dr.Length - 1
-                If dr(intcnt).RowState = DataRowState.Detached Then Continue For
                 strAccountId = dr(intcnt)("AccountId").ToString
                 strSymbol = dr(intcnt)("Symbol").ToString
                 strSeries = dr(intcnt)("Series").ToString
@@ -763,8 +762,8 @@ Public Class frmSLBMPosition
                 dr1 = SLBMFirstLegTransactions.Select("AccountId='" & Trim(strAccountId) & "' and Symbol= '" & Trim(strSymbol) & "' and Series= '" & Trim(strSeries) & "'and SettlementType= 'R'", "TradeNo")
                 IntQty = 0
                 For intVal = 0 To dr1.Length - 1
-                    IntQty = IntQty + dr1(intVal)("TradeQty").ToString
-                    SLBMFirstLegTransactions.Rows.RemoveAt(SLBMFirstLegTransactions.Rows.IndexOf(dr1(intVal)))
+                    IntQty = IntQty + dr(intcnt)("TradeQty").ToString
+                    SLBMFirstLegTransactions.Rows.RemoveAt(SLBMFirstLegTransactions.Rows.IndexOf(dr(intcnt)))
                 Next
                 dr2 = SLBMReverseLegTransactions.Select("AccountId='" & Trim(strAccountId) & "' and Symbol= '" & Trim(strSymbol) & "' and Series= '" & Trim(strSeries) & "'and ReceivingDelivering= 'R'", "TradeNo")
                 For intVal = 0 To dr2.Length - 1

@@ -16,12 +16,10 @@ Partial Module modGeneral
             Dim strRowVariables() As String
             If strRow <> "" Then
                 strRowVariables = Split(strRow, "|")
-                ' A row with no pipe shows a message box, is counted as an error and returns before
-                ' the error summary, so it is not listed.
+                ' A row with no pipe shows a message box and returns before the error summary, so
+                ' it is neither counted nor listed.
                 If UBound(strRowVariables) = 0 Then ' no pipe seperator found
                     MsgBox("Seperator has to be '|'")
-                    iErrorRow = iErrorRow + 1
-                    lValidateErrorCount = lValidateErrorCount + 1
                     Exit Function
                 Else
                     ' A row needs 5 to 12 pipe-separated fields. "A|B|10|1|0" gives UBound 4, the

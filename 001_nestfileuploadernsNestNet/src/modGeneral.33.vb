@@ -171,12 +171,10 @@ Partial Module modGeneral
         If strRow <> "" Then
             Dim StrFlds() As String
             StrFlds = Split(strRow, "|")
-            ' No '|' means the whole line is one field. The function counts the error and returns
-            ' after the message box without listing the row.
+            ' No '|' means the whole line is one field. The function returns after the message box
+            ' without counting an error or listing the row.
             If UBound(StrFlds) = 0 Then
                 MsgBox("Seperator has to be '|'")
-                iErrorRow = iErrorRow + 1
-                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
 

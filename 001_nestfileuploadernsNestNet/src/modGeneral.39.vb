@@ -14,11 +14,9 @@ Partial Module modGeneral
         If strRow <> "" Then
             arrRow = Split(strRow, "|")
             If UBound(arrRow) = 0 Then
-                ' A row with no pipe shows a message box, is counted in lValidateErrorCount and
-                ' returns. It is not added to lstValidationError.
+                ' A row with no pipe only shows a message box and returns. It is not added to
+                ' lstValidationError and not counted in lValidateErrorCount.
                 MsgBox("Seperator has to be '|'")
-                iErrorRow = iErrorRow + 1
-                lValidateErrorCount = lValidateErrorCount + 1
                 Exit Function
             End If
             ' UBound 2 to 3 means three or four fields; for example "C1|B|ALL" gives UBound 2.

@@ -312,8 +312,6 @@ Err_Handler:
 
 				If UBound(sField) = 0 Then
 					MsgBox("Seperator has to be '|'")
-					iErrorRow = iErrorRow + 1
-					lValidateErrorCount = lValidateErrorCount + 1
 					Exit Function
 				ElseIf UBound(sField) >= 1 Then
 					If Trim(sField(0)) = "" Then

@@ -478,7 +478,6 @@ CL:
             EquityTable.Rows.Add(drContract)
             strFileLine = objStreamReader.ReadLine
         Loop
-        objStreamReader.Close()
         EquityTable.AcceptChanges()
         boolSecurity = True
         Exit Function

@@ -71,7 +71,7 @@ Partial Module modGeneral
                 Else
                     CheckWidth(strField(1), 100, "AccountName", iline, boolChk)
                 End If
-                If UBound(strField) < 2 OrElse Trim(strField(2)) = "" Then
+                If Trim(strField(2)) = "" Then
                     If boolChk = True Then
                         errTable = ErrorTable.NewRow
                         errTable("ErrorRows") = "1 | UserId field blank in Row " & iline & " | " & strField(0)
@@ -189,7 +189,7 @@ Partial Module modGeneral
                     End If
                 End If
                 'DPAccountPANNo - 16
-                If UBound(strField) >= 16 AndAlso Trim(strField(16)) <> "" Then
+                If Trim(strField(16)) <> "" Then
                     ' From here on, several checks list their error on the form only, never in
                     ' ErrorTable, whatever boolChk is. They still raise iErrorRow.
                     If PAN_validation(strField(16)) = False Then
