@@ -209,14 +209,20 @@ Partial Module modRequest
         boolClnt = False
         Dim tstr As String
         Dim Arr() As String
+        Dim intLast As Integer = -1
+        For i As Integer = 0 To intCount - 1
+            tstr = theFileUploadForm.lstValidationFine.Items(i)
+            If tstr <> "" Then intLast = i
+        Next
+        If intLast < 0 Then boolClnt = True
         For i As Integer = 0 To intCount - 1
             tstr = theFileUploadForm.lstValidationFine.Items(i)
             If tstr <> "" Then
                 Arr = Split(tstr, "|")
-                If i = intCount - 1 Then
+                If i = intLast Then
                     ' The final row carries the LAST marker so the reply side can tell that the
-                    ' batch is complete. If the final list row is empty, no request is sent for it
-                    ' and no request carries LAST.
+                    ' batch is complete. Empty rows send no request, so the last non-empty row
+                    ' carries LAST.
                     omChkAccount(Trim(UCase(Trim(Arr(0)))), "LAST")
                 Else
                     omChkAccount(Trim(UCase(Trim(Arr(0)))), "")
