@@ -94,6 +94,18 @@ Public Class FileUploadTests
             f = Validate(oSession, "Incremental Notional Cash", sId & "N.txt", "header", sId & "|5", sId & "|many|NSE|CASH|CNC")
             Assert.Equal({sId & "|5"}, f.lstValidationFine.Items.Cast(Of String)())
             Assert.Contains("Notional Cash has to be numeric in Row 2", f.lstValidationError.Items.Cast(Of String)())
+            ' the option changed to Add/Modify clears the list, and Upload ends: a hung one is freed after 10 s
+            f.cboOptions.Text = "Client Information - Add/Modify"
+            f.cboOptions.Focus()
+            f.btnUpload.Focus()
+            Dim bHung As Boolean
+            Using oWatch As New Threading.Timer(Sub()
+                                                    bHung = Not boolClnt
+                                                    boolClnt = True
+                                                End Sub, Nothing, 10000, -1)
+                f.btnUpload.PerformClick()
+            End Using
+            Assert.False(bHung)
             f.Close()
         End Using
     End Sub
