@@ -1,8 +1,8 @@
 Namespace Global.nest_file_uploader.nsXML_Creators
     Public Class CXMLFuaPositionTableCreator
         ''' <summary>
-        ''' Field ids of a carry-forward position message (modRequest.28), the ids the PS03
-        ''' position requests send the same values under (modRequest.27: 54001 account, 64050
+        ''' Field ids of a carry-forward position message (modRequest.PS03CDFile), the ids the PS03
+        ''' position requests send the same values under (modRequest.PS03CDInteroperability: 54001 account, 64050
         ''' "account-", 63001 exchange, 10100 token, 54041-54044 quantities and values, 64030
         ''' product, 54211 "NP", 64056 broker user, 54247 source user, 50100 time, 63059 "1",
         ''' 32760 "row,total").

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Field ids of the investor-client requests (modRequest.7). Each value is the number its name
-''' carries, as the sibling requests (modRequest.6) send the same fields by literal.
+''' Field ids of the investor-client requests (modRequest.InvestorClientMFSS). Each value is the number its name
+''' carries, as the sibling requests (modRequest.InvestorClientInformation) send the same fields by literal.
 ''' </summary>
 Public Class OMConst
     Public Const OM_TAGID_10046_DISPLAY_NAME As Integer = 10046

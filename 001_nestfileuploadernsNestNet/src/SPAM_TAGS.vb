@@ -1,5 +1,5 @@
 ''' <summary>
-''' Field ids of the spread block/unblock request (modRequest.63). Each value is the number that
+''' Field ids of the spread block/unblock request (modRequest.RMSBlockingSpreadOrder). Each value is the number that
 ''' ends its name, the id other requests send the same field under (e.g. 3, 10106, 63006, 46002).
 ''' </summary>
 Public Enum SPAM_TAGS

@@ -1,5 +1,5 @@
 // The depository map the NSDL-CDSL holdings upload asks for (omGetDPID_ClientID_Mapping,
-// CRqCbGetDPID_ClientID in modRequest.75), from the DP accounts the stand-in holds (om_add_dp_acct_no,
+// CRqCbGetDPID_ClientID in modRequest.RequestCallbacks), from the DP accounts the stand-in holds (om_add_dp_acct_no,
 // Requests.Upload.cs). The holdings (om_add_btst_holdings_fu) and positions (om_publish_cf_positions_fu)
 // these uploads send are kept by that file's store.
 namespace StandIns

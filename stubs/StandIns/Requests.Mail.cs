@@ -1,4 +1,4 @@
-// The mail the uploader's Mail Log asks the back office to send (nmc_mail, doMail in modGeneral.2):
+// The mail the uploader's Mail Log asks the back office to send (nmc_mail, doMail in modGeneral.FileSqlMailHelpers):
 // the stand-in sends no mail; it writes each one it gets to mail.log in its output folder.
 namespace StandIns
 {

@@ -1,7 +1,7 @@
 // Stand-in for the back office's answers to the File Upload requests: one store of records by entity
 // and key, shared by the add, modify, delete, set, clear and get requests, and the file names
 // om_validate_filename_fu has seen. Written from the uploader's request builders (modRequest.*) and
-// the reply callbacks (modCallBack, modRequest.75), which show the codes and the identity fields.
+// the reply callbacks (modCallBack, modRequest.RequestCallbacks), which show the codes and the identity fields.
 using System;
 using System.Collections.Generic;
 using System.Linq;

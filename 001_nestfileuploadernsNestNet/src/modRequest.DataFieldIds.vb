@@ -1,6 +1,6 @@
 Partial Module modRequest
     ''' <summary>
-    ''' Data.Fields names the field ids of the requests of modRequest.42. Data stands here, in
+    ''' Data.Fields names the field ids of the requests of modRequest.BranchAdhocLimits. Data stands here, in
     ''' modRequest, so that there it is found before modGeneral's list named data (only its
     ''' constants are read; the field itself is never used).
     ''' </summary>
