@@ -85,15 +85,15 @@ Public Class MDIForm
             Call OMMisc.OMsetEnv("USER", System.Configuration.ConfigurationSettings.AppSettings.Item("USER"))
 
             oNestNexusEngine = New OmneStreamEngine(System.Configuration.ConfigurationSettings.AppSettings.Item("ADMIN_SOCKET"), System.Configuration.ConfigurationSettings.AppSettings.Item("DD"))
-            Dim CollateralNexusConnectionListenerCB As New ConnectionListenerCB
-            oNestNexusEngine.setConnectionListener(CollateralNexusConnectionListenerCB)
+            Dim oConnectionListener As New ConnectionListenerCB
+            oNestNexusEngine.setConnectionListener(oConnectionListener)
             oNestNexusEnc = oNestNexusEngine.getEnc()
             oNestNexusEnc.OMaddPackage("nest_file_uploader")
 
 
             oTPlantEngine = New OmneStreamEngine(System.Configuration.ConfigurationSettings.AppSettings.Item("ADMIN_SOCKET_TPLANTC"), System.Configuration.ConfigurationSettings.AppSettings.Item("DD2"))
             ' Both engines share one ConnectionListenerCB instance.
-            oTPlantEngine.setConnectionListener(CollateralNexusConnectionListenerCB)
+            oTPlantEngine.setConnectionListener(oConnectionListener)
             oTPlantEnc = oTPlantEngine.getEnc()
             oTPlantEnc.OMaddPackage("nest_file_uploader")
 
@@ -345,7 +345,7 @@ Public Class MDIForm
         End Try
         Return strVar
     End Function
-    Private Sub MDIForm_Closing(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub MDIForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
 
         ' End stops the process once the form has closed, after FormClosing has shown its message.
         Try
@@ -1189,9 +1189,8 @@ Public Class MDIForm
     ''' The version is logged before connecting.
     ''' </summary>
     Private Sub mnuStartServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuStartServer.Click
-        Dim Var_StaringConncection As String
         writeto_log("nest_file_uploader 2.5.10.2")
-        Var_StaringConncection = StartServer()
+        StartServer()
         txtUserName.Focus()
     End Sub
 

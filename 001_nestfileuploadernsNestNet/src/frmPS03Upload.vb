@@ -1110,24 +1110,24 @@ ends:
     ''' </summary>
     Private Function Common_date_format(ByVal strdate As Object, ByVal iMode As Integer)
         Try
-            Dim utfx1() As String, utfa As String, strYear As String, strdate1 As String
+            Dim arrDateParts() As String, strYear As String, strdate1 As String
             If iMode = 1 Then
                 If strdate <> "" Then
 
-                    utfx1 = Split(Trim(strdate), "-")
+                    arrDateParts = Split(Trim(strdate), "-")
 
 
-                    If Len(utfx1(0)) = 1 Then utfx1(0) = "0" & utfx1(0)
+                    If Len(arrDateParts(0)) = 1 Then arrDateParts(0) = "0" & arrDateParts(0)
 
 
-                    If Len(utfx1(1)) = 1 Then utfx1(1) = "0" & utfx1(1)
+                    If Len(arrDateParts(1)) = 1 Then arrDateParts(1) = "0" & arrDateParts(1)
 
-                    If Len(utfx1(2)) <> 4 AndAlso Len(utfx1(2)) = 2 Then
+                    If Len(arrDateParts(2)) <> 4 AndAlso Len(arrDateParts(2)) = 2 Then
                         strYear = Mid(Year(Now), 1, 2)
-                        utfx1(2) = strYear & utfx1(2)
-                        Common_date_format = utfx1(0) & "-" & utfx1(1) & "-" & utfx1(2)
+                        arrDateParts(2) = strYear & arrDateParts(2)
+                        Common_date_format = arrDateParts(0) & "-" & arrDateParts(1) & "-" & arrDateParts(2)
                     Else
-                        Common_date_format = utfx1(0) & "-" & utfx1(1) & "-" & utfx1(2)
+                        Common_date_format = arrDateParts(0) & "-" & arrDateParts(1) & "-" & arrDateParts(2)
                     End If
 
                 Else
@@ -1135,19 +1135,19 @@ ends:
                 End If
             ElseIf iMode = 2 Then
                 If strdate <> "" Then
-                    utfx1 = Split(Trim(strdate), "-")
-                    If Len(utfx1(2)) = 1 Then utfx1(2) = "0" & utfx1(2)
+                    arrDateParts = Split(Trim(strdate), "-")
+                    If Len(arrDateParts(2)) = 1 Then arrDateParts(2) = "0" & arrDateParts(2)
 
 
-                    If Len(utfx1(1)) = 1 Then utfx1(1) = "0" & utfx1(1)
+                    If Len(arrDateParts(1)) = 1 Then arrDateParts(1) = "0" & arrDateParts(1)
                     ' The century is taken from the current year, so two-digit years always land
                     ' in the current century.
-                    If Len(utfx1(0)) <> 4 AndAlso Len(utfx1(0)) = 2 Then
+                    If Len(arrDateParts(0)) <> 4 AndAlso Len(arrDateParts(0)) = 2 Then
                         strYear = Mid(Year(Now), 1, 2)
-                        utfx1(0) = strYear & utfx1(0)
-                        Common_date_format = utfx1(2) & "-" & UCase(MonthName(utfx1(1), True)) & "-" & utfx1(0)
+                        arrDateParts(0) = strYear & arrDateParts(0)
+                        Common_date_format = arrDateParts(2) & "-" & UCase(MonthName(arrDateParts(1), True)) & "-" & arrDateParts(0)
                     Else
-                        Common_date_format = utfx1(2) & "-" & UCase(MonthName(utfx1(1), True)) & "-" & utfx1(0)
+                        Common_date_format = arrDateParts(2) & "-" & UCase(MonthName(arrDateParts(1), True)) & "-" & arrDateParts(0)
                     End If
                 Else
                     Common_date_format = ""

@@ -1846,7 +1846,6 @@ Module modCallBack
             Try
                 Dim iRpCount, iMaxRpCount, irow As Integer, isinscrip As Integer = 0
                 Dim theRow As DataRow
-                Dim ISINThe() As DataRow
 
                 iRpCount = oRq.OMgetRpCount()
                 iMaxRpCount = oRq.OMgetMaxRpCount()
@@ -2018,7 +2017,6 @@ Module modCallBack
             Try
                 Dim iRpCount, iMaxRpCount, irow As Integer, isinscrip As Integer = 0
                 Dim theRow As DataRow
-                Dim ISINThe() As DataRow
 
                 iRpCount = oRq.OMgetRpCount()
                 iMaxRpCount = oRq.OMgetMaxRpCount()

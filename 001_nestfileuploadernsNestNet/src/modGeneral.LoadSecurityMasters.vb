@@ -26,7 +26,6 @@ Partial Module modGeneral
 
             Dim strRow As String
             Dim j, k As Integer
-            Dim iatpnt As Integer
             j = 0
             ' Runs before the existence check, so a missing file still leaves a freshly created
             ' SecurityTable with boolSecurity not set by this call.
@@ -163,7 +162,6 @@ Partial Module modGeneral
         Try
             Dim strRow As String
             Dim strRec() As String
-            Dim ClosedItStatus As String
             Dim j, k As Integer
 
             j = 0

@@ -13,7 +13,6 @@ Partial Module modGeneral
         Dim arrValue As String()
         Dim drProduct As DataRow
         Dim strString As String
-        Dim alphawithblank As String
         Dim arrCatvalue() As String
         Dim CategoryIncrement As Integer
         Dim iProduct_Index As Integer

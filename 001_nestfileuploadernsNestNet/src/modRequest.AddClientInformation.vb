@@ -38,7 +38,6 @@ Partial Module modRequest
         Dim arrMVarUserSplit() As String
         Dim strBroker As String
         Dim bit As Integer
-        Dim bit4 As Integer
         om_count = rowCount
 
         ' The tag table must be loaded before the loop, because the generic branches index into it

@@ -14,7 +14,7 @@ Partial Module modRequest
 
             Dim oCRq_Cb As modCallBack.CRq_Cb
 
-            Dim rep_Id As Object
+            Dim oContext As Object
 
 
             Dim arrtarget() As String
@@ -34,7 +34,7 @@ Partial Module modRequest
 
             oCRq_Cb = New modCallBack.CRq_Cb
 
-            rep_Id = New Object
+            oContext = New Object
 
             oRq = New com.prideren.omne.om.OMRequest("om_modify_account_fu")
 
@@ -185,8 +185,8 @@ Partial Module modRequest
                 ' five rows for "ab1" gives "AB1,1,5". It never gets the BrokerCode postfix.
                 OMNM.OMaddData(32760, Trim(UCase(arrtarget(0))) & "," & lstrmsgseq & "," & initmsgseq)
 
-                ' All rows share one callback object and rep_Id.
-                lvrequest = oNestNexusEngine.addRq(OMNM, oCRq_Cb, rep_Id)
+                ' All rows share one callback object and one context object.
+                lvrequest = oNestNexusEngine.addRq(OMNM, oCRq_Cb, oContext)
 
                 OMNM = Nothing
 
@@ -203,7 +203,7 @@ Partial Module modRequest
     Function AddClientInformationWithCategory(ByVal strAdd As String) As Object
         Dim strTraderid As String 'variable defined for storing values
         Dim oCRqCb As New modCallBack.CRqCb 'call back method is invoked using this variable
-        Dim rep_Id As New Object
+        Dim oContext As New Object
         Dim arrtarget(), arrtargetBranchList() As String 'array defined
         Dim strModify As String 'variable defined
         Dim dblMaxProgress_Bar As Double
@@ -550,7 +550,7 @@ Partial Module modRequest
                 ' the first of three rows.
                 OMNM2.OMaddData(32760, Trim(arrtarget(0) & "," & lstrmsgseq & "," & initmsgseq))
 
-                lvrequest = oNestNexusEngine.addRq(OMNM2, oCRqCb, rep_Id)
+                lvrequest = oNestNexusEngine.addRq(OMNM2, oCRqCb, oContext)
 
 
                 OMNM2 = Nothing
@@ -573,7 +573,7 @@ Partial Module modRequest
 
             Dim oCRqCb As New modCallBack.CRqCb
 
-            Dim rep_Id As New Object
+            Dim oContext As New Object
 
             Dim arrtarget() As String
 
@@ -653,7 +653,7 @@ Partial Module modRequest
                 ' with no client id.
                 OMNM.OMaddData(32760, CStr(lstrmsgseq & "," & initmsgseq))
 
-                lvrequest = oNestNexusEngine.addRq(OMNM, oCRqCb, rep_Id)
+                lvrequest = oNestNexusEngine.addRq(OMNM, oCRqCb, oContext)
 
                 OMNM = Nothing
             Next
@@ -672,7 +672,7 @@ Partial Module modRequest
         Dim lngindex As Long 'variable defined for storing values
         Dim arrClientInfo() As String 'array defined
         Dim oCRqCb As New modCallBack.CRqCb 'call back method is invoked using this variable
-        Dim rep_Id As New Object
+        Dim oContext As New Object
         Dim strModify As String 'variable defined
         Dim dtatbl As DataRow() 'using this variable we fetch load file information to nest
         Dim strclientInfo As String
@@ -716,8 +716,7 @@ Partial Module modRequest
 
                 ' 32760 carries "id,index,total" with the id trimmed as typed (54001 gets it
                 ' upper-cased): CRqCb does sums on the part after the first comma, or on the whole
-                ' key when there is none, so a bare id that is not a number made it throw before
-                ' it counted the reply, and the automatic run waited for ever.
+                ' key when there is none, so the key carries a numeric index and total.
                 OMNM2.OMaddData(32760, Trim(arrClientInfo(0)) & "," & lngindex & "," & dtatbl.Length)
 
                 OMNM2.OMaddData(54001, Trim(UCase(arrClientInfo(0))))
@@ -818,7 +817,7 @@ Partial Module modRequest
 
                 Dim lvrequest As com.prideren.omne.om.OMRequest
 
-                lvrequest = oNestNexusEngine.addRq(OMNM2, oCRqCb, rep_Id)
+                lvrequest = oNestNexusEngine.addRq(OMNM2, oCRqCb, oContext)
 
                 OMNM2 = Nothing
 

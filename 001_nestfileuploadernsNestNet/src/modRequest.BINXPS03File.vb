@@ -11,7 +11,7 @@ Partial Module modRequest
     ''' </summary>
     Function ReqBINXPS03File()
         Dim rqCb1 As New CRqCb
-        Dim usersList As New Object
+        Dim oContext As New Object
         Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strExpiry As String
         Dim icount As Integer = theFileUploadForm.lstValidationFine.Items.Count
         noOfRows = theFileUploadForm.lstValidationFine.Items.Count
@@ -141,7 +141,7 @@ Partial Module modRequest
                     ' does not send this tag.
                     portCf.OMaddData(32760, Trim(arrNEWdata(0)) & "," & rowCount & "," & icount)
                     iNewCash = iNewCash + 1
-                    Dim rRqBINX = oNestNexusEngine.addRq(portCf, rqCb1, usersList)
+                    Dim rRqBINX = oNestNexusEngine.addRq(portCf, rqCb1, oContext)
                     portCf = Nothing
                 Else
                     portCf = Nothing
@@ -173,7 +173,7 @@ Partial Module modRequest
     ''' </summary>
     Function ReqBINXPS03File_cf()
         Dim rqCb1 As New CRqCbNoResponseNeeded
-        Dim usersList As New Object
+        Dim oContext As New Object
         Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strExpiry As String
         Dim icount As Integer = theFileUploadForm.lstValidationFine.Items.Count
         noOfRows = theFileUploadForm.lstValidationFine.Items.Count
@@ -267,7 +267,7 @@ Partial Module modRequest
                     portCf.OMaddData(63059, "1")
                     portCf.OMaddData(54247, Trim(SourceUserId))
                     portCf.OMaddData(64056, UserIdBroker)
-                    Dim rRqBINX = oNestNexusEngine.addRq(portCf, rqCb1, usersList)
+                    Dim rRqBINX = oNestNexusEngine.addRq(portCf, rqCb1, oContext)
                     portCf = Nothing
                 Else
                     portCf = Nothing
@@ -285,7 +285,7 @@ Partial Module modRequest
     ''' </summary>
     Function ReqBCXPS03File()
         Dim rqCb1 As New CRqCb
-        Dim usersList As New Object
+        Dim oContext As New Object
         Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strExpiry As String
         Dim icount As Integer = theFileUploadForm.lstValidationFine.Items.Count
         noOfRows = theFileUploadForm.lstValidationFine.Items.Count
@@ -381,7 +381,7 @@ Partial Module modRequest
                     portCf.OMaddData(64056, UserIdBroker)
                     portCf.OMaddData(32760, Trim(arrNEWdata(0)) & "," & rowCount & "," & icount)
                     iNewCash = iNewCash + 1
-                    Dim rRqBCX = oNestNexusEngine.addRq(portCf, rqCb1, usersList)
+                    Dim rRqBCX = oNestNexusEngine.addRq(portCf, rqCb1, oContext)
                     portCf = Nothing
                 Else
                     portCf = Nothing

@@ -17,7 +17,7 @@ Partial Module modRequest
     ''' </summary>
     Function ReqBSECDSPS03File()
         Dim theRqCb As New CRqCb
-        Dim theUc As Object = New Object
+        Dim oContext As Object = New Object
 
         Dim strData() As String
         Dim objTok As Object
@@ -167,7 +167,7 @@ Partial Module modRequest
                 ' count.
                 oNM1.OMaddData(32760, Trim(strData(0)) & "," & i & "," & total)
                 totalrecord = totalrecord + 1
-                Rq = oNestNexusEngine.addRq(oNM1, theRqCb, theUc)
+                Rq = oNestNexusEngine.addRq(oNM1, theRqCb, oContext)
                 oNM1 = Nothing
             Else
                 oNM1 = Nothing
@@ -200,7 +200,7 @@ Skiprecord:
     ''' </summary>
     Function ReqBSECDSPS03File_cf()
         Dim theRqCb As New CRqCbNoResponseNeeded
-        Dim theUc As Object = New Object
+        Dim oContext As Object = New Object
 
         Dim strData() As String
         Dim objTok As Object
@@ -315,7 +315,7 @@ Skiprecord:
                     oNM1.OMaddData(54247, Trim(SourceUserId))
                     oNM1.OMaddData(64056, UserIdBroker)
 
-                    Rq = oNestNexusEngine.addRq(oNM1, theRqCb, theUc)
+                    Rq = oNestNexusEngine.addRq(oNM1, theRqCb, oContext)
                     oNM1 = Nothing
                 Else
                     oNM1 = Nothing

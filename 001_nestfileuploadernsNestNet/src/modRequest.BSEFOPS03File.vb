@@ -12,7 +12,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqBSEFOPS03File_cf_Interoperability(ByVal strExch As String, ByVal strProduct As String, ByVal strpostfix As Boolean)
         Dim CrqcbEnablePreOperPosition As New modCallBack.CRqCbNoResponseNeeded
-        Dim userArray As Object = New Object
+        Dim oContext As Object = New Object
         Dim dyndataArr As Object
         Dim mlngArrIdx As Long
         Dim mlngArrTo As Long
@@ -122,7 +122,7 @@ Partial Module modRequest
                 OMNMFUPs03.OMaddData(63059, "1")
 
                 Dim nRQFUPs03 As com.prideren.omne.om.OMRequest
-                nRQFUPs03 = oNestNexusEngine.addRq(OMNMFUPs03, CrqcbEnablePreOperPosition, userArray)
+                nRQFUPs03 = oNestNexusEngine.addRq(OMNMFUPs03, CrqcbEnablePreOperPosition, oContext)
                 OMNMFUPs03 = Nothing
             Else
                 OMNMFUPs03 = Nothing
@@ -140,7 +140,7 @@ Partial Module modRequest
     Public Function ReqBSEFOPS03File()
 
         Dim Crqcb As New modCallBack.CRqCb
-        Dim userArray As Object = New Object
+        Dim oContext As Object = New Object
         Dim dyndataArr As Object
         Dim mlngArrIdx As Long
         Dim mlngArrTo As Long
@@ -238,7 +238,7 @@ Partial Module modRequest
                 OMNMFUPs03.OMaddData(32760, progress & "," & rowCount)
 
                 Dim nRQFUPs03 As com.prideren.omne.om.OMRequest
-                nRQFUPs03 = oNestNexusEngine.addRq(OMNMFUPs03, Crqcb, userArray)
+                nRQFUPs03 = oNestNexusEngine.addRq(OMNMFUPs03, Crqcb, oContext)
                 OMNMFUPs03 = Nothing
             Else
                 OMNMFUPs03 = Nothing
@@ -264,7 +264,7 @@ Partial Module modRequest
     Public Function ReqBSEFOPS03File_cf()
 
         Dim CrqcbEnablePreOperPosition As New modCallBack.CRqCbNoResponseNeeded
-        Dim userArray As Object = New Object
+        Dim oContext As Object = New Object
         Dim dyndataArr As Object
         Dim mlngArrIdx As Long
         Dim mlngArrTo As Long
@@ -350,7 +350,7 @@ Partial Module modRequest
                 OMNMFUPs03.OMaddData(63059, "1")
 
                 Dim nRQFUPs03 As com.prideren.omne.om.OMRequest
-                nRQFUPs03 = oNestNexusEngine.addRq(OMNMFUPs03, CrqcbEnablePreOperPosition, userArray)
+                nRQFUPs03 = oNestNexusEngine.addRq(OMNMFUPs03, CrqcbEnablePreOperPosition, oContext)
                 OMNMFUPs03 = Nothing
 
             Else

@@ -136,7 +136,7 @@ Partial Module modRequest
     'this method assigns the RMS category to Users/Accounts/Branches/Client groups
     Public Function ReqCheckRMSCategoryAssign(ByVal strType As String)
         Dim CmdRMSLimit As New CRqCb
-        Dim rqobjRMSLimit As New Object
+        Dim oContext As New Object
 
         Dim Buff As String
         Dim clientDetails() As String
@@ -213,7 +213,7 @@ Partial Module modRequest
             ' No timestamp is added here, unlike block requests.
             nm.OMaddData(54247, Trim(SourceUserId))
             nm.OMaddData(32760, i & "," & numOffsets)
-            oNestNexusEngine.addRq(nm, CmdRMSLimit, rqobjRMSLimit)
+            oNestNexusEngine.addRq(nm, CmdRMSLimit, oContext)
             nm = Nothing
         Next
     End Function

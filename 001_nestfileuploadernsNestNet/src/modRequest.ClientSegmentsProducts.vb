@@ -6,7 +6,7 @@ Module modRequest
     Public Function ReqClientSegmentEnabled()
 
         Dim omcb As New modCallBack.CRq_Cb
-        Dim omdisk As New Object
+        Dim oContext As New Object
         Dim omreq As New OMRequest("om_modify_account_fu")
         Dim omrequest As OMRequest
 
@@ -68,7 +68,7 @@ Module modRequest
             ' Carries "client,index,total". For the third of ten rows with client "abc" this is
             ' "ABC,2,10", because the index starts at 0.
             omNM.OMaddData(32760, Trim(UCase(arrseg(0))) & "," & i & "," & intCnt)
-            omrequest = oNestNexusEngine.addRq(omNM, omcb, omdisk)
+            omrequest = oNestNexusEngine.addRq(omNM, omcb, oContext)
             omNM = Nothing
         Next
 
@@ -77,7 +77,7 @@ Module modRequest
     Public Function ReqClientSegmentEnableDisable()
 
         Dim omcb As New modCallBack.CRqCb
-        Dim omdisk As New Object
+        Dim oContext As New Object
 
         Dim arrseg() As String
 
@@ -120,7 +120,7 @@ Module modRequest
             Next
             omNM.OMaddData(32760, Trim(UCase(arrseg(0))) & "," & j & "," & theFileUploadForm.lstValidationFine.Items.Count)
             Dim omrequest As OMRequest
-            omrequest = oNestNexusEngine.addRq(omNM, omcb, omdisk)
+            omrequest = oNestNexusEngine.addRq(omNM, omcb, oContext)
             omNM = Nothing
         Next
 
@@ -132,7 +132,7 @@ Module modRequest
     Public Function ReqAutoClientSegmentEnabled()
 
         Dim omcb As New modCallBack.CRqCb
-        Dim omdisk As New Object
+        Dim oContext As New Object
         Dim omreq As New OMRequest("om_modify_account_fu")
         Dim omrequest As OMRequest
 
@@ -213,7 +213,7 @@ Module modRequest
                     omNM.OMaddData(64021, seg)
                 End If
             End If
-            omrequest = oNestNexusEngine.addRq(omNM, omcb, omdisk)
+            omrequest = oNestNexusEngine.addRq(omNM, omcb, oContext)
             omNM = Nothing
         Next
 
@@ -224,7 +224,7 @@ Module modRequest
     End Function
     Public Function ReqClientProductsEnabled()
         Dim omcb As New modCallBack.CRqCb
-        Dim omdisk As New Object
+        Dim oContext As New Object
         Dim lngClntId As Integer
         Dim progval As Double
         Dim omreq As New OMRequest("om_modify_account_fu")
@@ -264,7 +264,7 @@ Module modRequest
             ' Carries only "index,total" with no client id. For the first of four rows this is
             ' "0,4".
             omNM.OMaddData(32760, CStr(j) & "," & lngClntId)
-            omrequest = oNestNexusEngine.addRq(omNM, omcb, omdisk)
+            omrequest = oNestNexusEngine.addRq(omNM, omcb, oContext)
             omNM = Nothing
         Next
 

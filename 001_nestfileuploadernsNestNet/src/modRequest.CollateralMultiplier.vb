@@ -140,7 +140,6 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqCollateralMultiplier_Dataset()
         Try
-            Dim strMultiCast As String
             Dim oCb As New CRqCb
             Dim oContext As New Object
             Dim lngColu As Integer

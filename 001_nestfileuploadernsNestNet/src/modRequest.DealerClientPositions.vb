@@ -20,7 +20,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqDealerClientPositionNSE()
         Dim crq As New modCallBack.CRqCb
-        Dim rqClosingTime As New Object
+        Dim oContext As New Object
         Dim iTempCounter As Integer
         Dim iTotalCount As Double
 
@@ -117,7 +117,7 @@ Partial Module modRequest
                     ' Skipped rows leave gaps, so these numbers are not a count of messages sent.
                     rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, rqClosingTime)
+                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
                     rqBuyNeedMsg = Nothing
                 Else
                     rqBuyNeedMsg = Nothing
@@ -138,7 +138,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqDealerClientPositionNSE_cf()
         Dim crq As New modCallBack.CRqCb
-        Dim rqClosingTime As New Object
+        Dim oContext As New Object
         Dim iTempCounter As Integer
         Dim iTotalCount As Double
 
@@ -215,7 +215,7 @@ Partial Module modRequest
                     rqBuyNeedMsg.OMaddData(63059, "1")
                     rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, rqClosingTime)
+                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
                     rqBuyNeedMsg = Nothing
                 Else
                     rqBuyNeedMsg = Nothing
@@ -232,7 +232,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqDealerClientPositionBSE()
         Dim crq As New modCallBack.CRqCb
-        Dim rqClosingTime As New Object
+        Dim oContext As New Object
         Dim iTempCounter As Integer
         Dim iTotalCount As Double
 
@@ -301,7 +301,7 @@ Partial Module modRequest
                 rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
                 rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, rqClosingTime)
+                rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
 
                 rqBuyNeedMsg = Nothing
             Next
@@ -316,7 +316,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqDealerClientPositionBSE_cf()
         Dim crq As New modCallBack.CRqCb
-        Dim rqClosingTime As New Object
+        Dim oContext As New Object
         Dim iTempCounter As Integer
         Dim iTotalCount As Double
 
@@ -382,7 +382,7 @@ Partial Module modRequest
                 rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
                 rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, rqClosingTime)
+                rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
 
                 rqBuyNeedMsg = Nothing
             Next
@@ -398,7 +398,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqDealerClientPositionACE()
         Dim crq As New modCallBack.CRqCb
-        Dim rqClosingTime As New Object
+        Dim oContext As New Object
         Dim iTempCounter As Integer
         Dim iTotalCount As Double
 
@@ -494,7 +494,7 @@ Partial Module modRequest
                     rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
                     rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, rqClosingTime)
+                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
                     rqBuyNeedMsg = Nothing
                 Else
                     rqBuyNeedMsg = Nothing

@@ -14,9 +14,9 @@ Imports com.prideren.omne.om
 Partial Module modRequest
 
     Public Function ReqDealerInformation(ByVal strAdd As String)
-        Dim strObject As New CRqCb_client()
-        Dim strUsr As Object
-        strUsr = New Object()
+        Dim oRqCb As New CRqCb_client()
+        Dim oContext As Object
+        oContext = New Object()
         Dim strReqVal As String
         If strAdd = "Add" Then
             strReqVal = "om_add_user_fu"
@@ -397,8 +397,8 @@ continueForMOD:
             Rqm.OMaddData(54247, Trim(SourceUserId))
             Rqm.OMaddData(32760, CStr(om_or_row) + "," + CStr(om_or_count))
 
-            Dim Rrvr As OMRequest
-            Rrvr = oNestNexusEngine.addRq(Rqm, strObject, strUsr)
+            Dim oRq As OMRequest
+            oRq = oNestNexusEngine.addRq(Rqm, oRqCb, oContext)
             Rqm = Nothing
 
         Next om_or_row

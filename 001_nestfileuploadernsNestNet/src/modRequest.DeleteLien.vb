@@ -7,12 +7,12 @@ Partial Module modRequest
     Function ReqDeleteLien()
 
         Dim oRqCb As modCallBack.CRqCb_Response_count_DeleteLien
-        Dim limiter
+        Dim oContext
         Dim oRq As omne.om.OMRequest
         Dim datarows() As String
         Try
             oRqCb = New modCallBack.CRqCb_Response_count_DeleteLien
-            limiter = New Object
+            oContext = New Object
             Dim total_rows_int As Integer
             Dim i As Integer
             Dim total_rows As Integer
@@ -88,8 +88,8 @@ Partial Module modRequest
                     OMNM.OMaddData(54247, Trim(SourceUserId))
                     OMNM.OMaddData(32760, "AccountId : " & UCase(Trim(File_To_DataTable.Rows(i)(1))) & ", Segment : " & File_To_DataTable.Rows(i)(6) & ", BankAccountNo :" & File_To_DataTable.Rows(i)(7))
 
-                    ' One callback object and one limiter are shared by every request of this run.
-                    oRq = oNestNexusEngine.addRq(OMNM, oRqCb, limiter)
+                    ' One callback object and one context object are shared by every request of this run.
+                    oRq = oNestNexusEngine.addRq(OMNM, oRqCb, oContext)
                     OMNM = Nothing
                 End If
             Next

@@ -5,7 +5,7 @@ Partial Module modRequest
     Public Sub ReqClearDistributionData()
         Try
             Dim Rqcback_nodata As New modCallBack.CRqCbDontStore
-            Dim counter As Object = New Object
+            Dim oContext As Object = New Object
             Dim confirmData() As String
             Dim Segment As String
             Dim tot As Double
@@ -34,7 +34,7 @@ Partial Module modRequest
                     udNm.OMaddData(63748, Trim(confirmData(0)))
                     udNm.OMaddData(63100, Trim(confirmData(1)))
                     udNm.OMaddData(63752, Trim(confirmData(2)))
-                    Dim Rq_ As OMRequest = oNestNexusEngine.addRq(udNm, Rqcback_nodata, counter)
+                    Dim Rq_ As OMRequest = oNestNexusEngine.addRq(udNm, Rqcback_nodata, oContext)
                     udNm = Nothing
                 Next
             End If
@@ -50,7 +50,7 @@ Partial Module modRequest
         Dim TickTime, BasketCommand As Integer
         Try
             Dim Rqcback As New modCallBack.CRqCb
-            Dim counter As Object = New Object
+            Dim oContext As Object = New Object
             Dim Loopi As Integer
             Dim Totalcnt As Integer = theFileUploadForm.lstValidationFine.Items.Count
             Dim str_Confirm As String
@@ -130,7 +130,7 @@ Partial Module modRequest
                 ' Carries the zero-based row index and the row total, for example "0,10" up to
                 ' "9,10".
                 udNm.OMaddData(32760, CStr(Loopi) & "," & Totalcnt) ' user defined
-                Dim Rq_ As OMRequest = oNestNexusEngine.addRq(udNm, Rqcback, counter)
+                Dim Rq_ As OMRequest = oNestNexusEngine.addRq(udNm, Rqcback, oContext)
                 udNm = Nothing
             Next
         Catch ex As Exception
@@ -143,7 +143,7 @@ Partial Module modRequest
     Public Function ReqAddMrvGroups()
         Try
             Dim Rqcback As New modCallBack.CRqCb
-            Dim counter As Object = New Object
+            Dim oContext As Object = New Object
             Dim Loopi As Integer
             Dim str As String
             Dim str_Confirm As String
@@ -186,7 +186,7 @@ Partial Module modRequest
     Public Function ReqResearchFileUpload()
         Try
             Dim Rqcback As New modCallBack.CRqCb
-            Dim counter As Object = New Object
+            Dim oContext As Object = New Object
             Dim Loopi As Integer
             Dim tickerarray() As String
             Dim str_Confirm As String
@@ -225,7 +225,7 @@ Partial Module modRequest
                 researchNm.OMaddData(54247, Trim(SourceUserId)) ' tag SourceUserID
                 researchNm.OMaddData(64056, UserIdBroker) 'user ID treading ID
                 researchNm.OMaddData(32760, CStr(Loopi) & "," & Totalcnt) ' user defined
-                Dim Rq_ As OMRequest = oNestNexusEngine.addRq(researchNm, Rqcback, counter)
+                Dim Rq_ As OMRequest = oNestNexusEngine.addRq(researchNm, Rqcback, oContext)
                 researchNm = Nothing
             Next
         Catch ex As Exception
@@ -236,7 +236,7 @@ Partial Module modRequest
     Public Sub ReqAddBranch()
         Try
             Dim Rqcback As New modCallBack.CRqCb
-            Dim counter As Object = New Object
+            Dim oContext As Object = New Object
             Dim str_Confirm As String
             Dim confirmData() As String
             Dim Totalcnt As Integer = theFileUploadForm.lstValidationFine.Items.Count
@@ -270,7 +270,7 @@ Partial Module modRequest
                 mwNm.OMaddData(54247, Trim(SourceUserId)) ' tag SourceUserID
                 mwNm.OMaddData(50100, CStr(getDateBOE(Now)))
                 mwNm.OMaddData(32760, CStr(Loopi) & "," & CStr(Totalcnt)) ' user defined
-                Dim Rq_ As OMRequest = oNestNexusEngine.addRq(mwNm, Rqcback, counter)
+                Dim Rq_ As OMRequest = oNestNexusEngine.addRq(mwNm, Rqcback, oContext)
                 mwNm = Nothing
             Next
         Catch ex As Exception
@@ -280,7 +280,7 @@ Partial Module modRequest
     Public Sub ReqAddAllowedGroups()
         Try
             Dim Rqcback As New modCallBack.CRqCb
-            Dim counter As Object = New Object
+            Dim oContext As Object = New Object
             Dim str_Confirm As String
             Dim confirmData() As String
             Dim Expiry() As String
@@ -360,7 +360,7 @@ Partial Module modRequest
                 mwNm.OMaddData(54247, Trim(SourceUserId)) ' tag SourceUserID
                 mwNm.OMaddData(50100, CStr(getDateBOE(Now)))
                 mwNm.OMaddData(32760, CStr(Loopi) & "," & CStr(TotalCnt)) ' user defined
-                mwRq_ = oNestNexusEngine.addRq(mwNm, Rqcback, counter)
+                mwRq_ = oNestNexusEngine.addRq(mwNm, Rqcback, oContext)
                 mwNm = Nothing
             Next
         Catch ex As Exception

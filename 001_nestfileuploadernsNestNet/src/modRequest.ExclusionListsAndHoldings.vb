@@ -32,7 +32,6 @@ Partial Module modRequest
             Dim iLoop As Integer
             Dim strCode As String
 
-            Dim modQuot As Double
             Dim iLotSize As Long
             Dim iMultiplier As Integer
 

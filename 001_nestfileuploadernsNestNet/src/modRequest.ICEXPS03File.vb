@@ -8,7 +8,6 @@ Partial Module modRequest
     Public Function ReqICEXPS03File()
         Dim CRqCb = New modCallBack.CRqCb()
         Dim oNresCntxt = New Object
-        Dim zOrdToken, zExchSegment, Trade_Date As Long
         Dim Value() As String
         Dim TotalRecords As Integer
         TotalRecords = theFileUploadForm.lstValidationFine.Items.Count
@@ -17,7 +16,6 @@ Partial Module modRequest
         strRemarks = ""
         Dim iRow As Integer
         Dim iMsg As String
-        Dim sDebtorAccount As String
         Dim Product As String
         Dim TradeUploaded As Integer
         Dim TradeFailure As Integer
@@ -180,7 +178,6 @@ Partial Module modRequest
     Public Function ReqICEXPS03File_cf()
         Dim CRqCb = New modCallBack.CRqCbNoResponseNeeded()
         Dim oNresCntxt = New Object
-        Dim zOrdToken, zExchSegment, Trade_Date As Long
         Dim Value() As String
         Dim TotalRecords As Integer
         TotalRecords = theFileUploadForm.lstValidationFine.Items.Count
@@ -189,7 +186,6 @@ Partial Module modRequest
         strRemarks = ""
         Dim iRow As Integer
         Dim iMsg As String
-        Dim sDebtorAccount As String
         Dim Product As String
         Dim TradeUploaded As Integer
         Dim TradeFailure As Integer

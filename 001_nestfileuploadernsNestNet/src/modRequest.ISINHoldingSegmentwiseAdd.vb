@@ -11,7 +11,7 @@ Partial Module modRequest
     Public Sub ReqISINHoldingSegmentwise_add()
         Try
             Dim ImRqCb As New CRqCbDontStore_Hold
-            Dim userarray As Object = New Object
+            Dim oContext As Object = New Object
             resp_count_hold = 0
             lstUpdationFailure_hold = 0
             Dim array_len As Integer
@@ -181,7 +181,7 @@ Partial Module modRequest
                     objulomsgHold.OMaddData(32760, CStr(int_array_pos) & "," & CStr(array_len))
 
                     Dim objulmsg_hold As OMRequest
-                    objulmsg_hold = oNestNexusEngine.addRqDontStore(objulomsgHold, ImRqCb, userarray)
+                    objulmsg_hold = oNestNexusEngine.addRqDontStore(objulomsgHold, ImRqCb, oContext)
                     objulomsgHold = Nothing
                 Else
 

@@ -16,13 +16,12 @@ Partial Module modRequest
 	Public Function ReqHoldingsMutualFund_dataset() As Object
 
         Dim objRqCb As New modCallBack.CRqCb
-        Dim objExch As New Object
+        Dim oContext As New Object
         Dim i As Integer
         Dim strTemp() As String
         Dim totalRows As Int32
         Dim RowCount As Double
 
-        Dim Raw_Casn_Waiver As String
         Dim Margin_Realase As String
         Dim Quantity As Double
         Dim Margin_status() As System.Data.DataRow
@@ -74,7 +73,7 @@ Partial Module modRequest
                 ' The tag holds the client, the zero-based row index and the row count, so the
                 ' third of ten rows gives "AB1,2,10".
                 oNM.OMaddData(32760, (Trim(modDataset.File_To_DataTable.Rows(i).Item(0))) & "," & (i) & "," & (totalRows))
-                Dim req As OMRequest = oNestNexusEngine.addRq(oNM, objRqCb, objExch)
+                Dim req As OMRequest = oNestNexusEngine.addRq(oNM, objRqCb, oContext)
                 oNM = Nothing
             Else
                 runningCount = runningCount - 1
@@ -89,7 +88,7 @@ Partial Module modRequest
     Public Function ReqClearHoldingsMutualFund() As Object
 
         Dim objRqCb As New modCallBack.CRqCbNoResponseNeeded
-        Dim objExch As New Object
+        Dim oContext As New Object
         Dim i As Double
         Dim strTemp() As String
         Dim totalRows As Double
@@ -105,14 +104,14 @@ Partial Module modRequest
         oNM = New OMNM(oOMReq.OMgetRqMsg)
         oNM.OMaddData(64056, UserIdBroker)
 
-        Dim req As OMRequest = oNestNexusEngine.addRq(oNM, objRqCb, objExch)
+        Dim req As OMRequest = oNestNexusEngine.addRq(oNM, objRqCb, oContext)
         oNM = Nothing
     End Function
 
     Public Sub ReqISINHoldings()
 
         Dim objRqCb As New modCallBack.CRqCb
-        Dim objExch As New Object
+        Dim oContext As New Object
         Dim i As Integer
 
         Dim strTemp() As String
@@ -211,7 +210,7 @@ Partial Module modRequest
                 oNM.OMaddData(54247, Trim(SourceUserId))
                 ' Unlike the other uploads, this tag carries no client code.
                 oNM.OMaddData(32760, i & "," & totalRows)
-                Dim req As OMRequest = oNestNexusEngine.addRq(oNM, objRqCb, objExch)
+                Dim req As OMRequest = oNestNexusEngine.addRq(oNM, objRqCb, oContext)
                 oNM = Nothing
             End If
         Next i
@@ -222,10 +221,9 @@ Partial Module modRequest
     Public Sub ReqISINHoldings_Dataset()
 
         Dim objRqCb As modCallBack.CRqCbDontStoreRMS
-        Dim objExch As Object
+        Dim oContext As Object
         Dim totalRows As Integer
         Dim RowCount As Double
-        Dim Raw_Casn_Waiver As String
         Dim Margin_Realase As String
         Dim Haircut_status() As System.Data.DataRow
         Dim i As Integer
@@ -238,7 +236,7 @@ Partial Module modRequest
         Try
 
             objRqCb = New modCallBack.CRqCbDontStoreRMS()
-            objExch = New Object()
+            oContext = New Object()
 
             totalRows = modDataset.File_To_DataTable.Rows.Count
             SC_Count = modDataset.File_To_DataTable.Rows.Count
@@ -366,7 +364,7 @@ Partial Module modRequest
                     ' A row with no exchange code is dropped here, and no failure entry is written
                     ' for it.
                     If bFlagSend = True Then
-                        Dim req As OMRequest = oNestNexusEngine.addRqDontStore(oNM, objRqCb, objExch)
+                        Dim req As OMRequest = oNestNexusEngine.addRqDontStore(oNM, objRqCb, oContext)
                         oNM = Nothing
                     End If
                 End If

@@ -26,15 +26,15 @@ Partial Module modRequest
         If strrow <> "" Then
             Dim omntInvestorForAccounts As OMNM = New OMNM(omRqInvestorForAccounts.OMgetRqMsg)
 
-            Dim richcond() As String
-            richcond = Split(strrow, "|")
+            Dim arrFields() As String
+            arrFields = Split(strrow, "|")
             omntInvestorForAccounts.OMaddData(54247, Trim(SourceUserId))
-            omntInvestorForAccounts.OMaddData(54001, Trim(UCase(richcond(1))))
+            omntInvestorForAccounts.OMaddData(54001, Trim(UCase(arrFields(1))))
 
-            strSegment = Segments(Trim(richcond(2)))
+            strSegment = Segments(Trim(arrFields(2)))
 
             omntInvestorForAccounts.OMaddData(63001, strSegment)
-            omntInvestorForAccounts.OMaddData(63076, richcond(6))
+            omntInvestorForAccounts.OMaddData(63076, arrFields(6))
             ' With the default strRowCount the tag is just "InvestorClient,".
             omntInvestorForAccounts.OMaddData(32760, "InvestorClient," + strRowCount)
             Dim omrqSent As OMRequest = oNestNexusEngine.addRq(omntInvestorForAccounts, RqCbParam, RqCbUserData)
@@ -64,15 +64,15 @@ Partial Module modRequest
         If strrow <> "" Then
             Dim omntInvestorForAccounts As OMNM = New OMNM(omRqInvestorForAccounts.OMgetRqMsg)
 
-            Dim richcond() As String
-            richcond = Split(strrow, "|")
+            Dim arrFields() As String
+            arrFields = Split(strrow, "|")
             omntInvestorForAccounts.OMaddData(54247, Trim(SourceUserId))
-            omntInvestorForAccounts.OMaddData(54001, Trim(UCase(richcond(1))))
+            omntInvestorForAccounts.OMaddData(54001, Trim(UCase(arrFields(1))))
 
-            strSegment = Segments(Trim(richcond(2)))
+            strSegment = Segments(Trim(arrFields(2)))
 
             omntInvestorForAccounts.OMaddData(63001, strSegment)
-            omntInvestorForAccounts.OMaddData(63076, richcond(6))
+            omntInvestorForAccounts.OMaddData(63076, arrFields(6))
             omntInvestorForAccounts.OMaddData(32760, "InvestorClient," + strRowCount)
             Dim omrqSent As OMRequest = oNestNexusEngine.addRq(omntInvestorForAccounts, RqCbParam, RqCbUserData)
             omntInvestorForAccounts = Nothing
@@ -148,16 +148,16 @@ Partial Module modRequest
 
         If strrow <> "" Then
             Dim omntInvestorForAccounts As OMNM = New OMNM(omRqInvestorForAccounts.OMgetRqMsg)
-            Dim richcond() As String
-            richcond = Split(strrow, "|")
+            Dim arrFields() As String
+            arrFields = Split(strrow, "|")
 
             ' Here 32760 carries the trimmed id from field 1, not a row counter. 31003 is trimmed
             ' but not uppercased, while 54001 is both.
-            omntInvestorForAccounts.OMaddData(32760, Trim(richcond(1)))
-            omntInvestorForAccounts.OMaddData(31003, Trim(richcond(0)))
-            omntInvestorForAccounts.OMaddData(54001, Trim(UCase(richcond(1))))
+            omntInvestorForAccounts.OMaddData(32760, Trim(arrFields(1)))
+            omntInvestorForAccounts.OMaddData(31003, Trim(arrFields(0)))
+            omntInvestorForAccounts.OMaddData(54001, Trim(UCase(arrFields(1))))
 
-            strSegment = Segments(Trim(richcond(2)))
+            strSegment = Segments(Trim(arrFields(2)))
 
             omntInvestorForAccounts.OMaddData(63001, strSegment)
             omntInvestorForAccounts.OMaddData(54247, Trim(SourceUserId))
@@ -370,7 +370,6 @@ Partial Module modRequest
         Dim RqCbUserData As Object
         'create callback data
         RqCbUserData = New Object
-        Dim rchoftyadd As String
 
         Dim strDetails() As String
         Dim lngCount As Long, intCount As Integer, strRowDescription As String
@@ -432,7 +431,6 @@ Partial Module modRequest
             Dim RqCbUserData As Object
             'create callback data
             RqCbUserData = New Object
-            Dim rchoftyadd As String
 
             Dim strDetails() As String
             Dim lngCount As Integer, intCount As Integer, strRowDescription As String
@@ -485,7 +483,6 @@ Partial Module modRequest
         Dim RqCbUserData As Object
         'create callback data
         RqCbUserData = New Object
-        Dim rchoftyadd As String
 
         Dim strDetails() As String
 
@@ -539,7 +536,6 @@ Partial Module modRequest
             Dim RqCbUserData As Object
             'create callback data
             RqCbUserData = New Object
-            Dim rchoftyadd As String
 
             Dim strDetails1() As String, intCount As Integer, intRowinnr As Integer
 

@@ -89,7 +89,7 @@ Partial Module modRequest
             ' Carries the upper-cased id without the broker suffix, the zero-based row index and
             ' the total, e.g. "AB12,3,10" for the fourth of ten rows.
             reqOmNestCmdLine.OMaddData(32760, Trim(UCase(arrssData(0))) & "," & NoOfRows & "," & i)
-            Dim RssMdRqIDNsecm As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb_Res_count, objTag)
+            Dim oRq As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb_Res_count, objTag)
 
             reqOmNestCmdLine = Nothing
         Next
@@ -134,7 +134,7 @@ Partial Module modRequest
                 reqOmNestCmdLine.OMaddData(64019, "0")
                 ' Index and total only, e.g. "3,10"; no client id is included.
                 reqOmNestCmdLine.OMaddData(32760, NoOfRows & "," & Rows)
-                Dim RssMdRqIDNsecm As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
+                Dim oRq As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
                 reqOmNestCmdLine = Nothing
             Next
         Catch ex As Exception
@@ -169,7 +169,7 @@ Partial Module modRequest
             reqOmNestCmdLine.OMaddData(63076, arrInvestor(6))
             reqOmNestCmdLine.OMaddData(64025, "OK")
             reqOmNestCmdLine.OMaddData(64019, "0")
-            Dim RssMdRqIDNsecm As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
+            Dim oRq As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
             reqOmNestCmdLine = Nothing
         End If
     End Function
@@ -187,7 +187,7 @@ Partial Module modRequest
         reqOmNestCmdLine.OMaddData(54001, Trim(UCase(arrInvestor(1))))
         reqOmNestCmdLine.OMaddData(31003, Trim(arrInvestor(2)))
 
-        Dim RssMdRqIDNsecm As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
+        Dim oRq As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
         reqOmNestCmdLine = Nothing
     End Function
     ''' <summary>
@@ -420,7 +420,7 @@ Partial Module modRequest
         End If
         ' With the default strRowCount this becomes "InvestorDealer,".
         reqOmNestCmdLine.OMaddData(32760, "InvestorDealer" + "," + strRowCount)
-        Dim RssMdRqIDNsecm As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
+        Dim oRq As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(reqOmNestCmdLine, objRqCb, objTag)
         reqOmNestCmdLine = Nothing
     End Function
 #End Region

@@ -158,14 +158,12 @@ Partial Module modRequest
         Dim token As String
         Dim dr() As DataRow
         Dim RecordsUploaded As Integer
-        Dim YaarCancelOrders As Integer
         Dim RecordSkipped As Integer
 
         strRemarks = ""
         Dim OMReq = New omne.om.OMRequest("om_publish_cf_positions_fu")
         RecordsUploaded = 0
         RecordSkipped = 0
-        YaarCancelOrders = 0
         For i = 0 To totrecord - 1
             Dim nm As New omne.om.OMNM(OMReq.OMgetRqMsg())
             strtext = CType(arrRow.Item(i), String)
@@ -209,8 +207,6 @@ Partial Module modRequest
         ' This count is rows matched to a contract, not the number of input lines.
         WriteLog("SLBM Trade File Upload with  " & RecordsUploaded & " Records", "")
         WritetoFullLog("SLBM Trade File Upload with  " & RecordsUploaded & " Records")
-        If YaarCancelOrders > 0 Then
-        End If
     End Function
 
     Public Function ReqOFSAddModifyCompany(ByVal strType As String)

@@ -21,7 +21,7 @@ Partial Module modRequest
     Public Function ReqPS03File_nsecom() As Object
 
         Dim lRqCb As New modCallBack.CRqCb()
-        Dim lTimers As New Object
+        Dim oContext As New Object
 
         Dim arrsplit() As String
 
@@ -135,7 +135,7 @@ Partial Module modRequest
                 OAuthMsg.OMaddData(63059, "1")
                 ' This carries the row index and the total, so the fifth of ten rows sends "4,10".
                 OAuthMsg.OMaddData(32760, lLoopCount & "," & LoopCount)
-                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, lTimers)
+                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, oContext)
                 OAuthMsg = Nothing
             Else
                 OAuthMsg = Nothing
@@ -159,7 +159,7 @@ Partial Module modRequest
         ' This version uses the no-response callback and sends no row index/total field. It does
         ' not count zero-quantity rows or list unmatched contracts.
         Dim lRqCb As New modCallBack.CRqCbNoResponseNeeded()
-        Dim lTimers As New Object
+        Dim oContext As New Object
 
         Dim arrsplit() As String
 
@@ -252,7 +252,7 @@ Partial Module modRequest
                 OAuthMsg.OMaddData(50100, getDateBOE(Now()))
                 OAuthMsg.OMaddData(54247, Trim(SourceUserId))
                 OAuthMsg.OMaddData(63059, "1")
-                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, lTimers)
+                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, oContext)
                 OAuthMsg = Nothing
             Else
                 OAuthMsg = Nothing
@@ -266,7 +266,7 @@ Partial Module modRequest
     Public Function ReqPS04File() As Object
 
         Dim lRqCb As New modCallBack.CRqCb()
-        Dim lTimers As New Object
+        Dim oContext As New Object
 
         Dim arrsplit() As String
 
@@ -373,7 +373,7 @@ Partial Module modRequest
                 OAuthMsg.OMaddData(50100, getDateBOE(Now()))
                 OAuthMsg.OMaddData(63059, "1")
                 OAuthMsg.OMaddData(32760, lLoopCount & "," & LoopCount)
-                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, lTimers)
+                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, oContext)
                 OAuthMsg = Nothing
             Else
                 OAuthMsg = Nothing

@@ -6,7 +6,7 @@ Partial Module modRequest
     Public Function ReqPS04File_clientwise()
         Dim oReq As New com.prideren.omne.om.OMRequest("om_upload_ps04_clntwise_publish_fu")
         Dim thecallback_count_position As New CRqCb_Response_count_positon
-        Dim o_lock As Object = New Object
+        Dim oContext As Object = New Object
         Dim count_possition As Integer
         resp_count = 0
         om_count = theFileUploadForm.lstValidationFine.Items.Count
@@ -124,7 +124,7 @@ Partial Module modRequest
                     ' "4,120". The count includes skipped rows.
                     oNm.OMaddData(32760, CStr(loop_count) & "," & CStr(count_possition))
 
-                    Dim oNe As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, o_lock)
+                    Dim oNe As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, oContext)
 
                     oNm = Nothing
                 Else
@@ -149,7 +149,7 @@ los:
     Public Function ReqBSEFOPS03File_Interoperability(ByVal strExch As String, ByVal strProduct As String, ByVal strpostfix As Boolean)
         Dim oReq As New com.prideren.omne.om.OMRequest("om_publish_cf_positions_fu")
         Dim thecallback_count_position As New CRqCb
-        Dim o_lock As Object = New Object
+        Dim oContext As Object = New Object
         Dim count_possition As Integer
         Dim str_token_value As String
         Dim Zero_count As Integer
@@ -248,7 +248,7 @@ los:
                     oNm.OMaddData(32760, CStr(loop_count) & "," & CStr(count_possition))
                     ' Counts only the messages actually queued.
                     iposition_count = iposition_count + 1
-                    Dim oNe As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, o_lock)
+                    Dim oNe As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, oContext)
 
                     oNm = Nothing
                 Else

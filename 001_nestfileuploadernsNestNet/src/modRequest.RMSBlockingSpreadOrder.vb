@@ -28,7 +28,7 @@ Partial Module modRequest
             ' One callback list and one ioctl object are shared by every request sent in this
             ' loop.
             Dim oRqCrCbkLst As New modCallBack.CRqCbBlock
-            Dim objeioctl As New Object
+            Dim oContext As New Object
 
             intCount = theFileUploadForm.lstValidationFine.Items.Count
             counter = theFileUploadForm.lstValidationFine.Items.Count
@@ -434,7 +434,7 @@ Partial Module modRequest
                 omNM.OMaddData(SPAM_TAGS.User_Comment_32760, CStr(intLoop) & "," & CStr(intCount))
 
                 Dim rc As OMRequest
-                rc = oNestNexusEngine.addRq(omNM, oRqCrCbkLst, objeioctl)
+                rc = oNestNexusEngine.addRq(omNM, oRqCrCbkLst, oContext)
 
                 omNM = Nothing
 

@@ -6,7 +6,7 @@ Partial Module modRequest
     Public Function ReqRMSBlockingUnBlocking()
         Try
             Dim theRqCb As New modCallBack.CRqCbBlock
-            Dim theRqIpropsRqCb As New Object
+            Dim oContext As New Object
             Dim flag As String = False
 
             Dim theRqOMRequest As OMRequest
@@ -20,8 +20,8 @@ Partial Module modRequest
             Dim strToken() As String
             Dim strExprDt As String
             Dim rows() As DataRow
-            Dim spd() As String
-            Dim exs As String
+            Dim arrDateParts() As String
+            Dim sYear2 As String
             Dim expYear As String
             Dim expDate As String
 
@@ -176,20 +176,20 @@ Partial Module modRequest
                     End If
                 ElseIf Trim(strToken(8)) = "icx_fo" Then
                     If Trim(strToken(13)) <> "" Then
-                        spd = Split(Trim(strToken(13)), "/")
+                        arrDateParts = Split(Trim(strToken(13)), "/")
                         ' This test is true only for a two-digit year, which is kept as is.
                         ' Otherwise characters 3 and 4 are taken, so "2024" gives "24".
-                        If Len(spd(2)) <> 4 AndAlso Len(spd(2)) = 2 Then
-                            exs = spd(2)
+                        If Len(arrDateParts(2)) <> 4 AndAlso Len(arrDateParts(2)) = 2 Then
+                            sYear2 = arrDateParts(2)
                         Else
-                            exs = Mid(spd(2), 3, 2)
+                            sYear2 = Mid(arrDateParts(2), 3, 2)
                         End If
                     End If
                     If Trim(strToken(9)) <> "" And Trim(strToken(10)) <> "" And Trim(strToken(11)) <> "" And Trim(strToken(12)) <> "" And Trim(strToken(13)) <> "" Then
-                        ' This reuses spd from the split above. For example, symbol "GOLD" with
+                        ' This reuses arrDateParts from the split above. For example, symbol "GOLD" with
                         ' date "05/03/2024" gives "GOLD05MAR24". Column 9 is not trimmed before it
                         ' is joined.
-                        expDate = strToken(9) & spd(0) & UCase(MonthName(spd(1), True)) & exs
+                        expDate = strToken(9) & arrDateParts(0) & UCase(MonthName(arrDateParts(1), True)) & sYear2
                         theNM.OMaddData(63100, Trim(expDate))
                     Else
                         If Trim(strToken(9)) <> "" Then
@@ -207,11 +207,11 @@ Partial Module modRequest
                             theNM.OMaddData(66, CDbl(Trim(strToken(12))) * 100)
                         End If
                         If Trim(strToken(13)) <> "" Then
-                            spd = Split(Trim(strToken(13)), "/")
+                            arrDateParts = Split(Trim(strToken(13)), "/")
                             Try
-                                ' Column 13 is read as day/month/year, with the year in spd(2) and
-                                ' the day in spd(0).
-                                strExprDt = New Date(CInt(spd(2)), CInt(twoDigit(spd(1))), CInt(twoDigit(spd(0))))
+                                ' Column 13 is read as day/month/year, with the year in arrDateParts(2) and
+                                ' the day in arrDateParts(0).
+                                strExprDt = New Date(CInt(arrDateParts(2)), CInt(twoDigit(arrDateParts(1))), CInt(twoDigit(arrDateParts(0))))
                             Catch ex As Exception
                                 MsgBox(ex.Message)
                             End Try
@@ -256,9 +256,9 @@ Partial Module modRequest
                     End If
 
                     If Trim(strToken(13)) <> "" Then
-                        spd = Split(Trim(strToken(13)), "/")
+                        arrDateParts = Split(Trim(strToken(13)), "/")
                         Try
-                            strExprDt = New Date(CInt(spd(2)), CInt(twoDigit(spd(1))), CInt(twoDigit(spd(0))))
+                            strExprDt = New Date(CInt(arrDateParts(2)), CInt(twoDigit(arrDateParts(1))), CInt(twoDigit(arrDateParts(0))))
                         Catch ex As Exception
                             MsgBox(ex.Message)
                         End Try
@@ -308,7 +308,7 @@ Partial Module modRequest
                 ' This field carries the zero-based row index and the row total, for example
                 ' "0,25" for the first of 25 rows.
                 theNM.OMaddData(32760, CStr(intLoop) + "," + CStr(intRecordCount))
-                Dim theOMRequest As OMRequest = oNestNexusEngine.addRq(theNM, theRqCb, theRqIpropsRqCb)
+                Dim theOMRequest As OMRequest = oNestNexusEngine.addRq(theNM, theRqCb, oContext)
 
                 theNM = Nothing
             Next intLoop

@@ -13,7 +13,7 @@ Partial Module modRequest
             ' One callback object and one key object are shared by every addRq call in this
             ' upload.
             Dim Cb As New CRqCb
-            Dim Key As New Object
+            Dim oContext As New Object
             Dim RecCount As Integer
             Dim RecPosition As Double
             Dim i As Integer
@@ -493,7 +493,7 @@ Partial Module modRequest
                     ' 2 invalid, rows 0 and 1 send "0,10" and "1,10", and row 3 sends "3,9". The
                     ' last index sent can be higher than the final count.
                     msg.OMaddData(32760, i & "," & count)
-                    rqResult = oNestNexusEngine.addRq(msg, Cb, Key)
+                    rqResult = oNestNexusEngine.addRq(msg, Cb, oContext)
                     msg = Nothing
                 Else
                     ' Lowers the total that later rows report. Rows already sent keep the larger

@@ -16,7 +16,7 @@ Partial Module modRequest
 
             Dim RowCount As Integer
 
-            Dim sProCtd As String
+            Dim sContractCode As String
 
             Dim A As Double
 
@@ -30,7 +30,7 @@ Partial Module modRequest
             Dim rowRec, totalRowPlus As Integer
             Dim FO_posline As String
             Dim Pos_transaction As Integer
-            Dim IET As String
+            Dim sMonthCode As String
             Dim errCount As Integer
 
             errCount = 0
@@ -57,36 +57,36 @@ Partial Module modRequest
                     errCount = errCount + 1
                 Else
                     Dim arrExp() As String = Split(arrTranLine(5), "-")
-                    IET = ""
+                    sMonthCode = ""
 
                     If UBound(arrExp) = 1 Then
                         ' These are the standard futures month letters. A month name outside JAN
                         ' to DEC leaves the letter empty, so the contract code has no month.
                         Select Case UCase(arrExp(1))
                             Case "JAN"
-                                IET = "F"
+                                sMonthCode = "F"
                             Case "FEB"
-                                IET = "G"
+                                sMonthCode = "G"
                             Case "MAR"
-                                IET = "H"
+                                sMonthCode = "H"
                             Case "APR"
-                                IET = "J"
+                                sMonthCode = "J"
                             Case "MAY"
-                                IET = "K"
+                                sMonthCode = "K"
                             Case "JUN"
-                                IET = "M"
+                                sMonthCode = "M"
                             Case "JUL"
-                                IET = "N"
+                                sMonthCode = "N"
                             Case "AUG"
-                                IET = "Q"
+                                sMonthCode = "Q"
                             Case "SEP"
-                                IET = "U"
+                                sMonthCode = "U"
                             Case "OCT"
-                                IET = "V"
+                                sMonthCode = "V"
                             Case "NOV"
-                                IET = "X"
+                                sMonthCode = "X"
                             Case "DEC"
-                                IET = "Z"
+                                sMonthCode = "Z"
                         End Select
                     End If
 
@@ -95,7 +95,7 @@ Partial Module modRequest
                     ' part before the hyphen. For example, symbol "IN" with expiry "24-MAR" gives
                     ' "INH24". If the expiry does not split into exactly two parts, the letter is
                     ' empty and the whole expiry text is appended.
-                    sProCtd = Trim(arrTranLine(4)) & IET & arrExp(0)
+                    sContractCode = Trim(arrTranLine(4)) & sMonthCode & arrExp(0)
                     ' The value multiplier is 1000 for "IU", 100 for "IN" and 0 for any other
                     ' symbol. Other symbols are still sent with their quantity, but their long and
                     ' short values come out as 0.
@@ -118,7 +118,7 @@ Partial Module modRequest
                     End If
                     oNm1.OMaddData(63001, "sgx_fo")
 
-                    oNm1.OMaddData(10100, Trim(sProCtd))
+                    oNm1.OMaddData(10100, Trim(sContractCode))
                     ' Only "B" fills the long fields and only "S" fills the short fields. Any
                     ' other side sends zeros in both pairs while still counting as a sent row.
                     If Trim(arrTranLine(10)) = "B" Then
@@ -187,7 +187,7 @@ Partial Module modRequest
 
         Dim RowCount As Integer
 
-        Dim sProCtd As String
+        Dim sContractCode As String
 
         Dim A As Double
 
@@ -200,7 +200,7 @@ Partial Module modRequest
         Dim rowRec As Integer
         Dim FO_posline As String
         Dim Pos_transaction As Integer
-        Dim IET As String
+        Dim sMonthCode As String
 
         Dim errCount, positionCount As Integer
 
@@ -220,39 +220,39 @@ Partial Module modRequest
                 errCount = errCount + 1
             Else
                 Dim arrExp() As String = Split(arrTranLine(5), "-")
-                IET = ""
+                sMonthCode = ""
 
                 If UBound(arrExp) = 1 Then
                     Select Case UCase(arrExp(1))
                         Case "JAN"
-                            IET = "F"
+                            sMonthCode = "F"
                         Case "FEB"
-                            IET = "G"
+                            sMonthCode = "G"
                         Case "MAR"
-                            IET = "H"
+                            sMonthCode = "H"
                         Case "APR"
-                            IET = "J"
+                            sMonthCode = "J"
                         Case "MAY"
-                            IET = "K"
+                            sMonthCode = "K"
                         Case "JUN"
-                            IET = "M"
+                            sMonthCode = "M"
                         Case "JUL"
-                            IET = "N"
+                            sMonthCode = "N"
                         Case "AUG"
-                            IET = "Q"
+                            sMonthCode = "Q"
                         Case "SEP"
-                            IET = "U"
+                            sMonthCode = "U"
                         Case "OCT"
-                            IET = "V"
+                            sMonthCode = "V"
                         Case "NOV"
-                            IET = "X"
+                            sMonthCode = "X"
                         Case "DEC"
-                            IET = "Z"
+                            sMonthCode = "Z"
                     End Select
                 End If
 
 
-                sProCtd = Trim(arrTranLine(4)) & IET & arrExp(0)
+                sContractCode = Trim(arrTranLine(4)) & sMonthCode & arrExp(0)
                 Pos_transaction = 0
                 If Trim(arrTranLine(4)) = "IU" Then
                     Pos_transaction = 1000
@@ -272,7 +272,7 @@ Partial Module modRequest
 
                 oNm1.OMaddData(63001, "sgx_fo")
 
-                oNm1.OMaddData(10100, Trim(sProCtd))
+                oNm1.OMaddData(10100, Trim(sContractCode))
                 If Trim(arrTranLine(10)) = "B" Then
                     oNm1.OMaddData(54041, Val(arrTranLine(11)))
                     oNm1.OMaddData(54043, Val(arrTranLine(11)) * Val(arrTranLine(12)) * Pos_transaction)

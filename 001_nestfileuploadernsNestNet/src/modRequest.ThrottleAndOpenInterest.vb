@@ -188,38 +188,38 @@ Partial Module modRequest
 
                             If dr.Length > 0 Then
 
-                                Dim GOUM_CnclReq As OMNM
-                                GOUM_CnclReq = New OMNM
-                                GOUM_CnclReq.OMaddData(63001, pExchangeSegment)
+                                Dim oLimitMsg As OMNM
+                                oLimitMsg = New OMNM
+                                oLimitMsg.OMaddData(63001, pExchangeSegment)
                                 m_Token = dr(j)("Token")
 
-                                GOUM_CnclReq.OMaddData(10100, m_Token)
+                                oLimitMsg.OMaddData(10100, m_Token)
                                 ' Columns 3 to 6 are optional. A missing or empty column leaves
                                 ' that value out instead of sending a blank.
                                 If UBound(arrStr) >= 3 Then
                                     If Not arrStr(3) = "" Then
-                                        GOUM_CnclReq.OMaddData(41028, arrStr(3))
+                                        oLimitMsg.OMaddData(41028, arrStr(3))
                                     End If
                                 End If
                                 If UBound(arrStr) >= 4 Then
                                     If Not arrStr(4) = "" Then
-                                        GOUM_CnclReq.OMaddData(41029, arrStr(4))
+                                        oLimitMsg.OMaddData(41029, arrStr(4))
                                     End If
                                 End If
                                 If UBound(arrStr) >= 5 Then
                                     If Not arrStr(5) = "" Then
-                                        GOUM_CnclReq.OMaddData(41030, arrStr(5))
+                                        oLimitMsg.OMaddData(41030, arrStr(5))
                                     End If
 
                                 End If
                                 If UBound(arrStr) >= 6 Then
                                     If Not arrStr(6) = "" Then
-                                        GOUM_CnclReq.OMaddData(41031, arrStr(6))
+                                        oLimitMsg.OMaddData(41031, arrStr(6))
                                     End If
                                 End If
-                                GOUM_CnclReq.OMaddData(54247, Trim(SourceUserId))
-                                oTPlantEngine.sendMsg(GOUM_CnclReq)
-                                GOUM_CnclReq = Nothing
+                                oLimitMsg.OMaddData(54247, Trim(SourceUserId))
+                                oTPlantEngine.sendMsg(oLimitMsg)
+                                oLimitMsg = Nothing
                             End If
                         Next
                     Else
@@ -255,7 +255,7 @@ Partial Module modRequest
             Dim tmpExpiry As String
             Dim m_Token As String
             Dim tempCounter As Integer
-            Dim wwwwww As Integer
+            Dim iLimitField As Integer
             Dim nStrikePrice As Long
             actual_value = theFileUploadForm.lstValidationFine.Items.Count
             tempCounter = iTotalrows
@@ -295,10 +295,10 @@ Partial Module modRequest
 
 
                     If strOption = "Expirywise" Then
-                        ' wwwwww is the field index of the value sent under 62101: field 4 for
+                        ' iLimitField is the field index of the value sent under 62101: field 4 for
                         ' Expirywise and field 6 for Symbolwise. A row too short for that index
                         ' throws and ends the upload.
-                        wwwwww = 4
+                        iLimitField = 4
 
                         If Trim(arrStr(0)) = "NFO" Then
                             If Not tmpExpiry = "" Then
@@ -348,7 +348,7 @@ Partial Module modRequest
                         End If
 
                     ElseIf strOption = "Symbolwise" Then
-                        wwwwww = 6
+                        iLimitField = 6
                         If Trim(arrStr(0)) = "NFO" Then
                             ' Only the first three characters decide futures versus options, so
                             ' FUTIDX and FUTSTK both count as futures.
@@ -434,18 +434,18 @@ Partial Module modRequest
 
                             If dr.Length > 0 Then
 
-                                Dim GOUM_CnclReq As OMNM
-                                GOUM_CnclReq = New OMNM
-                                GOUM_CnclReq.OMaddData(63001, inst)
+                                Dim oLimitMsg As OMNM
+                                oLimitMsg = New OMNM
+                                oLimitMsg.OMaddData(63001, inst)
                                 m_Token = dr(j)("Token")
 
-                                GOUM_CnclReq.OMaddData(10100, m_Token)
+                                oLimitMsg.OMaddData(10100, m_Token)
 
-                                GOUM_CnclReq.OMaddData(62101, arrStr(wwwwww))
+                                oLimitMsg.OMaddData(62101, arrStr(iLimitField))
 
-                                GOUM_CnclReq.OMaddData(54247, Trim(SourceUserId))
-                                oTPlantEngine.sendMsg(GOUM_CnclReq)
-                                GOUM_CnclReq = Nothing
+                                oLimitMsg.OMaddData(54247, Trim(SourceUserId))
+                                oTPlantEngine.sendMsg(oLimitMsg)
+                                oLimitMsg = Nothing
                             End If
                         Next
                     Else
