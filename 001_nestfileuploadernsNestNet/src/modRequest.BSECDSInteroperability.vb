@@ -61,14 +61,14 @@ Partial Module modRequest
                 bseRow = bse_CDContractTable_Interoperability.Select("InstrumentName='" & Trim(strInstrumentName) & " ' AND Symbol='" & Trim(strSymbol) & "' AND ExpiryDate='" & Trim(strExpiryDate) & "' AND StrikePrice ='" & Val(strStrikePrice) & "' and OptionType='" & Trim(strOptionType) & "'")
 
                 If bseRow.Length > 0 Then
-                    DrivatinCode = CStr(bseRow(0).Item("Token").ToString)
+                    DrivatinCode = bseRow(0).Item("Token").ToString
 
                     ' The token is a string compared with 0 through late binding. A non-numeric
                     ' token throws InvalidCastException. An empty token is caught by the "" test
                     ' first, so it never reaches the numeric compare.
                     If (DrivatinCode <> "") AndAlso DrivatinCode <> 0 Then
                         NM.OMaddData(63001, "bcs_fo")
-                        Precision = Integer.Parse(CStr(bseRow(0).Item("Precision").ToString))
+                        Precision = Integer.Parse(bseRow(0).Item("Precision").ToString)
                         Price_Multiplier = 1
                     End If
 
@@ -76,9 +76,9 @@ Partial Module modRequest
                     ' DrivatinCode as it was. Token "0" is still sent, as cde_fo with multiplier
                     ' 1000. An empty token leaves DrivatinCode empty, and the row is logged below.
                     If DrivatinCode = "" OrElse DrivatinCode = 0 Then
-                        DrivatinCode = CStr(bseRow(0).Item("Token").ToString)
+                        DrivatinCode = bseRow(0).Item("Token").ToString
                         NM.OMaddData(63001, "cde_fo")
-                        Precision = Integer.Parse(CStr(bseRow(0).Item("Precision").ToString))
+                        Precision = Integer.Parse(bseRow(0).Item("Precision").ToString)
                         Price_Multiplier = 1000
                     End If
 
@@ -255,18 +255,18 @@ Partial Module modRequest
                 bseRow = bse_CDContractTable_Interoperability.Select("InstrumentName='" & Trim(strInstrumentName) & " ' AND Symbol='" & Trim(strSymbol) & "' AND ExpiryDate='" & Trim(strExpiryDate) & "' AND StrikePrice ='" & Val(strStrikePrice) & "' and OptionType='" & Trim(strOptionType) & "'")
 
                 If bseRow.Length > 0 Then
-                    DrivatinCode = CStr(bseRow(0).Item("Token").ToString)
+                    DrivatinCode = bseRow(0).Item("Token").ToString
 
                     If (DrivatinCode <> "") AndAlso DrivatinCode <> 0 Then
                         NM.OMaddData(63001, "bcs_fo")
-                        Precision = Integer.Parse(CStr(bseRow(0).Item("Precision").ToString))
+                        Precision = Integer.Parse(bseRow(0).Item("Precision").ToString)
                         Price_Multiplier = 1
                     End If
 
                     If DrivatinCode = "" OrElse DrivatinCode = 0 Then
-                        DrivatinCode = CStr(bseRow(0).Item("Token").ToString)
+                        DrivatinCode = bseRow(0).Item("Token").ToString
                         NM.OMaddData(63001, "cde_fo")
-                        Precision = Integer.Parse(CStr(bseRow(0).Item("Precision").ToString))
+                        Precision = Integer.Parse(bseRow(0).Item("Precision").ToString)
                         Price_Multiplier = 1000
                     End If
 

@@ -47,7 +47,7 @@ Partial Module modRequest
             Dim drarr As DataRow()
             drarr = ISINmasTable.Select("ISIN='" & Trim(arrdRefdata(1)) & "'")
             If drarr.Length > 0 Then
-                strScripCode = CStr((drarr(0)("Scripcode")).ToString)
+                strScripCode = (drarr(0)("Scripcode")).ToString
                 objrssom.OMaddData(63001, "bse_cm")
                 objrssom.OMaddData(10100, strScripCode)
                 isbse = True

@@ -33,9 +33,9 @@ Partial Module modRequest
                     If theFileUploadForm.chkPostFixBroker.Checked Then
                         ' The broker code is added after the ID is uppercased and trimmed, so
                         ' "ab12 " with broker "XY" becomes "AB12-XY".
-                        NestMessage.OMaddData(54001, Trim(CStr(UCase(File_To_DataTable.Rows(i)(0)))) & "-" & BrokerCode)
+                        NestMessage.OMaddData(54001, Trim(UCase(File_To_DataTable.Rows(i)(0))) & "-" & BrokerCode)
                     Else
-                        NestMessage.OMaddData(54001, Trim(CStr(UCase(File_To_DataTable.Rows(i)(0)))))
+                        NestMessage.OMaddData(54001, Trim(UCase(File_To_DataTable.Rows(i)(0))))
                     End If
 
                     ' A blank second column leaves field 64017 out of the message instead of

@@ -324,11 +324,11 @@ Partial Module modRequest
                             omNM.OMaddData(66, "-1")
                         ElseIf Mid(SymbolExpArr(10), 1, 3) = "OPT" Then
                             If Trim(SymbolExpArr(8)) = "cde_fo" Then
-                                omNM.OMaddData(66, CStr(Trim(SymbolExpArr(12)) * 10000000))
+                                omNM.OMaddData(MNM_STRIKE_PRICE, CStr(Trim(SymbolExpArr(12)) * 10000000))
                             ElseIf Trim(SymbolExpArr(8)) = "mcx_sx" Or Trim(SymbolExpArr(8)) = "bcs_fo" Then
-                                omNM.OMaddData(66, CStr(Trim(SymbolExpArr(12)) * 10000))
+                                omNM.OMaddData(MNM_STRIKE_PRICE, CStr(Trim(SymbolExpArr(12)) * 10000))
                             Else
-                                omNM.OMaddData(66, CStr(Trim(SymbolExpArr(12)) * 100))
+                                omNM.OMaddData(MNM_STRIKE_PRICE, CStr(Trim(SymbolExpArr(12)) * 100))
                             End If
                         End If
                     End If

@@ -298,7 +298,7 @@ Partial Module modRequest
             End If
             strscripcode = ""
             token = ""
-            If Not (CStr(Trim(uid(2))) = "") And Not (CStr(Trim(uid(3))) = "") Then
+            If Not (Trim(uid(2)) = "") And Not (Trim(uid(3)) = "") Then
                 ' The NSE symbol and series are resolved to a token. Both must be non-blank before
                 ' the lookup is tried.
                 strscripcode = GetToken("NSE", Trim(uid(2)), Trim(uid(3)), "", "", 0, "", "", "", "", "", "")
@@ -313,7 +313,7 @@ Partial Module modRequest
             End If
             ' MCX codes are read only when the line has at least twelve fields.
             If Not UBound(uid) < 11 Then
-                If Not (CStr(Trim(uid(10))) = "") And Not (CStr(Trim(uid(11))) = "") Then
+                If Not (Trim(uid(10)) = "") And Not (Trim(uid(11)) = "") Then
                     token = ""
                     token = GetToken("MCXSX-EQ", Trim(uid(10)), Trim(uid(11)), "", "", 0, "", "", "", "", "", "")
                     If Not (token = "") Then
