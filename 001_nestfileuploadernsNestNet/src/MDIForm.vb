@@ -588,7 +588,7 @@ Public Class MDIForm
         mkrdata(0) = "uploader pending"
 
 
-        oNestNexusEngine.addWatch(oSourceUserRqInfo, mkrdata, 2, nestMakerChecker, mkrCookie, True, True)
+        oNestNexusEngine.addWatch(oSourceUserRqInfo, mkrdata, OmneStreamEngine.UPDATE_CB, nestMakerChecker, mkrCookie, True, True)
         WriteLog("Subscribed to: Uploader Pending." & vbCrLf)
 
     End Sub
@@ -609,7 +609,7 @@ Public Class MDIForm
         mkrdata(0) = "uploader authenticated"
 
 
-        oNestNexusEngine.addWatch(oSourceUserRqInfo, mkrdata, 2, nestMakerChecker, mkrCookie, True, True)
+        oNestNexusEngine.addWatch(oSourceUserRqInfo, mkrdata, OmneStreamEngine.UPDATE_CB, nestMakerChecker, mkrCookie, True, True)
         WriteLog("Subscribed to: Uploader authenticate." & vbCrLf)
 
     End Sub

@@ -19,8 +19,8 @@ Public Class MakerChecker
         Try
             Dim sbOmnmText As New System.Text.StringBuilder
             Select Case pMsgType
-                ' Only message type 2 is handled; all other types are ignored.
-                Case 2
+                ' Only updates are handled; all other types are ignored.
+                Case OmneStreamEngine.UPDATE_CB
                     form_load_count(pOMNM)
             End Select
         Catch ex As Exception

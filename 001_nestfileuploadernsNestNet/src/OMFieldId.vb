@@ -2,7 +2,7 @@
 ''' Field ids of the TPlant uploads of modRequest.CoverOrderLimits. edtKey and edtData carry the segment and
 ''' the token, sent elsewhere as 63001 and 10100 (modRequest.MarginAndCollateralMaster, CollateralMultiplier, ThrottleAndOpenInterest); TokenNo is that token
 ''' too; DeviceId carries "row,total" as 32760 does in the other uploads. The ids from Amount on
-''' stand nowhere in the tree: they are picked from the free range 65001-65013.
+''' are in the range 65001-65013, which no other request uses.
 ''' </summary>
 Public Enum OMFieldId
     edtKey = 63001

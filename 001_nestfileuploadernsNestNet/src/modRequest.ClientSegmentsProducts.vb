@@ -160,8 +160,7 @@ Module modRequest
             End If
             arrseg = Split(strData, "|")
             ' The client id is sent trimmed but not upper-cased, unlike 54001 below, with index
-            ' and total after it: CRqCb does sums on the key, and a bare id that is not a number
-            ' made it throw before it counted the reply.
+            ' and total after it, as CRqCb does sums on the part after the first comma.
             omNM.OMaddData(32760, Trim(arrseg(0)) & "," & i & "," & (intCnt + 1))
 
             omNM.OMaddData(54001, Trim(UCase(arrseg(0))))

@@ -10,7 +10,7 @@ Partial Module modRequest
         ''' <summary>
         ''' The ids the other uploads send the same values under: 63001 segment, 10100 token,
         ''' 64056 broker user, 54247 source user, 31003 user name, 50100 time, 32760 "row,total".
-        ''' The rest stand nowhere in the tree: they are picked from the free range 65014-65029.
+        ''' The rest are in the range 65014-65029, which no other request uses.
         ''' </summary>
         Public Enum Fields
             om_exchange = 63001

@@ -321,7 +321,7 @@ Partial Module modRequest
                         ' scaling: FUT gives -1, bcs_fo is × 10000, and others are × 100. A
                         ' non-numeric strike throws into the outer Catch and stops the loop.
                         If Mid(SymbolExpArr(10), 1, 3) = "FUT" Then
-                            omNM.OMaddData(66, "-1")
+                            omNM.OMaddData(MNM_STRIKE_PRICE, "-1")
                         ElseIf Mid(SymbolExpArr(10), 1, 3) = "OPT" Then
                             If Trim(SymbolExpArr(8)) = "cde_fo" Then
                                 omNM.OMaddData(MNM_STRIKE_PRICE, CStr(Trim(SymbolExpArr(12)) * 10000000))
