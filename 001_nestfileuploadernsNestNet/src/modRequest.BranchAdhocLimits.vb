@@ -10,7 +10,7 @@ Partial Module modRequest
     Public Function ReqDealerBrokerWiseScripWiseGroupWise()
         Try
             Dim oCallBack As New CRqCb
-            Dim oGroupKey As New Object
+            Dim oContext As New Object
             Dim IntRowUpls As Integer, IntRowCnt1 As Double
             Dim i As Integer
             Dim IntRowsSent As Integer = 0
@@ -90,7 +90,7 @@ Partial Module modRequest
                 ' om_text carries the zero-based row index and the total, so the third of ten
                 ' rows sends "2,10".
                 oNetPosition.OMaddData(Data.Fields.om_text, i & "," & IntRowUpls)
-                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oNetPosition, oCallBack, oGroupKey)
+                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oNetPosition, oCallBack, oContext)
                 oNetPosition = Nothing
                 IntRowsSent += 1
 DoneNext:
@@ -105,7 +105,7 @@ DoneNext:
     Public Function ReqBranchAdhocLimit()
         Try
             Dim oCallBack As New CRqCb
-            Dim oGroupKey As New Object
+            Dim oContext As New Object
             Dim IntRowUpls As Integer, IntRowCnt1 As Double
             Dim strSplitVal() As String
             Dim strValues As String
@@ -150,7 +150,7 @@ DoneNext:
                 oBumpUp.OMaddData(Data.Fields.om_pnumber, Trim(SourceUserId))
                 oBumpUp.OMaddData(Data.Fields.om_pctf, getDateBOE(Now()))
                 oBumpUp.OMaddData(Data.Fields.om_text, i & "," & IntRowUpls)
-                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oBumpUp, oCallBack, oGroupKey)
+                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oBumpUp, oCallBack, oContext)
                 oBumpUp = Nothing
             Next
         Catch ex As Exception
@@ -161,7 +161,7 @@ DoneNext:
     Public Function ReqBranchAdhocClient()
         Try
             Dim oCallBack As New CRqCb
-            Dim oGroupKey As New Object
+            Dim oContext As New Object
             Dim IntRowUpls As Integer, IntRowCnt1 As Double
             Dim strSplitVal() As String
             Dim strValues As String
@@ -206,7 +206,7 @@ DoneNext:
                 oLimit.OMaddData(Data.Fields.om_pnumber, Trim(SourceUserId))
                 oLimit.OMaddData(Data.Fields.om_pctf, getDateBOE(Now()))
                 oLimit.OMaddData(Data.Fields.om_text, i & "," & IntRowUpls)
-                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oLimit, oCallBack, oGroupKey)
+                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oLimit, oCallBack, oContext)
                 oLimit = Nothing
             Next
         Catch ex As Exception
@@ -216,7 +216,7 @@ DoneNext:
     Public Function ReqNRIBasketScrip()
         Try
             Dim oCallBack As New CRqCb
-            Dim oGroupKey As New Object
+            Dim oContext As New Object
             Dim IntRowUpls As Integer, IntRowCnt1 As Double
             Dim strSplitVal() As String
             Dim strValues As String
@@ -255,7 +255,7 @@ DoneNext:
                 oNRIBasket.OMaddData(Data.Fields.om_security_owner_name, Trim(strSplitVal(4))) 'Basket
                 oNRIBasket.OMaddData(Data.Fields.om_pnumber, Trim(SourceUserId))
                 oNRIBasket.OMaddData(Data.Fields.om_text, i & "," & IntRowUpls)
-                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oNRIBasket, oCallBack, oGroupKey)
+                Dim oResponse As OMRequest = oNestNexusEngine.addRq(oNRIBasket, oCallBack, oContext)
                 oNRIBasket = Nothing
             Next
 

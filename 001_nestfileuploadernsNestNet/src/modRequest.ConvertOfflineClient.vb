@@ -13,7 +13,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqConvertOfflinetoInvestorClient(ByVal strAdd As String)
         Dim objRad As modCallBack.CRqCb_client = New modCallBack.CRqCb_client()
-        Dim objRa = New Object()
+        Dim oContext = New Object()
         Dim NST_REQ As String
         If strAdd = "Add" Then
             NST_REQ = "om_add_user_fu"
@@ -360,7 +360,7 @@ Partial Module modRequest
                 ' the first of five rows.
                 objNm.OMaddData(32760, lngLoop & "," & count)
                 Dim objCbData As com.prideren.omne.om.OMRequest = _
-                             oNestNexusEngine.addRq(objNm, objRad, objRa)
+                             oNestNexusEngine.addRq(objNm, objRad, oContext)
                 objNm = Nothing
 
             End If
@@ -374,7 +374,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqDealerPasswordReset()
         Dim objRad As modCallBack.CRqCb = New modCallBack.CRqCb()
-        Dim objRa = New Object()
+        Dim oContext = New Object()
         Dim NST_REQ = "om_change_user_details_fu"
         Dim objRq As com.prideren.omne.om.OMRequest = New com.prideren.omne.om.OMRequest(NST_REQ)
         Dim lngLoop As Integer
@@ -411,7 +411,7 @@ Partial Module modRequest
                 objNm.OMaddData(32760, lngLoop & "," & count)
 
                 Dim objCbData As com.prideren.omne.om.OMRequest = _
-                             oNestNexusEngine.addRq(objNm, objRad, objRa)
+                             oNestNexusEngine.addRq(objNm, objRad, oContext)
                 objNm = Nothing
             End If
         Next
@@ -427,7 +427,7 @@ Partial Module modRequest
         ' sent.
         Try
             Dim objRad As modCallBack.CRqCb_Response_count = New modCallBack.CRqCb_Response_count()
-            Dim objRa = New Object()
+            Dim oContext = New Object()
             Dim NST_REQ = "om_modify_user_fu"
 
             Dim lngLength As Integer
@@ -482,7 +482,7 @@ Partial Module modRequest
                     objNm.OMaddData(32760, lngLoop & "," & lngLength)
 
                     Dim objCbData As com.prideren.omne.om.OMRequest = _
-                                 oNestNexusEngine.addRqDontStore(objNm, objRad, objRa)
+                                 oNestNexusEngine.addRqDontStore(objNm, objRad, oContext)
                     objNm = Nothing
                 End If
             Next
@@ -498,7 +498,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqDealerUploaderRoles(ByVal strUser As String, ByVal strRoles As String)
         Dim objRad As modCallBack.CRqCb = New modCallBack.CRqCb()
-        Dim objRa = New Object()
+        Dim oContext = New Object()
 
         Dim NST_REQ = "om_modify_user_fu"
 
@@ -518,7 +518,7 @@ Partial Module modRequest
             objNm.OMaddData(32760, 0 & "," & 0)
 
             Dim objCbData As com.prideren.omne.om.OMRequest = _
-                         oNestNexusEngine.addRq(objNm, objRad, objRa)
+                         oNestNexusEngine.addRq(objNm, objRad, oContext)
             objNm = Nothing
         End If
     End Function
@@ -530,7 +530,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqUploadCountSetting(ByVal strUser As String, ByVal strcount As String)
         Dim objRad As modCallBack.CRqCbNoResponseNeeded = New modCallBack.CRqCbNoResponseNeeded()
-        Dim objRa = New Object()
+        Dim oContext = New Object()
         Dim NST_REQ = "om_modify_user_fu" ' Request
         Dim objRq As com.prideren.omne.om.OMRequest = _
                          New com.prideren.omne.om.OMRequest(NST_REQ)
@@ -542,7 +542,7 @@ Partial Module modRequest
             objNm.OMaddData(31003, strUser)
             objNm.OMaddData(32760, 0 & "," & 0)
             Dim objCbData As com.prideren.omne.om.OMRequest = _
-                         oNestNexusEngine.addRq(objNm, objRad, objRa)
+                         oNestNexusEngine.addRq(objNm, objRad, oContext)
             objNm = Nothing
         End If
 

@@ -10,12 +10,12 @@ Partial Module modRequest
     Public Function ReqInvestorClientInformation(ByVal strAdd As String)
         Dim strRqName As String
         Dim oCRqCB As modCallBack.CRq_Cb
-        Dim oUserSrcId As Object
+        Dim oContext As Object
         Dim k As Integer
         Dim attri() As String
         Try
             oCRqCB = New modCallBack.CRq_Cb
-            oUserSrcId = New Object
+            oContext = New Object
 
             Dim lngCount As Long
             ' The count is read once before the loop and is also sent with every record as the
@@ -831,7 +831,7 @@ Partial Module modRequest
 
                 ' Every record is queued with the same callback and source object, so replies are
                 ' not told apart by those objects.
-                oRq = oNestNexusEngine.addRq(nm, oCRqCB, oUserSrcId)
+                oRq = oNestNexusEngine.addRq(nm, oCRqCB, oContext)
                 nm = Nothing
 
             Next

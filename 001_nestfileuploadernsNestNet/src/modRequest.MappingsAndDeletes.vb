@@ -6,7 +6,7 @@ Partial Module modRequest
         Try
 
             Dim Callback As New CRqCb
-            Dim CbPreferences As New Object
+            Dim oContext As New Object
             Dim i As Integer
             Dim countrow As Integer = 0
             Dim prog As Double
@@ -50,7 +50,7 @@ Partial Module modRequest
                     NestMessage.OMaddData(32760, i & "," & countrow)
 
                     'append message to request
-                    oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+                    oNestNexusEngine.addRq(NestMessage, Callback, oContext)
 
                     NestMessage = Nothing
 
@@ -73,7 +73,7 @@ Partial Module modRequest
 
         Try
             Dim Callback As New CRqCb
-            Dim CbPreferences As New Object
+            Dim oContext As New Object
             Dim i As Integer
             Dim MyMessage As String
             Dim MessageRoute As String
@@ -151,7 +151,7 @@ Partial Module modRequest
                 NestMessage.OMaddData(32760, i & "," & ArrayCount)
 
                 'append message to request
-                oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+                oNestNexusEngine.addRq(NestMessage, Callback, oContext)
 
                 NestMessage = Nothing
 
@@ -167,7 +167,7 @@ Partial Module modRequest
     Public Function ReqDealerFirmIdMapping()
         Try
             Dim Callback As New CRqCb
-            Dim CbPreferences As New Object
+            Dim oContext As New Object
 
             Dim arrcount As Long
             Dim prog As Double
@@ -220,7 +220,7 @@ Partial Module modRequest
                 NestMessage.OMaddData(54247, Trim(SourceUserId))
                 NestMessage.OMaddData(32760, i & "," & arrcount)
 
-                oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+                oNestNexusEngine.addRq(NestMessage, Callback, oContext)
                 NestMessage = Nothing
 
             Next
@@ -234,7 +234,7 @@ Partial Module modRequest
     Public Function ReqFamilyIdModification()
         ' This method has no Try, so an exception here reaches the caller.
         Dim Callback As New CRq_Cb
-        Dim CbPreferences As New Object
+        Dim oContext As New Object
 
         Dim arrcount As Long
         Dim prog As Double
@@ -269,7 +269,7 @@ Partial Module modRequest
             NestMessage.OMaddData(54247, Trim(SourceUserId))
             NestMessage.OMaddData(32760, i & "," & arrcount)
 
-            oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+            oNestNexusEngine.addRq(NestMessage, Callback, oContext)
             NestMessage = Nothing
 
         Next
@@ -277,7 +277,7 @@ Partial Module modRequest
     'ReqClientExchClientMapping() : To Map Client And Exch Client Mapping
     Public Function ReqClientExchClientMapping()
         Dim Callback As New CRqCb
-        Dim CbPreferences As New Object
+        Dim oContext As New Object
 
         Dim arrcount As Long
         Dim prog As Double
@@ -307,7 +307,7 @@ Partial Module modRequest
             NestMessage.OMaddData(54247, Trim(SourceUserId))
             NestMessage.OMaddData(32760, i & "," & arrcount)
 
-            oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+            oNestNexusEngine.addRq(NestMessage, Callback, oContext)
             NestMessage = Nothing
 
         Next
@@ -315,7 +315,7 @@ Partial Module modRequest
 
     Public Function ReqClientDelete()
         Dim Callback As New CRqCb
-        Dim CbPreferences As New Object
+        Dim oContext As New Object
 
         Dim arrcount As Long
         Dim prog As Double
@@ -351,7 +351,7 @@ Partial Module modRequest
             NestMessage.OMaddData(54247, Trim(SourceUserId))
             NestMessage.OMaddData(32760, i & "," & arrcount)
 
-            oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+            oNestNexusEngine.addRq(NestMessage, Callback, oContext)
             NestMessage = Nothing
 
         Next
@@ -360,7 +360,7 @@ Partial Module modRequest
 
     Public Function ReqClientsInActiveEntityList()
         Dim Callback As New CRq_Cb_Active
-        Dim CbPreferences As New Object
+        Dim oContext As New Object
 
         Dim arrcount As Long
         Dim prog As Double
@@ -399,7 +399,7 @@ Partial Module modRequest
             ' suffix, e.g. "4,20,abc".
             NestMessage.OMaddData(32760, i & "," & arrcount & "," & MyMessage)
 
-            oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+            oNestNexusEngine.addRq(NestMessage, Callback, oContext)
             NestMessage = Nothing
 
         Next
@@ -409,7 +409,7 @@ Partial Module modRequest
 
     Public Function ReqDealerDelete()
         Dim Callback As New CRqCb_client
-        Dim CbPreferences As New Object
+        Dim oContext As New Object
 
         Dim arrcount As Long
         Dim prog As Double
@@ -445,7 +445,7 @@ Partial Module modRequest
             NestMessage.OMaddData(54247, Trim(SourceUserId))
             NestMessage.OMaddData(32760, i & "," & arrcount)
 
-            oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+            oNestNexusEngine.addRq(NestMessage, Callback, oContext)
             NestMessage = Nothing
 
         Next
@@ -458,7 +458,7 @@ Partial Module modRequest
 
         Try
             Dim Callback As New CRqCb_client
-            Dim CbPreferences As New Object
+            Dim oContext As New Object
 
             Dim arrcount As Long
             Dim prog As Double
@@ -496,7 +496,7 @@ Partial Module modRequest
                     NestMessage.OMaddData(54247, Trim(SourceUserId))
                     NestMessage.OMaddData(32760, i & "," & arrcount)
 
-                    oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+                    oNestNexusEngine.addRq(NestMessage, Callback, oContext)
                     NestMessage = Nothing
                 End If
             Next
@@ -513,7 +513,7 @@ Partial Module modRequest
     Public Function ReqAutoAssignInvestorAccountUser(ByVal strrow As String)
 
         Dim Callback As New CRqCbAuto
-        Dim CbPreferences As New Object
+        Dim oContext As New Object
 
         Dim rq As New OMRequest("om_assign_accounts_to_user")
         Dim NestMessage As New OMNM(rq.OMgetRqMsg)
@@ -527,7 +527,7 @@ Partial Module modRequest
         NestMessage.OMaddData(54001, Trim(UCase(NameofArr(0))))
         NestMessage.OMaddData(31003, NameofArr(2))
 
-        oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+        oNestNexusEngine.addRq(NestMessage, Callback, oContext)
         NestMessage = Nothing
 
     End Function
@@ -538,7 +538,7 @@ Partial Module modRequest
     Public Function ReqAssignInvestorAccountUser()
 
         Dim Callback As New CRqCb
-        Dim CbPreferences As New Object
+        Dim oContext As New Object
         Dim ArrayCount As Long
         Dim FilesDR() As DataRow
         Dim i As Integer
@@ -575,7 +575,7 @@ Partial Module modRequest
             ' updates no progress and adds no 32760 field.
             NestMessage.OMaddData(31003, NameofArr(2))
 
-            oNestNexusEngine.addRq(NestMessage, Callback, CbPreferences)
+            oNestNexusEngine.addRq(NestMessage, Callback, oContext)
             NestMessage = Nothing
         Next
     End Function

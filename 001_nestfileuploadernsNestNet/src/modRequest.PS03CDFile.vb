@@ -15,7 +15,7 @@ Partial Module modRequest
     Function ReqPS03CDFile() 'CDS Contracts Carry Forward
         Try
             Dim creqCB As New CRqCb
-            Dim User As New Object
+            Dim oContext As New Object
             Dim records As Integer
             Dim delimitedstring As String
             Dim delimit() As String
@@ -168,7 +168,7 @@ Partial Module modRequest
                     ' Skipped lines still use up an index.
                     posMsg.OMaddData(StTotalRows, j & "," & records)
 
-                    Dim ms As OMRequest = oNestNexusEngine.addRq(posMsg, creqCB, User)
+                    Dim ms As OMRequest = oNestNexusEngine.addRq(posMsg, creqCB, oContext)
                     posMsg = Nothing
                 Else
                     posMsg = Nothing
@@ -199,7 +199,7 @@ Partial Module modRequest
     Function ReqPS03CDFile_cf() 'CDS Contracts Carry Forward
         Try
             Dim creqCB As New CRqCbNoResponseNeeded
-            Dim User As New Object
+            Dim oContext As New Object
             Dim records As Integer
             Dim delimitedstring As String
             Dim delimit() As String
@@ -324,7 +324,7 @@ Partial Module modRequest
                     posMsg.OMaddData(Stislandid, Trim(SourceUserId))
                     posMsg.OMaddData(StClamt, getDateBOE(Now))
                     posMsg.OMaddData(Stisnrioseq, "1")
-                    Dim ms As OMRequest = oNestNexusEngine.addRq(posMsg, creqCB, User)
+                    Dim ms As OMRequest = oNestNexusEngine.addRq(posMsg, creqCB, oContext)
                     posMsg = Nothing
                 Else
                     ' A line with no contract match is dropped without any failure entry.
@@ -346,7 +346,7 @@ Partial Module modRequest
     Function ReqPS03DGCXFile() 'DGCX Contracts
         Try
             Dim creqCB As New CRqCb
-            Dim User As New Object
+            Dim oContext As New Object
             Dim records As Integer
             Dim delimitedstring As String
             Dim delimit() As String, ClearingAmounts As Object
@@ -464,7 +464,7 @@ Partial Module modRequest
                     posMsg.OMaddData(StClamt, getDateBOE(Now))
                     posMsg.OMaddData(Stisnrioseq, "1")
                     posMsg.OMaddData(StTotalRows, j & "," & records)
-                    Dim ms As OMRequest = oNestNexusEngine.addRq(posMsg, creqCB, User)
+                    Dim ms As OMRequest = oNestNexusEngine.addRq(posMsg, creqCB, oContext)
                     posMsg = Nothing
                 Else
                     posMsg = Nothing

@@ -22,7 +22,7 @@ Partial Module modRequest
         Const intToken = 1
 
         Dim oResponseCb As New CRqCb_Response_count_OnlyOne
-        Dim oRsp = New Object
+        Dim oContext = New Object
         Dim strFields As String()
         Dim dPercentage As Double
         Dim intCount As Integer
@@ -105,7 +105,7 @@ Partial Module modRequest
         onmNse.OMaddData(32760, intCount & "," & intRowCount) 'if want to see the item of the datagid corresponding to this response request then send the trigger as the rowindex
         ' Set before the request is queued. Five rows give 4.
         resp_count = intRowCount - 1
-        orqNse = oNestNexusEngine.addRq(onmNse, oResponseCb, oRsp) 'Invocation of the request is done
+        orqNse = oNestNexusEngine.addRq(onmNse, oResponseCb, oContext) 'Invocation of the request is done
         onmNse = Nothing
         Exit Function
     End Function
@@ -117,7 +117,7 @@ Partial Module modRequest
 
     Public Function ReqNFOScripBasket(ByVal strExch As String)
         Dim oResponseCb As New CRqCb_Response_count_OnlyOne
-        Dim oRsp = New Object
+        Dim oContext = New Object
         Dim dPercentage As Double
         Dim intRowCount As Integer
         Dim intCount As Integer
@@ -291,7 +291,7 @@ Partial Module modRequest
         ' As in ReqNSEScripBasket, intCount equals intRowCount here because the loop has finished.
         onmCombo.OMaddData(32760, intCount & "," & intRowCount) 'if want to see the item of the datagid corresponding to this response request then send the trigger as the rowindex
         resp_count = intRowCount - 1
-        orqCombo = oNestNexusEngine.addRq(onmCombo, oResponseCb, oRsp) 'Invocation of the request is done
+        orqCombo = oNestNexusEngine.addRq(onmCombo, oResponseCb, oContext) 'Invocation of the request is done
         onmCombo = Nothing
         Exit Function
 
@@ -318,7 +318,7 @@ Partial Module modRequest
             Dim intRowCount As Integer
             Const intFields = 7
             Dim oResponseCb As New CRqCb_Response_count_OnlyOne
-            Dim oRsp = New Object
+            Dim oContext = New Object
             Dim flagRowCount As Boolean = False
 
             Dim dPercentage As Double
@@ -481,7 +481,7 @@ Partial Module modRequest
             onmNse.OMaddData(54247, Trim$(SourceUserId))
             onmNse.OMaddData(32760, intCount & "," & intRowCount) 'if want to see the item of the datagid corresponding to this response request then send the trigger as the rowindex
             resp_count = intRowCount - 1
-            orqNse = oNestNexusEngine.addRq(onmNse, oResponseCb, oRsp) 'Invocation of the request is done
+            orqNse = oNestNexusEngine.addRq(onmNse, oResponseCb, oContext) 'Invocation of the request is done
             onmNse = Nothing
 
 
@@ -504,7 +504,7 @@ Partial Module modRequest
         Dim intStart As Integer
         Dim dPercentage As Double
         Dim oResponseCb As New CRqCb
-        Dim oRsp = New Object
+        Dim oContext = New Object
         Dim strSymbol As String
         Dim drSysMod() As DataRow
 
@@ -558,7 +558,7 @@ Partial Module modRequest
             ' Inside the loop intCount is the row index, so the trigger names the row, e.g. "2,10"
             ' for the third of ten rows.
             onmNse.OMaddData(32760, intCount & "," & intRowCount) 'if want to see the item of the datagid corresponding to this response request then send the trigger as the rowindex
-            orqNse_inloop = oNestNexusEngine.addRq(onmNse, oResponseCb, oRsp) 'Invocation of the request is done
+            orqNse_inloop = oNestNexusEngine.addRq(onmNse, oResponseCb, oContext) 'Invocation of the request is done
             onmNse = Nothing
         Next
 
@@ -577,7 +577,7 @@ Partial Module modRequest
         Const strValoren = 1
 
         Dim oResponseCb As New CRqCb_Response_count_OnlyOne
-        Dim oRsp = New Object
+        Dim oContext = New Object
 
         Dim strFields As String()
 
@@ -619,7 +619,7 @@ Partial Module modRequest
         onmCombo.OMaddData(54247, Trim$(SourceUserId))
         onmCombo.OMaddData(32760, intCount & "," & intRowCount) 'if want to see the item of the datagid corresponding to this response request then send the trigger as the rowindex
         resp_count = intRowCount - 1
-        orqCombo = oNestNexusEngine.addRq(onmCombo, oResponseCb, oRsp) 'Invocation of the request is done
+        orqCombo = oNestNexusEngine.addRq(onmCombo, oResponseCb, oContext) 'Invocation of the request is done
         onmCombo = Nothing
 
     End Function

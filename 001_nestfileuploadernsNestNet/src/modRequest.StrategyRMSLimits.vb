@@ -81,8 +81,8 @@ Partial Module modRequest
 
             Dim Client_EOF As CRqCb_Response_count
             Client_EOF = New CRqCb_Response_count
-            Dim Client_EOF_Parameter As Object
-            Client_EOF_Parameter = New Object
+            Dim oContext As Object
+            oContext = New Object
 
             'go through the file
             LRecordCounter = modDataset.File_To_DataTable.Rows.Count()
@@ -146,7 +146,7 @@ Partial Module modRequest
                     ' passed. With 5 rows and row 2 in error, rows 0 and 1 send "0,5" and "1,5",
                     ' then rows 3 and 4 send "3,4" and "4,4".
                     LsetClientLimits.OMaddData(32760, CStr(LRow) & "," & strRecordMinusOneCheck)
-                    c_req = oNestNexusEngine.addRq(LsetClientLimits, Client_EOF, Client_EOF_Parameter)
+                    c_req = oNestNexusEngine.addRq(LsetClientLimits, Client_EOF, oContext)
                     LsetClientLimits = Nothing
                     ''#################################################################################################################################
                 Else
@@ -312,8 +312,8 @@ Partial Module modRequest
 
             Dim Dealer_EOF As CRqCb_Response_count
             Dealer_EOF = New CRqCb_Response_count
-            Dim Dealer_EOF_Parameter As Object
-            Dealer_EOF_Parameter = New Object
+            Dim oContext As Object
+            oContext = New Object
 
             'go through the file
             LRecordCounter = modDataset.File_To_DataTable.Rows.Count()
@@ -372,7 +372,7 @@ Partial Module modRequest
                     ' Uses the same "row,count" scheme as the client upload, with the count
                     ' lowered by each error row already passed.
                     LsetDealerLimits.OMaddData(32760, CStr(LRow) & "," & strRecordMinusOneCheck)
-                    c_req = oNestNexusEngine.addRq(LsetDealerLimits, Dealer_EOF, Dealer_EOF_Parameter)
+                    c_req = oNestNexusEngine.addRq(LsetDealerLimits, Dealer_EOF, oContext)
                     LsetDealerLimits = Nothing
                     ''#################################################################################################################################
                 Else
