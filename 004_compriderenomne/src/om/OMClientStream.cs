@@ -429,19 +429,19 @@ namespace com.prideren.omne.om
 
 			OMHttp oHttp = new OMHttp();
 			OMByteBuffer oBuf = new OMByteBuffer(128);
-			System.IO.Stream is_Renamed;
+			System.IO.Stream oNetStream;
 			System.String sQuery = oHttp.OMgetProxyRqHdr(sHost, iPort);
 			System.String sData, sCode;
 			int iCurLen, iPhyLen, iReadRes;
 
-			is_Renamed = new System.Net.Sockets.NetworkStream(PRO_oSocket);
+			oNetStream = new System.Net.Sockets.NetworkStream(PRO_oSocket);
 
 			byte[] queryBytes = new byte[sQuery.Length];
 			for (int j = 0, jn = sQuery.Length; j < jn; j++)
 			{
 				queryBytes[j] = (byte)sQuery[j];
 			}
-			is_Renamed.Write(queryBytes, 0, queryBytes.Length);
+			oNetStream.Write(queryBytes, 0, queryBytes.Length);
 
 			do
 			{
@@ -455,7 +455,7 @@ namespace com.prideren.omne.om
 					iPhyLen = oBuf.OMgetPhysLen();
 				}
 
-				iReadRes = is_Renamed.Read(oBuf.OMgetData(), iCurLen, iPhyLen - iCurLen);
+				iReadRes = oNetStream.Read(oBuf.OMgetData(), iCurLen, iPhyLen - iCurLen);
 
 				if (iReadRes <= 0)
 				{

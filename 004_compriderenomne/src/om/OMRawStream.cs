@@ -508,7 +508,7 @@ namespace com.prideren.omne.om
 			int iReqRead;
 			int iNumRead;
 
-			int x = 0;
+			int iRead = 0;
 			int i = 0;
 			int iGrowSize = 0;
 			int iRemainingInBuff = 0;
@@ -593,9 +593,9 @@ namespace com.prideren.omne.om
 				try
 				{
 
-					x = PRO_oIn.Read(ayOverFlow, i, iReqRead);
+					iRead = PRO_oIn.Read(ayOverFlow, i, iReqRead);
 
-					if (x == 0)
+					if (iRead == 0)
 					{
 						PRO_oRawBuffer.OMsetCurLen(i);
 						return false;
@@ -603,11 +603,11 @@ namespace com.prideren.omne.om
 
 					PRO_oMeters.OMincPhysicalReads();
 
-					PRO_oMeters.OMincBytesRecv(x);
+					PRO_oMeters.OMincBytesRecv(iRead);
 
-					if (x > PRO_oMeters.OMgetLargestPhysicalRcvd())
+					if (iRead > PRO_oMeters.OMgetLargestPhysicalRcvd())
 					{
-						PRO_oMeters.OMsetLargestPhysicalRcvd(x);
+						PRO_oMeters.OMsetLargestPhysicalRcvd(iRead);
 					}
 
 				} // try
@@ -620,7 +620,7 @@ namespace com.prideren.omne.om
 					throw OMErrors.OMcreate(OMError.OM_INSTR_FAILED, this, "OMreadBuffered");
 				 } // catch IOException (READ ONLY, O.K.)
 
-				iLastRead = x;
+				iLastRead = iRead;
 
 				i = i + iLastRead;
 
@@ -668,7 +668,7 @@ namespace com.prideren.omne.om
 			int iReqRead;
 			int iNumRead;
 
-			int x = 0;
+			int iRead = 0;
 			int i = 0;
 			int iGrowSize = 0;
 			int iRemainingInBuff = 0;
@@ -753,9 +753,9 @@ namespace com.prideren.omne.om
 				try
 				{
 
-					x = PRO_oIn.Read(ayOverFlow, i, iReqRead);
+					iRead = PRO_oIn.Read(ayOverFlow, i, iReqRead);
 
-					if (x == 0)
+					if (iRead == 0)
 					{
 						PRO_oRawBuffer.OMsetCurLen(i);
 						return false;
@@ -763,11 +763,11 @@ namespace com.prideren.omne.om
 
 					PRO_oMeters.OMincPhysicalReads();
 
-					PRO_oMeters.OMincBytesRecv(x);
+					PRO_oMeters.OMincBytesRecv(iRead);
 
-					if (x > PRO_oMeters.OMgetLargestPhysicalRcvd())
+					if (iRead > PRO_oMeters.OMgetLargestPhysicalRcvd())
 					{
-						PRO_oMeters.OMsetLargestPhysicalRcvd(x);
+						PRO_oMeters.OMsetLargestPhysicalRcvd(iRead);
 					}
 
 				} // try
@@ -780,7 +780,7 @@ namespace com.prideren.omne.om
 					throw OMErrors.OMcreate(OMError.OM_INSTR_FAILED, this, "OMreadBuffered");
 				 } // catch IOException (READ ONLY, O.K.)
 
-				iLastRead = x;
+				iLastRead = iRead;
 
 				i = i + iLastRead;
 
@@ -818,7 +818,7 @@ namespace com.prideren.omne.om
 		public virtual bool OMreadDirect(byte[] ayData, int iLength)
 		{
 
-			int x = 0;
+			int iRead = 0;
 			int iReqRead;
 			int iNumRead;
 			int i = 0;
@@ -833,20 +833,20 @@ namespace com.prideren.omne.om
 				try
 				{
 
-					x = PRO_oIn.Read(ayData, i, iReqRead);
+					iRead = PRO_oIn.Read(ayData, i, iReqRead);
 
-					if (x <= 0)
+					if (iRead <= 0)
 					{
 						return false;
 					}
 
 					PRO_oMeters.OMincPhysicalReads();
 
-					PRO_oMeters.OMincBytesRecv(x);
+					PRO_oMeters.OMincBytesRecv(iRead);
 
-					if (x > PRO_oMeters.OMgetLargestPhysicalRcvd())
+					if (iRead > PRO_oMeters.OMgetLargestPhysicalRcvd())
 					{
-						PRO_oMeters.OMsetLargestPhysicalRcvd(x);
+						PRO_oMeters.OMsetLargestPhysicalRcvd(iRead);
 					}
 
 				} // try
@@ -859,11 +859,11 @@ namespace com.prideren.omne.om
 					throw OMErrors.OMcreate(OMError.OM_INSTR_FAILED, this, "OMreadDirect");
 				 } // catch IOException (READ ONLY, O.K.)
 
-				i = i + x;
+				i = i + iRead;
 
-				iNumRead = iNumRead + x;
+				iNumRead = iNumRead + iRead;
 
-				iReqRead = iReqRead - x;
+				iReqRead = iReqRead - iRead;
 
 			} // while need to read more until length is reached
 
@@ -884,7 +884,7 @@ namespace com.prideren.omne.om
 		public virtual bool OMreadDirect(byte[] ayData, int iOffSet, int iLength)
 		{
 
-			int x = 0;
+			int iRead = 0;
 			int iReqRead;
 			int iNumRead;
 			int i = 0;
@@ -899,20 +899,20 @@ namespace com.prideren.omne.om
 				try
 				{
 
-					x = PRO_oIn.Read(ayData, iOffSet + i, iReqRead);
+					iRead = PRO_oIn.Read(ayData, iOffSet + i, iReqRead);
 
-					if (x <= 0)
+					if (iRead <= 0)
 					{
 						return false;
 					}
 
 					PRO_oMeters.OMincPhysicalReads();
 
-					PRO_oMeters.OMincBytesRecv(x);
+					PRO_oMeters.OMincBytesRecv(iRead);
 
-					if (x > PRO_oMeters.OMgetLargestPhysicalRcvd())
+					if (iRead > PRO_oMeters.OMgetLargestPhysicalRcvd())
 					{
-						PRO_oMeters.OMsetLargestPhysicalRcvd(x);
+						PRO_oMeters.OMsetLargestPhysicalRcvd(iRead);
 					}
 
 				} // try
@@ -925,11 +925,11 @@ namespace com.prideren.omne.om
 					throw OMErrors.OMcreate(OMError.OM_INSTR_FAILED, this, "OMreadDirect");
 				 } // catch IOException (READ ONLY, O.K.)
 
-				i = i + x;
+				i = i + iRead;
 
-				iNumRead = iNumRead + x;
+				iNumRead = iNumRead + iRead;
 
-				iReqRead = iReqRead - x;
+				iReqRead = iReqRead - iRead;
 
 			} // while need to read more until length is reached
 

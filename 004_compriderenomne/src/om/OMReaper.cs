@@ -86,8 +86,8 @@ namespace com.prideren.omne.om
 		/// </summary>
 		protected internal virtual void recoverDevices()
 		{
-            System.Collections.IEnumerator i = null;
-            OMDeviceInfo o;
+            System.Collections.IEnumerator oIter = null;
+            OMDeviceInfo oDvInfo;
 			OMIODeviceInfo oInfo;
 			string sTmrDevName;
 
@@ -98,20 +98,20 @@ namespace com.prideren.omne.om
 			{
 				if (bReset)
 				{
-					i = PRO_oVerse.OMgetDeviceList().GetEnumerator();
+					oIter = PRO_oVerse.OMgetDeviceList().GetEnumerator();
 					bReset = false;
 				}
 
-				if (!i.MoveNext())
+				if (!oIter.MoveNext())
 					bMore = false;
 				else
 				{
-					o = (OMDeviceInfo) i.Current;
+					oDvInfo = (OMDeviceInfo) oIter.Current;
 
-					if ((o.OMgetType() != 2) || !o.OMgetRecoveryFlag())
+					if ((oDvInfo.OMgetType() != 2) || !oDvInfo.OMgetRecoveryFlag())
 						continue;
 
-					oInfo = (OMIODeviceInfo) o;
+					oInfo = (OMIODeviceInfo) oDvInfo;
 
 					if (oInfo.OMgetIOType() == 1)
 					{

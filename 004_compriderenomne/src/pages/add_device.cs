@@ -16,16 +16,16 @@ namespace com.prideren.omne.pages
             string sDeviceName = null;
             string sGroupName = null;
             string sDeviceCat = null;
-            string sRelDevice = null;
             string sPhyDevice = null;
+            string sRelDevice = null;
             string sDType = null;
-            string openRtn = null;
-            string serviceRtn = null;
-            string finOpenRtn = null;
-            string sclClosRtn = null;
+            string sServiceRtn = null;
+            string sFinOpenRtn = null;
+            string sStartCloseRtn = null;
+            string sOpenRtn = null;
             string sFreq = null;
             string sReConnFreq = null;
-            string callBackEncName = "connector_callback";
+            string sCnnctrCallback = "connector_callback";
             string encName = "callbacks_encyclopaedia";
             string client = "open_client";
             string ssl_client = "open_ssl_client";
@@ -43,25 +43,25 @@ namespace com.prideren.omne.pages
             sDType = this.getParam(oReadNM, 0x2711);
             sGroupName = this.getOptParam(oReadNM, 0x2971);
             sDeviceCat = this.getOptParam(oReadNM, 0x278a);
-            sPhyDevice = this.getOptParam(oReadNM, 0x2713);
-            sRelDevice = this.getOptParam(oReadNM, 0x2737);
-            if (sRelDevice.Length == 0)
+            sRelDevice = this.getOptParam(oReadNM, 0x2713);
+            sPhyDevice = this.getOptParam(oReadNM, 0x2737);
+            if (sPhyDevice.Length == 0)
             {
-                sRelDevice = sDeviceName;
+                sPhyDevice = sDeviceName;
             }
-            sclClosRtn = this.getParam(oReadNM, 0x2715);
-            openRtn = this.getOptParam(oReadNM, 0x2716);
-            serviceRtn = this.getOptParam(oReadNM, 0x2907);
-            finOpenRtn = this.getOptParam(oReadNM, 0x2908);
+            sOpenRtn = this.getParam(oReadNM, 0x2715);
+            sServiceRtn = this.getOptParam(oReadNM, 0x2716);
+            sFinOpenRtn = this.getOptParam(oReadNM, 0x2907);
+            sStartCloseRtn = this.getOptParam(oReadNM, 0x2908);
             sFreq = this.getOptParam(oReadNM, 0x5dc0);
             sReConnFreq = this.getOptParam(oReadNM, 0x5dc0, 1);
             if (sDType.CompareTo("timer") == 0)
             {
-                if (sclClosRtn.CompareTo(timer) != 0)
+                if (sOpenRtn.CompareTo(timer) != 0)
                 {
                     throw OMErrors.OMcreate(7, this, "add_device");
                 }
-                if (openRtn == "")
+                if (sServiceRtn == "")
                 {
                     throw OMErrors.OMcreate(7, this, "add_device");
                 }
@@ -81,30 +81,30 @@ namespace com.prideren.omne.pages
             }
             else if (sDType.CompareTo("io") == 0)
             {
-                if (sclClosRtn.CompareTo(client) != 0 && sclClosRtn.CompareTo(ssl_client) != 0 && sclClosRtn.CompareTo(broadcast_client) != 0)
+                if (sOpenRtn.CompareTo(client) != 0 && sOpenRtn.CompareTo(ssl_client) != 0 && sOpenRtn.CompareTo(broadcast_client) != 0)
                 {
-                    if (sclClosRtn.CompareTo(input_file) == 0)
+                    if (sOpenRtn.CompareTo(input_file) == 0)
                     {
-                        if (openRtn == "")
+                        if (sServiceRtn == "")
                         {
                             throw OMErrors.OMcreate(7, this, "add_device");
                         }
                     }
-                    else if (sclClosRtn.CompareTo(connector) != 0 && sclClosRtn.CompareTo(broadcast_connector) != 0)
+                    else if (sOpenRtn.CompareTo(connector) != 0 && sOpenRtn.CompareTo(broadcast_connector) != 0)
                     {
-                        if (sclClosRtn.CompareTo(output_file) != 0 && sclClosRtn.CompareTo(broadcast_output_file) != 0)
+                        if (sOpenRtn.CompareTo(output_file) != 0 && sOpenRtn.CompareTo(broadcast_output_file) != 0)
                         {
                             throw OMErrors.OMcreate(7, this, "add_device");
                         }
                     }
-                    else if (openRtn == "")
+                    else if (sServiceRtn == "")
                     {
                         throw OMErrors.OMcreate(7, this, "add_device");
                     }
                 }
                 else
                 {
-                    if (openRtn == "")
+                    if (sServiceRtn == "")
                     {
                         throw OMErrors.OMcreate(7, this, "add_device");
                     }
@@ -128,11 +128,11 @@ namespace com.prideren.omne.pages
             }
             else if (sDType.CompareTo("queue") == 0)
             {
-                if (sclClosRtn.CompareTo(queue) != 0)
+                if (sOpenRtn.CompareTo(queue) != 0)
                 {
                     throw OMErrors.OMcreate(7, this, "add_device");
                 }
-                if (openRtn == "")
+                if (sServiceRtn == "")
                 {
                     throw OMErrors.OMcreate(7, this, "add_device");
                 }
@@ -143,7 +143,7 @@ namespace com.prideren.omne.pages
                 {
                     throw OMErrors.OMcreate(6, this, "add_device");
                 }
-                if (sclClosRtn.CompareTo(external) != 0)
+                if (sOpenRtn.CompareTo(external) != 0)
                 {
                     throw OMErrors.OMcreate(7, this, "add_device");
                 }
@@ -152,53 +152,53 @@ namespace com.prideren.omne.pages
                     throw OMErrors.OMcreate(7, this, "add_device");
                 }
             }
-            if (sclClosRtn.CompareTo(timer) == 0)
+            if (sOpenRtn.CompareTo(timer) == 0)
             {
-                oVerse.OMaddTimer(sDeviceName, sPhyDevice, num, encName, openRtn, serviceRtn, finOpenRtn, null);
+                oVerse.OMaddTimer(sDeviceName, sRelDevice, num, encName, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null);
             }
-            else if (sclClosRtn.CompareTo(connector) == 0)
+            else if (sOpenRtn.CompareTo(connector) == 0)
             {
-                oVerse.OMaddConnector(sDeviceName, sRelDevice, sPhyDevice, encName, null, callBackEncName, openRtn, serviceRtn, finOpenRtn, null);
+                oVerse.OMaddConnector(sDeviceName, sPhyDevice, sRelDevice, encName, null, sCnnctrCallback, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null);
             }
-            else if (sclClosRtn.CompareTo(broadcast_connector) == 0)
+            else if (sOpenRtn.CompareTo(broadcast_connector) == 0)
             {
-                oVerse.OMaddBroadcastConnector(sDeviceName, sRelDevice, sPhyDevice, encName, null, callBackEncName, openRtn, serviceRtn, finOpenRtn, null);
+                oVerse.OMaddBroadcastConnector(sDeviceName, sPhyDevice, sRelDevice, encName, null, sCnnctrCallback, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null);
             }
-            else if (sclClosRtn.CompareTo(client) == 0)
+            else if (sOpenRtn.CompareTo(client) == 0)
             {
-                oVerse.OMaddClient(sDeviceName, sRelDevice, sPhyDevice, null, encName, openRtn, serviceRtn, finOpenRtn, oVerse.OMgetSalvager(), num, null);
+                oVerse.OMaddClient(sDeviceName, sPhyDevice, sRelDevice, null, encName, sServiceRtn, sFinOpenRtn, sStartCloseRtn, oVerse.OMgetSalvager(), num, null);
             }
-            else if (sclClosRtn.CompareTo(ssl_client) == 0)
+            else if (sOpenRtn.CompareTo(ssl_client) == 0)
             {
-                oVerse.OMaddSslClient(sDeviceName, sRelDevice, sPhyDevice, OMMisc.OMgetEnv("MML_SSL_CLNT_CERT_FILE"), null, encName, openRtn, serviceRtn, finOpenRtn, null, oVerse.OMgetSalvager(), num, null);
+                oVerse.OMaddSslClient(sDeviceName, sPhyDevice, sRelDevice, OMMisc.OMgetEnv("MML_SSL_CLNT_CERT_FILE"), null, encName, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null, oVerse.OMgetSalvager(), num, null);
             }
-            else if (sclClosRtn.CompareTo(broadcast_client) == 0)
+            else if (sOpenRtn.CompareTo(broadcast_client) == 0)
             {
-                oVerse.OMaddBroadcastClient(sDeviceName, sRelDevice, sPhyDevice, null, encName, openRtn, serviceRtn, finOpenRtn, oVerse.OMgetSalvager(), num, null);
+                oVerse.OMaddBroadcastClient(sDeviceName, sPhyDevice, sRelDevice, null, encName, sServiceRtn, sFinOpenRtn, sStartCloseRtn, oVerse.OMgetSalvager(), num, null);
             }
-            else if (sclClosRtn.CompareTo(input_file) == 0)
+            else if (sOpenRtn.CompareTo(input_file) == 0)
             {
-                oVerse.OMaddInputFile(sDeviceName, sRelDevice, sPhyDevice, null, encName, openRtn, serviceRtn, finOpenRtn, null, null);
+                oVerse.OMaddInputFile(sDeviceName, sPhyDevice, sRelDevice, null, encName, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null, null);
             }
-            else if (sclClosRtn.CompareTo(output_file) == 0)
+            else if (sOpenRtn.CompareTo(output_file) == 0)
             {
-                oVerse.OMaddOutputFile(sDeviceName, sRelDevice, sPhyDevice, encName, serviceRtn, finOpenRtn);
+                oVerse.OMaddOutputFile(sDeviceName, sPhyDevice, sRelDevice, encName, sFinOpenRtn, sStartCloseRtn);
             }
-            else if (sclClosRtn.CompareTo(broadcast_output_file) == 0)
+            else if (sOpenRtn.CompareTo(broadcast_output_file) == 0)
             {
-                oVerse.OMaddBroadcastOutputFile(sDeviceName, sRelDevice, sPhyDevice, encName, serviceRtn, finOpenRtn);
+                oVerse.OMaddBroadcastOutputFile(sDeviceName, sPhyDevice, sRelDevice, encName, sFinOpenRtn, sStartCloseRtn);
             }
-            else if (sclClosRtn.CompareTo(queue) == 0)
+            else if (sOpenRtn.CompareTo(queue) == 0)
             {
-                oVerse.OMaddQueue(sDeviceName, sPhyDevice, encName, openRtn, serviceRtn, finOpenRtn, null);
+                oVerse.OMaddQueue(sDeviceName, sRelDevice, encName, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null);
             }
             else
             {
-                if (sclClosRtn.CompareTo(external) != 0)
+                if (sOpenRtn.CompareTo(external) != 0)
                 {
                     throw OMErrors.OMcreate(6, this, "add_device");
                 }
-                oVerse.OMaddExt(sDeviceName, sPhyDevice, encName, serviceRtn, finOpenRtn, sFreq, sReConnFreq, null);
+                oVerse.OMaddExt(sDeviceName, sRelDevice, encName, sFinOpenRtn, sStartCloseRtn, sFreq, sReConnFreq, null);
             }
             if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
             {

@@ -12,30 +12,30 @@ namespace com.prideren.omne.pages
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
             string sDeviceName = "";
+            string sPhyDevice = "";
             string sRelDevice = "";
-            string sDeviceCat = "";
             string sDType = "";
-            string sOpenRtn = "";
+            string sServiceRtn = "";
             string sDIODevType = "";
             string sFreq = "";
             string sEncName = "";
             string sCbkEnc = "";
+            string sAdminRtn = "";
             string sFinOpenRtn = "";
-            string sPhyDevice = "";
-            string sSockType = "";
+            string sStartCloseRtn = "";
             long num = 0x0fa0L;
             sDeviceName = this.getParam(oReadNM, 0x2710);
             sDType = this.getParam(oReadNM, 0x2711);
-            sDeviceCat = this.getOptParam(oReadNM, 0x2713);
-            sRelDevice = this.getOptParam(oReadNM, 0x2737);
-            if (sRelDevice.Length == 0)
+            sRelDevice = this.getOptParam(oReadNM, 0x2713);
+            sPhyDevice = this.getOptParam(oReadNM, 0x2737);
+            if (sPhyDevice.Length == 0)
             {
-                sRelDevice = sDeviceName;
+                sPhyDevice = sDeviceName;
             }
-            sOpenRtn = this.getOptParam(oReadNM, 0x2716);
-            sFinOpenRtn = this.getOptParam(oReadNM, 0x2716, 1);
-            sPhyDevice = this.getOptParam(oReadNM, 0x2907);
-            sSockType = this.getOptParam(oReadNM, 0x2908);
+            sServiceRtn = this.getOptParam(oReadNM, 0x2716);
+            sAdminRtn = this.getOptParam(oReadNM, 0x2716, 1);
+            sFinOpenRtn = this.getOptParam(oReadNM, 0x2907);
+            sStartCloseRtn = this.getOptParam(oReadNM, 0x2908);
             sCbkEnc = this.getOptParam(oReadNM, 0x271d);
             sEncName = this.getOptParam(oReadNM, 0x271d, 1);
             if (sDType.CompareTo("timer") == 0)
@@ -52,7 +52,7 @@ namespace com.prideren.omne.pages
             }
             else if (sDType.CompareTo("connector") == 0 || sDType.CompareTo("broadcast_connector") == 0)
             {
-                if (sOpenRtn == "" || sFinOpenRtn == "" || sCbkEnc == "")
+                if (sServiceRtn == "" || sAdminRtn == "" || sCbkEnc == "")
                 {
                     throw OMErrors.OMcreate(7, this, "add_device_int");
                 }
@@ -70,20 +70,20 @@ namespace com.prideren.omne.pages
                     {
                         if (sDIODevType.CompareTo("output_file") == 0 || sDIODevType.CompareTo("broadcast_output_file") == 0)
                         {
-                            if (sCbkEnc == "" && (sPhyDevice != "" || sSockType != ""))
+                            if (sCbkEnc == "" && (sFinOpenRtn != "" || sStartCloseRtn != ""))
                             {
                                 throw OMErrors.OMcreate(7, this, "add_device_int");
                             }
                         }
                     }
-                    else if (sOpenRtn == "" || sCbkEnc == "")
+                    else if (sServiceRtn == "" || sCbkEnc == "")
                     {
                         throw OMErrors.OMcreate(7, this, "add_device_int");
                     }
                 }
                 else
                 {
-                    if (sCbkEnc == "" || sOpenRtn == "")
+                    if (sCbkEnc == "" || sServiceRtn == "")
                     {
                         throw OMErrors.OMcreate(7, this, "add_device_int");
                     }
@@ -99,33 +99,33 @@ namespace com.prideren.omne.pages
             }
             if (sDType.CompareTo("timer") == 0)
             {
-                oVerse.OMaddTimer(sDeviceName, sDeviceCat, num, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, null);
+                oVerse.OMaddTimer(sDeviceName, sRelDevice, num, sCbkEnc, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null);
             }
             else if (sDType.CompareTo("connector") == 0)
             {
-                oVerse.OMaddConnector(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sEncName, sOpenRtn, sFinOpenRtn, sPhyDevice, sSockType, null);
+                oVerse.OMaddConnector(sDeviceName, sPhyDevice, sRelDevice, sCbkEnc, sEncName, sServiceRtn, sAdminRtn, sFinOpenRtn, sStartCloseRtn, null);
             }
             else if (sDType.CompareTo("broadcast_connector") == 0)
             {
-                oVerse.OMaddBroadcastConnector(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sEncName, sOpenRtn, sFinOpenRtn, sPhyDevice, sSockType, null);
+                oVerse.OMaddBroadcastConnector(sDeviceName, sPhyDevice, sRelDevice, sCbkEnc, sEncName, sServiceRtn, sAdminRtn, sFinOpenRtn, sStartCloseRtn, null);
             }
             else if (sDType.CompareTo("io") == 0)
             {
                 if (sDIODevType.CompareTo("client") == 0)
                 {
-                    oVerse.OMaddClient(sDeviceName, sRelDevice, sDeviceCat, sEncName, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, oVerse.OMgetSalvager(), num, null);
+                    oVerse.OMaddClient(sDeviceName, sPhyDevice, sRelDevice, sEncName, sCbkEnc, sServiceRtn, sFinOpenRtn, sStartCloseRtn, oVerse.OMgetSalvager(), num, null);
                 }
                 else if (sDIODevType.CompareTo("broadcast_client") == 0)
                 {
-                    oVerse.OMaddBroadcastClient(sDeviceName, sRelDevice, sDeviceCat, sEncName, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, oVerse.OMgetSalvager(), num, null);
+                    oVerse.OMaddBroadcastClient(sDeviceName, sPhyDevice, sRelDevice, sEncName, sCbkEnc, sServiceRtn, sFinOpenRtn, sStartCloseRtn, oVerse.OMgetSalvager(), num, null);
                 }
                 else if (sDIODevType.CompareTo("input_file") == 0)
                 {
-                    oVerse.OMaddInputFile(sDeviceName, sRelDevice, sDeviceCat, sEncName, sCbkEnc, sOpenRtn, sPhyDevice, sSockType, null, null);
+                    oVerse.OMaddInputFile(sDeviceName, sPhyDevice, sRelDevice, sEncName, sCbkEnc, sServiceRtn, sFinOpenRtn, sStartCloseRtn, null, null);
                 }
                 else if (sDIODevType.CompareTo("output_file") == 0)
                 {
-                    oVerse.OMaddOutputFile(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sPhyDevice, sSockType);
+                    oVerse.OMaddOutputFile(sDeviceName, sPhyDevice, sRelDevice, sCbkEnc, sFinOpenRtn, sStartCloseRtn);
                 }
                 else
                 {
@@ -133,7 +133,7 @@ namespace com.prideren.omne.pages
                     {
                         throw OMErrors.OMcreate(6, this, "add_device_int");
                     }
-                    oVerse.OMaddBroadcastOutputFile(sDeviceName, sRelDevice, sDeviceCat, sCbkEnc, sPhyDevice, sSockType);
+                    oVerse.OMaddBroadcastOutputFile(sDeviceName, sPhyDevice, sRelDevice, sCbkEnc, sFinOpenRtn, sStartCloseRtn);
                 }
             }
             else

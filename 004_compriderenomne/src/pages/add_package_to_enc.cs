@@ -12,8 +12,8 @@ namespace com.prideren.omne.pages
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
             string encName = this.getParam(oReadNM, 0x271d);
-            string fullPathName = this.getParam(oReadNM, 0xa411);
-            oVerse.OMgetEnc(encName).OMaddPackage(fullPathName);
+            string sPackage = this.getParam(oReadNM, 0xa411);
+            oVerse.OMgetEnc(encName).OMaddPackage(sPackage);
         }
     }
 }

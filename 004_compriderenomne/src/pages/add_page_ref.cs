@@ -12,27 +12,27 @@ namespace com.prideren.omne.pages
 
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
-            OMPageEnc encParent = null;
-            OMLexedEnc enc2 = null;
+            OMPageEnc oPageEnc = null;
+            OMLexedEnc oLexedEnc = null;
             string encName = "";
-            string pgName = "";
-            string text = "";
+            string sLexRef = "";
+            string sPage = "";
             string helpFmt = "";
             string sIsFullyLexedStr = "";
-            bool flag = false;
-            bool sIsFullyLexedPage = false;
+            bool bLexed = false;
+            bool bFullyQualified = false;
             encName = this.getParam(oReadNM, 0x271d);
-            pgName = this.getParam(oReadNM, 0x2720);
-            text = this.getParam(oReadNM, 0x2721);
+            sLexRef = this.getParam(oReadNM, 0x2720);
+            sPage = this.getParam(oReadNM, 0x2721);
             helpFmt = this.getOptParam(oReadNM, 0x2722);
             sIsFullyLexedStr = this.getOptParam(oReadNM, 0xa412);
             if (sIsFullyLexedStr.CompareTo("yes") == 0)
             {
-                sIsFullyLexedPage = true;
+                bFullyQualified = true;
             }
             else if (sIsFullyLexedStr.CompareTo("no") == 0 || sIsFullyLexedStr.Length == 0)
             {
-                sIsFullyLexedPage = false;
+                bFullyQualified = false;
             }
             else
             {
@@ -40,8 +40,8 @@ namespace com.prideren.omne.pages
             }
             try
             {
-                enc2 = oVerse.OMgetLexedPageEnc(encName);
-                flag = true;
+                oLexedEnc = oVerse.OMgetLexedPageEnc(encName);
+                bLexed = true;
             }
             catch (OMException exception)
             {
@@ -49,16 +49,16 @@ namespace com.prideren.omne.pages
                 {
                     throw exception;
                 }
-                encParent = oVerse.OMgetPageEnc(encName);
-                flag = false;
+                oPageEnc = oVerse.OMgetPageEnc(encName);
+                bLexed = false;
             }
-            if (flag)
+            if (bLexed)
             {
-                enc2.OMaddPageRef(pgName, text, helpFmt, 0, sIsFullyLexedPage);
+                oLexedEnc.OMaddPageRef(sLexRef, sPage, helpFmt, 0, bFullyQualified);
             }
             else
             {
-                encParent.OMaddPageRef(pgName, text);
+                oPageEnc.OMaddPageRef(sLexRef, sPage);
             }
         }
     }

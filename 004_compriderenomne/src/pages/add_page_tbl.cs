@@ -12,18 +12,18 @@ namespace com.prideren.omne.pages
 
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
-            OMLexedEnc enc2;
+            OMLexedEnc oLexedEnc;
             string encName = this.getParam(oReadNM, 0x271d);
             string tblName = this.getParam(oReadNM, 0x2724);
             try
             {
-                enc2 = oVerse.OMgetLexedPageEnc(encName);
+                oLexedEnc = oVerse.OMgetLexedPageEnc(encName);
             }
             catch (InvalidCastException)
             {
                 throw OMErrors.OMcreate(6, this, "add_page_tbl");
             }
-            enc2.OMaddPageTbl(tblName);
+            oLexedEnc.OMaddPageTbl(tblName);
         }
     }
 }

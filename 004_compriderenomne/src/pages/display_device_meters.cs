@@ -23,7 +23,7 @@ namespace com.prideren.omne.pages
 			System.String sSearchedFor = null;
 			OMDeviceInfo devInfo = null;
 			System.Collections.IEnumerator events = null;
-			int sSelectedTag = - 1;
+			int iSelectedTag = - 1;
 			bool bFound = false;
 			bool bMatched = false;
 			bool bExactlyOne = false;
@@ -39,7 +39,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.DEVICE_NAME);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.DEVICE_NAME;
+					iSelectedTag = OMFIELD.DEVICE_NAME;
 					bExactlyOne = true;
 					bFound = true;
 				}
@@ -51,7 +51,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.DEVNAME_AKA);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.DEVNAME_AKA;
+					iSelectedTag = OMFIELD.DEVNAME_AKA;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -63,7 +63,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.GROUP_NAME);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.GROUP_NAME;
+					iSelectedTag = OMFIELD.GROUP_NAME;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -75,7 +75,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.CATEGORY);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.CATEGORY;
+					iSelectedTag = OMFIELD.CATEGORY;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -92,7 +92,7 @@ namespace com.prideren.omne.pages
 				if (bFound)
 				{
 					//Get the search key from this device.
-					switch (sSelectedTag)
+					switch (iSelectedTag)
 					{
 						
 						case OMFIELD.DEVICE_NAME: 

@@ -24,7 +24,7 @@ namespace com.prideren.omne.pages
 			System.String sSearchedFor = null;
 			OMDeviceInfo devInfo = null;
 			System.Collections.IEnumerator events = null;
-			int sSelectedTag = - 1;
+			int iSelectedTag = - 1;
 			bool bFound = false;
 			bool bMatched = false;
 			bool bExactlyOne = false;
@@ -40,7 +40,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.DEVICE_NAME);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.DEVICE_NAME;
+					iSelectedTag = OMFIELD.DEVICE_NAME;
 					bExactlyOne = true;
 					bFound = true;
 				}
@@ -52,7 +52,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.DEVNAME_AKA);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.DEVNAME_AKA;
+					iSelectedTag = OMFIELD.DEVNAME_AKA;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -64,7 +64,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.GROUP_NAME);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.GROUP_NAME;
+					iSelectedTag = OMFIELD.GROUP_NAME;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -76,7 +76,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.CATEGORY);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.CATEGORY;
+					iSelectedTag = OMFIELD.CATEGORY;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -93,7 +93,7 @@ namespace com.prideren.omne.pages
 				if (bFound)
 				{
 					//Get the search key from this device.
-					switch (sSelectedTag)
+					switch (iSelectedTag)
 					{
 						
 						case OMFIELD.DEVICE_NAME: 

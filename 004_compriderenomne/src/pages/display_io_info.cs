@@ -25,7 +25,7 @@ namespace com.prideren.omne.pages
 			System.String val = "";
 			System.String sSearchedFor = null;
 			int devType = 0;
-			int sSelectedTag = - 1;
+			int iSelectedTag = - 1;
 			bool bFound = false;
 			bool bMatched = false;
 			bool bExactlyOne = false;
@@ -41,7 +41,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.DEVICE_NAME);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.DEVICE_NAME;
+					iSelectedTag = OMFIELD.DEVICE_NAME;
 					bExactlyOne = true;
 					bFound = true;
 				}
@@ -53,7 +53,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.DEVNAME_AKA);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.DEVNAME_AKA;
+					iSelectedTag = OMFIELD.DEVNAME_AKA;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -65,7 +65,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.GROUP_NAME);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.GROUP_NAME;
+					iSelectedTag = OMFIELD.GROUP_NAME;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -77,7 +77,7 @@ namespace com.prideren.omne.pages
 				val = getOptParam(oReadNM, OMFIELD.CATEGORY);
 				if (val.Length != 0)
 				{
-					sSelectedTag = OMFIELD.CATEGORY;
+					iSelectedTag = OMFIELD.CATEGORY;
 					bExactlyOne = false;
 					bFound = true;
 				}
@@ -94,7 +94,7 @@ namespace com.prideren.omne.pages
 				if (bFound)
 				{
 					//Get the search key from this device.
-					switch (sSelectedTag)
+					switch (iSelectedTag)
 					{
 						
 						case OMFIELD.DEVICE_NAME: 

@@ -16,7 +16,7 @@ namespace com.prideren.omne.pages
 				     string sLang)     {
 	 StringBuilder dataBuffer = new StringBuilder(8192);
 	 OMNM writeNM = new OMNM();
-	 string sOptParam = "";
+	 string sPrevRequest = "";
 	 string devName = null;
 	 OMDeviceInfo oDvInfo = null;
 	 OMCallback cb = null;
@@ -58,10 +58,10 @@ namespace com.prideren.omne.pages
 
               omrq = (OMRequest) lstRqueue.OMgetFirstItem();
               while(omrq != null)
-              {   if(omrq.OMgetRequest().CompareTo(sOptParam) == 0)   {
+              {   if(omrq.OMgetRequest().CompareTo(sPrevRequest) == 0)   {
                           n_ctr++;
                   } else {
-			  sOptParam = omrq.OMgetRequest();   
+			  sPrevRequest = omrq.OMgetRequest();   
                           n_ctr = 0;
 	          }
                   dataBuffer.Append("       Request : "+omrq.OMgetRequest()+" (" + n_ctr+ ")\n");
