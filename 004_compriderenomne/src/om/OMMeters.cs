@@ -110,7 +110,7 @@ public class OMMeters : OMPrimal
    {
       TimeSpan span = DateTime.Now.Subtract (PRO_oResetTime);
 
-      return (double)span.TotalMilliseconds / 1000.0;
+      return span.TotalMilliseconds / 1000.0;
    }
 
    /// <summary>
@@ -121,7 +121,7 @@ public class OMMeters : OMPrimal
    {
       TimeSpan span = DateTime.Now.Subtract (PRO_oCreationTime);
 
-      return (double)span.TotalMilliseconds / 1000.0;
+      return span.TotalMilliseconds / 1000.0;
    }
 }
 }

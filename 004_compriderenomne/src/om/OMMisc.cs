@@ -382,7 +382,7 @@ namespace com.prideren.omne.om
             }
             
             // get the device and verify it
-            OMIODeviceInfo oDevice = (OMIODeviceInfo)oVerse.OMgetDeviceInState((String)sDevice.ToString(),
+            OMIODeviceInfo oDevice = (OMIODeviceInfo)oVerse.OMgetDeviceInState(sDevice,
                                      8, 2, false);
             
             if (oDevice == null)
@@ -569,16 +569,16 @@ namespace com.prideren.omne.om
                     case 2 : 
                     {
                         // 20030510
-                        oSB.Append((int)oDate.Year);
+                        oSB.Append(oDate.Year);
 
-                        int iMonth = (int)oDate.Month;
+                        int iMonth = oDate.Month;
                         if (iMonth < 10 )
                         {
                             oSB.Append("0");
                         }
                         oSB.Append(iMonth);
 
-                        int iDay = (int)oDate.Day;
+                        int iDay = oDate.Day;
                         if (iDay < 10)
                         {
                             oSB.Append("0");
@@ -590,7 +590,7 @@ namespace com.prideren.omne.om
                     case 3 :
                     {
                         // 15:05:59
-                        int iHour = (int) oDate.Hour;
+                        int iHour = oDate.Hour;
                         if (iHour < 10)
                         {
                             oSB.Append("0");
@@ -598,7 +598,7 @@ namespace com.prideren.omne.om
                         oSB.Append(iHour);
                         oSB.Append(":");
 
-                        int iMinute = (int) oDate.Minute;
+                        int iMinute = oDate.Minute;
                         if (iMinute < 10)
                         {
                             oSB.Append("0");
@@ -606,7 +606,7 @@ namespace com.prideren.omne.om
                         oSB.Append(iMinute);
                         oSB.Append(":");
 
-                        int iSecond = (int) oDate.Second;
+                        int iSecond = oDate.Second;
                         if (iSecond < 10)
                         {
                             oSB.Append("0");
@@ -618,21 +618,21 @@ namespace com.prideren.omne.om
                     case 4 :
                     {
                         //the COMPACT_TIME would show the time as "155959"
-                        int iHour = (int) oDate.Hour;
+                        int iHour = oDate.Hour;
                         if (iHour < 10)
                         {
                             oSB.Append("0");
                         }
                         oSB.Append(iHour);
 
-                        int iMinute = (int) oDate.Minute;
+                        int iMinute = oDate.Minute;
                         if (iMinute < 10)
                         {
                             oSB.Append("0");
                         }
                         oSB.Append(iMinute);
 
-                        int iSecond = (int) oDate.Second;
+                        int iSecond = oDate.Second;
                         if (iSecond < 10)
                         {
                             oSB.Append("0");
@@ -647,16 +647,16 @@ namespace com.prideren.omne.om
                         System.DateTime oGMT = oDate.ToUniversalTime();
 
                         // 20030510
-                        oSB.Append((int)oGMT.Year);
+                        oSB.Append(oGMT.Year);
 
-                        int iMonth = (int)oGMT.Month; // 1 - 12
+                        int iMonth = oGMT.Month; // 1 - 12
                         if (iMonth < 10 )
                         {
                             oSB.Append("0");
                         }
                         oSB.Append(iMonth);
 
-                        int iDay = (int)oGMT.Day; // 1 - 31
+                        int iDay = oGMT.Day; // 1 - 31
                         if (iDay < 10)
                         {
                             oSB.Append("0");
@@ -670,21 +670,21 @@ namespace com.prideren.omne.om
                         // get GMT time
                         System.DateTime oGMT = oDate.ToUniversalTime();
 
-                        int iHour = (int) oGMT.Hour; // 0 - 23
+                        int iHour = oGMT.Hour; // 0 - 23
                         if (iHour < 10)
                         {
                             oSB.Append("0");
                         }
                         oSB.Append(iHour);
 
-                        int iMinute = (int) oGMT.Minute;
+                        int iMinute = oGMT.Minute;
                         if (iMinute < 10)
                         {
                             oSB.Append("0");
                         }
                         oSB.Append(iMinute);
 
-                        int iSecond = (int) oGMT.Second;
+                        int iSecond = oGMT.Second;
                         if (iSecond < 10)
                         {
                             oSB.Append("0");

@@ -87,11 +87,11 @@ namespace com.prideren.omne.om
       {
          if (oMsgToParse == null)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_ARG, this, "OMNM");
+            throw OMErrors.OMcreate(OMError.ErrBAD_ARG, this, "OMNM");
          }
          if (oMsgToParse.OMgetMsgLen() == 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_BUFFER, this, "OMNM");
+            throw OMErrors.OMcreate(OMError.ErrBAD_BUFFER, this, "OMNM");
          }
          Msg = oMsgToParse;
       }
@@ -114,11 +114,11 @@ namespace com.prideren.omne.om
       {
          if (oBufToParse == null)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_ARG, this, "OMNM");
+            throw OMErrors.OMcreate(OMError.ErrBAD_ARG, this, "OMNM");
          }
          if (oBufToParse.OMgetCurLen() == 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_BUFFER, this, "OMNM");
+            throw OMErrors.OMcreate(OMError.ErrBAD_BUFFER, this, "OMNM");
          }
          Buf = oBufToParse;
       }
@@ -234,11 +234,11 @@ namespace com.prideren.omne.om
       {
          if (oMsgToParse == null)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_ARG, this, "OMsetMsg");
+            throw OMErrors.OMcreate(OMError.ErrBAD_ARG, this, "OMsetMsg");
          }
          if (oMsgToParse.OMgetMsgLen() == 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_BUFFER, this, "OMsetMsg");
+            throw OMErrors.OMcreate(OMError.ErrBAD_BUFFER, this, "OMsetMsg");
          }
          Msg = oMsgToParse;
       }
@@ -255,11 +255,11 @@ namespace com.prideren.omne.om
       {
          if (oBufToParse == null)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_ARG, this, "OMsetBuf");
+            throw OMErrors.OMcreate(OMError.ErrBAD_ARG, this, "OMsetBuf");
          }
          if (oBufToParse.OMgetCurLen() == 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_BUFFER, this, "OMsetBuf");
+            throw OMErrors.OMcreate(OMError.ErrBAD_BUFFER, this, "OMsetBuf");
          }
          Buf = oBufToParse;
       }
@@ -283,7 +283,7 @@ namespace com.prideren.omne.om
       {
          if (sInput == null)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_ARG, this, "OMaddAll");
+            throw OMErrors.OMcreate(OMError.ErrBAD_ARG, this, "OMaddAll");
          }
          OMTokenizer oTokenizer = new OMTokenizer(sInput);
          while (oTokenizer.OMhasMoreTokens())
@@ -298,11 +298,11 @@ namespace com.prideren.omne.om
             }
             catch (System.FormatException)
             {
-               throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMaddAll");
+               throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMaddAll");
             }
             if (!oTokenizer.OMhasMoreTokens())
             {
-               throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMaddAll");
+               throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMaddAll");
             }
             sNumElements = oTokenizer.OMgetNextToken();
             try
@@ -311,7 +311,7 @@ namespace com.prideren.omne.om
             }
             catch (System.FormatException)
             {
-               throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMaddAll");
+               throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMaddAll");
             }
             if (iElements > 0)
             {
@@ -319,7 +319,7 @@ namespace com.prideren.omne.om
                {
                   if (!oTokenizer.OMhasMoreTokens())
                   {
-                     throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMaddAll");
+                     throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMaddAll");
                   }
                   sData = oTokenizer.OMgetNextToken();
                   OMaddData(iField, sData);
@@ -331,7 +331,7 @@ namespace com.prideren.omne.om
             }
             else
             {
-               throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMaddAll");
+               throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMaddAll");
             }
          }
       }
@@ -357,7 +357,7 @@ namespace com.prideren.omne.om
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBAD_FIELD, this, "OMaddField");
+            throw OMErrors.OMappend(ex, OMError.ErrBAD_FIELD, this, "OMaddField");
          }
          insertField(oField);
       }
@@ -404,7 +404,7 @@ namespace com.prideren.omne.om
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBAD_FIELD, this, "OMaddData");
+            throw OMErrors.OMappend(ex, OMError.ErrBAD_FIELD, this, "OMaddData");
          }
          insertField(oField);
       }
@@ -431,7 +431,7 @@ namespace com.prideren.omne.om
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBAD_FIELD, this, "OMaddData");
+            throw OMErrors.OMappend(ex, OMError.ErrBAD_FIELD, this, "OMaddData");
          }
          insertField(oField);
       }
@@ -448,7 +448,7 @@ namespace com.prideren.omne.om
       {
          if (oField == null)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_ARG, this, "OMaddData");
+            throw OMErrors.OMcreate(OMError.ErrBAD_ARG, this, "OMaddData");
          }
          insertField(oField);
       }
@@ -465,7 +465,7 @@ namespace com.prideren.omne.om
       {
          if (iFieldId < MIN_FIELD_ID || iFieldId > MAX_FIELD_ID)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMdeleteField");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMdeleteField");
          }
          //decrement the length
          int iField = iFieldId;
@@ -498,7 +498,7 @@ namespace com.prideren.omne.om
          OMField oField = null;
          if (iFieldId < MIN_FIELD_ID || iFieldId > MAX_FIELD_ID || iIndex < 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMdeleteData");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMdeleteData");
          }
          //decrement the length
          int iField = iFieldId;
@@ -509,7 +509,7 @@ namespace com.prideren.omne.om
          }
          else
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_BUFFER, this, "OMdeleteData");
+            throw OMErrors.OMcreate(OMError.ErrBAD_BUFFER, this, "OMdeleteData");
          }
          //need to reset iterator
          PRO_oSeqList = null;
@@ -529,7 +529,7 @@ namespace com.prideren.omne.om
       {
          if (iField < MIN_FIELD_ID || iField > MAX_FIELD_ID)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMgetFieldCount");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMgetFieldCount");
          }
          return PRO_oStore.OMgetCount(iField);
       }
@@ -547,7 +547,7 @@ namespace com.prideren.omne.om
       {
          if (iField < MIN_FIELD_ID || iField > MAX_FIELD_ID)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMgetFieldItems");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMgetFieldItems");
          }
          System.Collections.IList oReturn = PRO_oStore.OMgetKeyedList(iField);
          if (oReturn == null)
@@ -595,7 +595,7 @@ namespace com.prideren.omne.om
          string sData = null;
          if (iField < MIN_FIELD_ID || iField > MAX_FIELD_ID || iIndex < 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMgetDataString");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMgetDataString");
          }
          iTmpField = iField;
          if ((oField = (OMField)PRO_oStore.OMget(iTmpField, iIndex)) != null)
@@ -625,7 +625,7 @@ namespace com.prideren.omne.om
          OMByteBuffer oBuf = null;
          if (iField < MIN_FIELD_ID || iField > MAX_FIELD_ID || iIndex < 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "OMgetDataItem");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "OMgetDataItem");
          }
          iTmpField = iField;
          if ((oField = (OMField)PRO_oStore.OMget(iTmpField, iIndex)) != null)
@@ -686,17 +686,17 @@ namespace com.prideren.omne.om
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBUF_APPEND, this, "OMwriteMsg");
+            throw OMErrors.OMappend(ex, OMError.ErrBUF_APPEND, this, "OMwriteMsg");
          }
          //create a new msg object
          try
          {
             oNewMsg = new OMMessage(oMsg, false);
-            oNewMsg.OMsetType((int)OMMessageType.DEFAULT_MSG);
+            oNewMsg.OMsetType(OMMessageType.DEFAULT_MSG);
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBAD_FIELD, this, "OMwriteMsg");
+            throw OMErrors.OMappend(ex, OMError.ErrBAD_FIELD, this, "OMwriteMsg");
          }
          return oNewMsg;
       }
@@ -744,7 +744,7 @@ namespace com.prideren.omne.om
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBUF_APPEND, this, "OMwriteBuf");
+            throw OMErrors.OMappend(ex, OMError.ErrBUF_APPEND, this, "OMwriteBuf");
          }
          return oBuf;
       }
@@ -775,7 +775,7 @@ namespace com.prideren.omne.om
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBUF_APPEND, this, "OMcopy");
+            throw OMErrors.OMappend(ex, OMError.ErrBUF_APPEND, this, "OMcopy");
          }
          return oNM;
       }
@@ -1026,7 +1026,7 @@ namespace com.prideren.omne.om
             PRO_lMsgLength = PRO_oMsgToParse.OMgetMsgLen();
             if (!OMnext())
             {
-               throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "setMsg");
+               throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "setMsg");
             }
          }
       }
@@ -1051,7 +1051,7 @@ namespace com.prideren.omne.om
             PRO_lMsgLength = PRO_oBufToParse.OMgetCurLen();
             if (!OMnext())
             {
-               throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "setBuf");
+               throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "setBuf");
             }
          }
       }
@@ -1118,26 +1118,26 @@ namespace com.prideren.omne.om
       {
          if (PRO_lMsgLength < 2 + PRO_iCurPtr)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "parseField");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "parseField");
          }
          int iField = OMMisc.OMconvertBytesToUShort(PRO_ayMsg, PRO_iCurPtr);
          PRO_iCurPtr += 2;
 
          if (PRO_lMsgLength < 4 + PRO_iCurPtr)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "parseField");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "parseField");
          }
          long lFieldLength = OMMisc.OMconvertBytesToUInt(PRO_ayMsg, PRO_iCurPtr);
          PRO_iCurPtr += 4;
          if (lFieldLength < 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "parseField");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "parseField");
          }
 
          //now that we have the data length, compare against our int
          if ((int)lFieldLength < 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrMSG_TOO_BIG, this, "parseField");
+            throw OMErrors.OMcreate(OMError.ErrMSG_TOO_BIG, this, "parseField");
          }
 
          OMField oField;
@@ -1147,12 +1147,12 @@ namespace com.prideren.omne.om
          }
          catch (OMException ex)
          {
-            throw OMErrors.OMappend(ex, (int)OMError.ErrBAD_FIELD, this, "parseField");
+            throw OMErrors.OMappend(ex, OMError.ErrBAD_FIELD, this, "parseField");
          }
          // the parsing just checks the index
          PRO_iCurPtr += (int)lFieldLength;
          //insert the field
-         if ((int)OMReservedFields.DELETED_FIELD != iField)
+         if (OMReservedFields.DELETED_FIELD != iField)
          {
             insertField(oField);
          }
@@ -1194,12 +1194,12 @@ namespace com.prideren.omne.om
       {
          if (PRO_lMsgLength < 2 + PRO_iCurPtr)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "checkID");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "checkID");
          }
 
          if (PRO_ayMsg[PRO_iCurPtr] != PRO_ayID[0] || PRO_ayMsg[PRO_iCurPtr + 1] != PRO_ayID[1])
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "checkID");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "checkID");
          }
          //update the ptr
          PRO_iCurPtr += 2;
@@ -1218,17 +1218,17 @@ namespace com.prideren.omne.om
       {
          if (PRO_lMsgLength < 4 + PRO_iCurPtr)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "getFieldCount");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "getFieldCount");
          }
 
          long lReturn = OMMisc.OMconvertBytesToUInt(PRO_ayMsg, PRO_iCurPtr);
          if (lReturn < 0)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "getFieldCount");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "getFieldCount");
          }
          if (lReturn > System.Int32.MaxValue)
          {
-            throw OMErrors.OMcreate((int)OMError.ErrBAD_PARAM, this, "getFieldCount");
+            throw OMErrors.OMcreate(OMError.ErrBAD_PARAM, this, "getFieldCount");
          }
          PRO_iCurPtr += 4;
          return lReturn;

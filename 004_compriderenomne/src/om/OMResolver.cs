@@ -48,13 +48,13 @@ namespace com.prideren.omne.om
     public OMResolver()
 	{
 		if (OMMisc.OMgetEnv(LOC_BROK_ADDR) == null)
-			throw OMErrors.OMcreate(24, (object)this, "OMResolver");
+			throw OMErrors.OMcreate(24, this, "OMResolver");
 
 		// find the address of the local broker (MLB)
 		PRI_oMLBAddr = parseAddr(OMMisc.OMgetEnv(LOC_BROK_ADDR));
 
 		if (PRI_oMLBAddr.OMgetType() != OMAddress.OM_ADDR_IP_PORT && PRI_oMLBAddr.OMgetType() != OMAddress.OM_ADDR_HOST_PORT)
-			throw OMErrors.OMcreate(6, (object)this, "OMResolver");
+			throw OMErrors.OMcreate(6, this, "OMResolver");
         
 		// Check to see if proxy address is defined, if so, set the variable
 		if (OMMisc.OMgetEnv("MML_REP_PROXY_ADDR") != null)
@@ -62,7 +62,7 @@ namespace com.prideren.omne.om
 			PRI_oProxyAddr = parseAddr(OMMisc.OMgetEnv("MML_REP_PROXY_ADDR"));
 
 			if (PRI_oProxyAddr.OMgetType () != OMAddress.OM_ADDR_IP_PORT && PRI_oProxyAddr.OMgetType() != OMAddress.OM_ADDR_HOST_PORT)
-				throw OMErrors.OMcreate(6, (object)this, "OMResolver");
+				throw OMErrors.OMcreate(6, this, "OMResolver");
 
 			if(PRI_oProxyAddr.OMgetAddress () == null){
 				PRI_sProxyAddr = PRI_oProxyAddr.OMgetHost ();
@@ -174,7 +174,7 @@ namespace com.prideren.omne.om
 		OMAddress retAddr = null;
 
 		if (sAddr == null)
-			throw OMErrors.OMcreate(11, (object)this, "OMresolveAddr");
+			throw OMErrors.OMcreate(11, this, "OMresolveAddr");
 		
         PRI_oAddrToResolve = parseAddr(sAddr);
         
@@ -231,7 +231,7 @@ namespace com.prideren.omne.om
 		sDMNAddrs = OMMisc.OMgetEnv(DMN_SRVR_ADDR);
 		
 		if (sDMNAddrs == null)
-			throw OMErrors.OMcreate(24, (object)this, "OMResolver");
+			throw OMErrors.OMcreate(24, this, "OMResolver");
 
 		asDMNAddrList = sDMNAddrs.Split(DMN_ADDR_SEP.ToCharArray());
 
@@ -244,7 +244,7 @@ namespace com.prideren.omne.om
             else if (PRI_oDMNAddr.OMgetType() == OMAddress.OM_ADDR_HOST_PORT)
 				sAddr = PRI_oDMNAddr.OMgetHost();
 			else
-				throw OMErrors.OMcreate(6, (object)this, "OMResolver");
+				throw OMErrors.OMcreate(6, this, "OMResolver");
 
 			try
 			{
@@ -261,7 +261,7 @@ namespace com.prideren.omne.om
 		}
 	
 		if (!bConnected)
-			throw OMErrors.OMcreate(1004, (object)this, "OMResolver");
+			throw OMErrors.OMcreate(1004, this, "OMResolver");
         
 		sendDomainReq(sDomain);
         
@@ -274,7 +274,7 @@ namespace com.prideren.omne.om
 		}
         
 		if (!PRI_bFlag)
-			throw OMErrors.OMcreate(OMErrors.ERR_FOUND, (object)this, "getMLBList");
+			throw OMErrors.OMcreate(OMErrors.ERR_FOUND, this, "getMLBList");
 
 		return(oMLBList);
 	}
@@ -298,7 +298,7 @@ namespace com.prideren.omne.om
 		}
 
 		if (!PRI_bFlag)
-			throw OMErrors.OMcreate(OMErrors.ERR_FOUND, (object)this, "resolveWithBroker");
+			throw OMErrors.OMcreate(OMErrors.ERR_FOUND, this, "resolveWithBroker");
 
 		OMAddress retAddr = new OMAddress(oAddr);
 
@@ -330,7 +330,7 @@ namespace com.prideren.omne.om
 			else if (PRI_oMLBAddr.OMgetType() == OMAddress.OM_ADDR_HOST_PORT)
 				sAddr = PRI_oMLBAddr.OMgetHost();
 			else
-				throw OMErrors.OMcreate(6, (object)this, "getActiveMLB");
+				throw OMErrors.OMcreate(6, this, "getActiveMLB");
 
 			try
 			{
@@ -361,7 +361,7 @@ namespace com.prideren.omne.om
 			else if (oAddr.OMgetType() == OMAddress.OM_ADDR_HOST_PORT)
 				sAddr = oAddr.OMgetHost();
 			else
-				throw OMErrors.OMcreate(6, (object)this, "getActiveMLB");
+				throw OMErrors.OMcreate(6, this, "getActiveMLB");
 
 			try
 			{
@@ -377,7 +377,7 @@ namespace com.prideren.omne.om
 			}
 		}
         
-		throw OMErrors.OMcreate(11, (object)this, "getActiveMLB");
+		throw OMErrors.OMcreate(11, this, "getActiveMLB");
 	}
 	
 	private void parseResp()
@@ -396,11 +396,11 @@ namespace com.prideren.omne.om
 			{
 				if (PRI_oRespMsg.OMgetNumberOfFields() != 0)
 				{
-					if (PRI_oRespMsg.OMgetFieldCount((int)OMNM.OM_NM_VALUE) > 0)
+					if (PRI_oRespMsg.OMgetFieldCount(OMNM.OM_NM_VALUE) > 0)
 					{
-						oTmp = PRI_oRespMsg.OMgetDataItem((int)OMNM.OM_NM_VALUE, 0);
+						oTmp = PRI_oRespMsg.OMgetDataItem(OMNM.OM_NM_VALUE, 0);
 						if (oTmp.OMgetCurLen() > 0)
-							throw OMErrors.OMcreate(OMErrors.ERR_NACK, (object)this, "parseResp");
+							throw OMErrors.OMcreate(OMErrors.ERR_NACK, this, "parseResp");
 						PRI_bFlag = true;
 						PRI_bDone = true;
 					}
@@ -411,7 +411,7 @@ namespace com.prideren.omne.om
 		}
 		catch (OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "parseResp");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "parseResp");
 		}
 	}
 
@@ -431,30 +431,30 @@ namespace com.prideren.omne.om
 			{
 				if (PRI_oRespMsg.OMgetNumberOfFields() != 0)
 				{
-					if (PRI_oRespMsg.OMgetFieldCount((int)OMNM.OM_NM_VALUE) > 0)
+					if (PRI_oRespMsg.OMgetFieldCount(OMNM.OM_NM_VALUE) > 0)
 					{
-						oTmp = PRI_oRespMsg.OMgetDataItem((int)OMNM.OM_NM_VALUE, 0);
+						oTmp = PRI_oRespMsg.OMgetDataItem(OMNM.OM_NM_VALUE, 0);
 						if (oTmp.OMgetCurLen() > 0)
-							throw OMErrors.OMcreate(OMErrors.ERR_NACK, (object)this, "parseResolveResp");
+							throw OMErrors.OMcreate(OMErrors.ERR_NACK, this, "parseResolveResp");
 						PRI_bDone = true;
 					}
 
-					if (PRI_oRespMsg.OMgetFieldCount((int)OMNM.OM_NM_OMSERVER_NAME) > 0)
+					if (PRI_oRespMsg.OMgetFieldCount(OMNM.OM_NM_OMSERVER_NAME) > 0)
 					{
-						sName = PRI_oRespMsg.OMgetDataString((int)OMNM.OM_NM_OMSERVER_NAME, 0);
+						sName = PRI_oRespMsg.OMgetDataString(OMNM.OM_NM_OMSERVER_NAME, 0);
 
 						if (sName.Length == 0)
-							throw OMErrors.OMcreate(OMErrors.ERR_FOUND, (object)this, "parseResolveResp");
+							throw OMErrors.OMcreate(OMErrors.ERR_FOUND, this, "parseResolveResp");
 
 						if (oAddr.OMgetName().CompareTo(sName) != 0)
-							throw OMErrors.OMcreate (OMErrors.ERR_NACK, (object)this, "parseResolveResp");
+							throw OMErrors.OMcreate (OMErrors.ERR_NACK, this, "parseResolveResp");
 					}
                     
-					if (PRI_oRespMsg.OMgetFieldCount((int)OMNM.OM_NM_DESTINATION) > 0)
+					if (PRI_oRespMsg.OMgetFieldCount(OMNM.OM_NM_DESTINATION) > 0)
 					{
-						sAddr = PRI_oRespMsg.OMgetDataString((int)OMNM.OM_NM_DESTINATION, 0);
+						sAddr = PRI_oRespMsg.OMgetDataString(OMNM.OM_NM_DESTINATION, 0);
 						if (sAddr.Length == 0)
-							throw OMErrors.OMcreate(OMErrors.ERR_FOUND, (object)this, "parseResolveResp");
+							throw OMErrors.OMcreate(OMErrors.ERR_FOUND, this, "parseResolveResp");
                         
 						tmpAddr = parseAddr(sAddr);
                         
@@ -463,7 +463,7 @@ namespace com.prideren.omne.om
 						else if(tmpAddr.OMgetType() == OMAddress.OM_ADDR_HOST_PORT)
 							oAddr.OMsetHost(tmpAddr.OMgetHost());
 						else
-							throw OMErrors.OMcreate (OMErrors.ERR_NACK, (object)this, "parseResolveResp");
+							throw OMErrors.OMcreate (OMErrors.ERR_NACK, this, "parseResolveResp");
                         
 						oAddr.OMsetPort(tmpAddr.OMgetPort());
 						PRI_bFlag = true;
@@ -475,7 +475,7 @@ namespace com.prideren.omne.om
 		}
 		catch (OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "parseResolveResp");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "parseResolveResp");
 		}
 	}
 
@@ -493,20 +493,20 @@ namespace com.prideren.omne.om
 			{
 				if (PRI_oRespMsg.OMgetNumberOfFields() != 0)
 				{
-					if (PRI_oRespMsg.OMgetFieldCount((int)OMNM.OM_NM_VALUE) > 0)
+					if (PRI_oRespMsg.OMgetFieldCount(OMNM.OM_NM_VALUE) > 0)
 					{
-						oTmp = PRI_oRespMsg.OMgetDataItem((int)OMNM.OM_NM_VALUE, 0);
+						oTmp = PRI_oRespMsg.OMgetDataItem(OMNM.OM_NM_VALUE, 0);
 						if (oTmp.OMgetCurLen() > 0)
-							throw OMErrors.OMcreate(OMErrors.ERR_NACK, (object)this, "parseDomainResp");
+							throw OMErrors.OMcreate(OMErrors.ERR_NACK, this, "parseDomainResp");
 						PRI_bDone = true;
 					}
                     
-					if (PRI_oRespMsg.OMgetFieldCount((int)OMNM.OM_NM_DESTINATION) > 0)
+					if (PRI_oRespMsg.OMgetFieldCount(OMNM.OM_NM_DESTINATION) > 0)
 					{
-						sAddr = PRI_oRespMsg.OMgetDataString((int)OMNM.OM_NM_DESTINATION, 0);
+						sAddr = PRI_oRespMsg.OMgetDataString(OMNM.OM_NM_DESTINATION, 0);
 
 						if (sAddr.Length == 0)
-							throw OMErrors.OMcreate(OMErrors.ERR_FOUND, (object)this, "parseDomainResp");
+							throw OMErrors.OMcreate(OMErrors.ERR_FOUND, this, "parseDomainResp");
 
 						oMLBList.Add (sAddr);
 
@@ -519,7 +519,7 @@ namespace com.prideren.omne.om
 		}
 		catch (OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "parseDomainResp");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "parseDomainResp");
 		}
 	}
 
@@ -530,13 +530,13 @@ namespace com.prideren.omne.om
 		try
 		{
 			if ((oRespMsg = PRI_oMLBStream.OMgetMessage()) == null)
-				throw OMErrors.OMcreate(1001, (object)this, "recvMLBResponse");
+				throw OMErrors.OMcreate(1001, this, "recvMLBResponse");
 
 			PRI_oRespMsg = new OMNM(oRespMsg);
 		}
 		catch(OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "recvMLBResponse");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "recvMLBResponse");
 		}
 	}
 
@@ -547,13 +547,13 @@ namespace com.prideren.omne.om
 		try
 		{
 			if ((oRespMsg = PRI_oDMNStream.OMgetMessage()) == null)
-				throw OMErrors.OMcreate(1001, (object)this, "recvDMNResponse");
+				throw OMErrors.OMcreate(1001, this, "recvDMNResponse");
 
 			PRI_oRespMsg = new OMNM(oRespMsg);
 		}
 		catch(OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "recvDMNResponse");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "recvDMNResponse");
 		}
 	}
 
@@ -564,8 +564,8 @@ namespace com.prideren.omne.om
 			OMNM oMsg = new OMNM();
 			OMMessage oReqMsg;
 
-			oMsg.OMaddData((int)OMNM.OM_NM_TYPE, MLB_DELETE_REQUEST);
-			oMsg.OMaddData((int)OMNM.OM_NM_OMSERVER_NAME, sDeviceName);
+			oMsg.OMaddData(OMNM.OM_NM_TYPE, MLB_DELETE_REQUEST);
+			oMsg.OMaddData(OMNM.OM_NM_OMSERVER_NAME, sDeviceName);
             
 			oReqMsg = oMsg.OMwriteMsg();
 
@@ -573,7 +573,7 @@ namespace com.prideren.omne.om
 		}
 		catch(OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "sendDeleteReq");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "sendDeleteReq");
 		}
 	}
 
@@ -584,9 +584,9 @@ namespace com.prideren.omne.om
 			OMNM oReqMsg = new OMNM();
 			OMMessage oMsg;
 
-			oReqMsg.OMaddData((int)OMNM.OM_NM_TYPE, MLB_UPDATE_REQUEST);
-			oReqMsg.OMaddData((int)OMNM.OM_NM_OMSERVER_NAME, sDeviceName);
-			oReqMsg.OMaddData((int)OMNM.OM_NM_DESTINATION, sAddress);
+			oReqMsg.OMaddData(OMNM.OM_NM_TYPE, MLB_UPDATE_REQUEST);
+			oReqMsg.OMaddData(OMNM.OM_NM_OMSERVER_NAME, sDeviceName);
+			oReqMsg.OMaddData(OMNM.OM_NM_DESTINATION, sAddress);
 
 			oMsg = oReqMsg.OMwriteMsg();
 
@@ -594,7 +594,7 @@ namespace com.prideren.omne.om
 		}
 		catch(OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "sendUpdateReq");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "sendUpdateReq");
 		}
 	}
 
@@ -605,15 +605,15 @@ namespace com.prideren.omne.om
 			OMNM oMsg = new OMNM();
 			OMMessage oReqMsg;
 
-			oMsg.OMaddData ((int)OMNM.OM_NM_TYPE, MLB_RESOLVE_REQUEST);
-			oMsg.OMaddData ((int)OMNM.OM_NM_OMSERVER_NAME, sAddr);
+			oMsg.OMaddData (OMNM.OM_NM_TYPE, MLB_RESOLVE_REQUEST);
+			oMsg.OMaddData (OMNM.OM_NM_OMSERVER_NAME, sAddr);
 
 			oReqMsg = oMsg.OMwriteMsg();
 			PRI_oMLBStream.OMputMessage (oReqMsg);
 		}
 		catch(OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "sendResolveReq");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "sendResolveReq");
 		}
 	}
 
@@ -624,8 +624,8 @@ namespace com.prideren.omne.om
 			OMNM oMsg = new OMNM();
 			OMMessage oReqMsg;
 
-			oMsg.OMaddData ((int)OMNM.OM_NM_TYPE, DMN_LIST_REQUEST);
-			oMsg.OMaddData ((int) OMNM.OM_NM_DOMAIN, sDomain);
+			oMsg.OMaddData (OMNM.OM_NM_TYPE, DMN_LIST_REQUEST);
+			oMsg.OMaddData (OMNM.OM_NM_DOMAIN, sDomain);
 
 			oReqMsg = oMsg.OMwriteMsg ();
 
@@ -633,7 +633,7 @@ namespace com.prideren.omne.om
 		}
 		catch (OMException e)
 		{
-			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "sendDomainReq");
+			throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "sendDomainReq");
 		}
 	}
 
@@ -648,7 +648,7 @@ namespace com.prideren.omne.om
 			tmpAddr2 = parseType (tmpAddr1.OMgetName());
                     
 			if (tmpAddr2.OMgetType() != OMAddress.OM_ADDR_LOCAL)
-				throw OMErrors.OMcreate(6, (object)"OMResolver", "parseAddr");
+				throw OMErrors.OMcreate(6, "OMResolver", "parseAddr");
                     
 			tmpAddr2.OMsetDomain (tmpAddr1.OMgetDomain());
 			tmpAddr2.OMsetType (OMAddress.OM_ADDR_REMOTE);
@@ -806,10 +806,10 @@ namespace com.prideren.omne.om
     private void updateMLB(String sDomainName, String sDeviceName, String sHostName, int iPort)
 	{
 		if (sDeviceName == null || sHostName == null || sDomainName == null)
-			throw OMErrors.OMcreate(11, (Object) this, "OMupdateMLB");
+			throw OMErrors.OMcreate(11, this, "OMupdateMLB");
 
 		if (iPort < OMnlayer.OM_MIN_PORT || iPort > OMnlayer.OM_MAX_PORT)
-			throw OMErrors.OMcreate(6, (Object) this, "OMupdateMLB");
+			throw OMErrors.OMcreate(6, this, "OMupdateMLB");
 
 		try
 		{
@@ -825,7 +825,7 @@ namespace com.prideren.omne.om
 			}
 
 			if (!PRI_bFlag)
-				throw OMErrors.OMcreate(OMErrors.ERR_FOUND, (object)this, "OMupdateMLB");
+				throw OMErrors.OMcreate(OMErrors.ERR_FOUND, this, "OMupdateMLB");
 		}
 		catch (OMException e)
 		{
@@ -843,7 +843,7 @@ namespace com.prideren.omne.om
     private void deleteFromMLB(String sDomainName, String sDeviceName)
 	{
 	    if (sDeviceName == null || sDomainName == null)
-			throw OMErrors.OMcreate(11, (Object) this, "OMdeletFromMLB");
+			throw OMErrors.OMcreate(11, this, "OMdeletFromMLB");
 
 		try
 		{
@@ -860,7 +860,7 @@ namespace com.prideren.omne.om
 			}
 
 			if (!PRI_bFlag)
-				throw OMErrors.OMcreate(OMErrors.ERR_FOUND, (object)this, "OMdeleteFromMLB");
+				throw OMErrors.OMcreate(OMErrors.ERR_FOUND, this, "OMdeleteFromMLB");
 		}
 		catch (OMException e)
 		{

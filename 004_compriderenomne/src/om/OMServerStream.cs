@@ -20,7 +20,7 @@ namespace com.prideren.omne.om
 		public OMServerStream (Socket oSock, String sName)
 		{
 			if (oSock == null)
-				throw OMErrors.OMcreate(11, (object)this, "OMServerStream");
+				throw OMErrors.OMcreate(11, this, "OMServerStream");
 
 			this.initServerStream(oSock, null, sName, OMnlayer.OM_AUTH_FLAG_NO_CREDIT_CHECK);
 
@@ -46,20 +46,20 @@ namespace com.prideren.omne.om
 			String sName, int iAuthFlag)
 		{
 			if (sName == null)
-				throw OMErrors.OMcreate(11, (object)this, "OMServerStream");
+				throw OMErrors.OMcreate(11, this, "OMServerStream");
 			
 			switch (iAuthFlag)
 			{
 				case OMnlayer.OM_AUTH_FLAG: // Normal Auth Check
 				case OMnlayer.OM_AUTH_FLAG_AND_CREDIT: // And RelayServerDevice, so we can't be the catchall, return the address.
 					if (asAuthNames == null || asAuthNames.Length == 0)
-						throw OMErrors.OMcreate(11, (object)this, "OMServerStream");
+						throw OMErrors.OMcreate(11, this, "OMServerStream");
 					break;
 				case OMnlayer.OM_AUTH_FLAG_NO_CREDIT_CHECK: // the catch-all, don't look at the authentication.
 					initServerStream(oSock, asAuthNames, sName, iAuthFlag);
 					return;
 				default:
-					throw OMErrors.OMcreate(6, (object)this, "OMServerStream");
+					throw OMErrors.OMcreate(6, this, "OMServerStream");
 			}
 
 			initServerStream(oSock, asAuthNames, sName, iAuthFlag);
@@ -82,7 +82,7 @@ namespace com.prideren.omne.om
             }
             catch (System.IO.IOException e)
             {
-                throw OMErrors.OMcreate(1001, (object)this, "OMcloseStream");
+                throw OMErrors.OMcreate(1001, this, "OMcloseStream");
             }
 		}
 
@@ -150,26 +150,26 @@ namespace com.prideren.omne.om
 					{
 						OMputMessage(OMMisc.OMcreateAuthResponse(false));
 						extinguish();
-						throw OMErrors.OMcreate(OMErrors.ERR_AUTH_FAILED, (object)this, "initServerStream");
+						throw OMErrors.OMcreate(OMErrors.ERR_AUTH_FAILED, this, "initServerStream");
 					}
 				}
 			}
             catch (System.ArgumentException e)
             {
                 extinguish();
-                throw OMErrors.OMcreate(1001, (object)this, "initServerStream");
+                throw OMErrors.OMcreate(1001, this, "initServerStream");
         	}
 			catch(System.IO.IOException e)
 			{
                 extinguish();
-                throw OMErrors.OMcreate(1001, (object)this, "initServerStream");
+                throw OMErrors.OMcreate(1001, this, "initServerStream");
 			}
             catch(OMException e)
             {
                 if (e.OMgetFirstError() == OMErrors.ERR_AUTH_FAILED && PRO_oSocket != null)
                     OMputMessage(OMMisc.OMcreateAuthResponse(false));
                 extinguish();
-                throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, (object)this, "initServerStream");
+                throw OMErrors.OMappend(e, OMErrors.ERR_SRVR_ERR, this, "initServerStream");
             }
         }
 		

@@ -360,7 +360,7 @@ namespace com.prideren.omne.om
         {
             int iNum;
             int iTmpNum;
-            if (((int)((ICollection)PRI_oFreeList).Count) < 1)
+            if (PRI_oFreeList.Count < 1)
             {
                 iNum = PRI_oNextNum;
                 PRI_oInUseList.Add(PRI_oNextNum);
@@ -368,8 +368,8 @@ namespace com.prideren.omne.om
             }
             else
             {
-                iTmpNum = (int)PRI_oFreeList[((int)((ICollection)PRI_oFreeList).Count) - 1];
-                PRI_oFreeList.RemoveAt(((int)((ICollection)PRI_oFreeList).Count) - 1);
+                iTmpNum = (int)PRI_oFreeList[PRI_oFreeList.Count - 1];
+                PRI_oFreeList.RemoveAt(PRI_oFreeList.Count - 1);
                 PRI_oInUseList.Add(iTmpNum);
                 iNum = iTmpNum;
             }

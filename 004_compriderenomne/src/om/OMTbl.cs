@@ -397,7 +397,7 @@ namespace com.prideren.omne.om
 			byte[] ayMsg = oMsg.OMgetData();
 			for (int i = 0; i < 4; i++)
 			{
-				ayTmp[i] = (byte) ayMsg[iOffset + i];
+				ayTmp[i] = ayMsg[iOffset + i];
 			}
 			lRow = OMMisc.OMconvertBytesToUInt(ayTmp);
 			iOffset += 4;
@@ -409,7 +409,7 @@ namespace com.prideren.omne.om
 				}
 				for (int i = 0; i < 4; i++)
 				{
-					ayTmp[i] = (byte) ayMsg[iOffset + i];
+					ayTmp[i] = ayMsg[iOffset + i];
 				}
 				lCol = OMMisc.OMconvertBytesToUInt(ayTmp);
 				iOffset += 4;
@@ -420,7 +420,7 @@ namespace com.prideren.omne.om
 				}
 				for (int i = 0; i < 4; i++)
 				{
-					ayTmp[i] = (byte) ayMsg[iOffset + i];
+					ayTmp[i] = ayMsg[iOffset + i];
 				}
 				lLen = OMMisc.OMconvertBytesToUInt(ayTmp);
 				iOffset += 4;
