@@ -4624,11 +4624,7 @@ public class OMNEVerse : OMPrimal, OMNotifier
 
     public virtual Object OMfetchObject(String sKey)
     {
-        Object oObj = null;
-
-        oObj = PRO_oObjectStore[sKey];
-
-        return oObj;
+        return PRO_oObjectStore[sKey];
     }
 
     /**

@@ -571,8 +571,7 @@ namespace com.prideren.omne.om
       //]
       public virtual System.Collections.IList OMgetFieldList()
       {
-         System.Collections.IList oReturn = PRO_oStore.OMgetKeyList();
-         return oReturn;
+         return PRO_oStore.OMgetKeyList();
       }
 
       //[

@@ -181,9 +181,8 @@ namespace com.prideren.omne.pages
 			
 			//Gather up the values we will use for information.
 			oData.Append(" Device name : " + oDvInfo.OMgetDeviceName());
-			System.String tempAux = oDvInfo.OMgetAka();
-			shortVal = tempAux;
-			if (tempAux != null && shortVal.Length != 0)
+			shortVal = oDvInfo.OMgetAka();
+			if (shortVal != null && shortVal.Length != 0)
 			{
 				oData.Append(" (" + shortVal + ")\n");
 			}
