@@ -50,7 +50,7 @@ public class salvager_callback : OMStdTimerCB
 {
     public override void OMcall(String sDeviceName, Object oContext)
     {
-        String sClient = PRO_oVerse.OMgetDeviceInState(sDeviceName, 8, 1, false).OMgetRelatedDevice();
+        String sClient = PRO_oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.TIMER_DEVICE, false).OMgetRelatedDevice();
 
         try
         {
@@ -158,7 +158,7 @@ public class redirect_stream_callback : OMStdStreamCB
     /// </summary>
     protected internal virtual String related(String sDeviceName)
     {
-        return PRO_oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false).OMgetRelatedDevice();
+        return PRO_oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false).OMgetRelatedDevice();
     }
 }
 

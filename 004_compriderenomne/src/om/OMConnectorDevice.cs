@@ -234,10 +234,10 @@ namespace com.prideren.omne.om
 			{
 				OMServerStream		oStream = null;
 
-				if( PRO_iProtocol == 17 )
-					oStream = PRO_oConnector.OMgetServer( 8 );
-				else if( PRO_iProtocol == 18 )
-					oStream = PRO_oConnector.OMgetTnlServer( 8 );
+				if( PRO_iProtocol == OMTags.OS_PROTOCOL )
+					oStream = PRO_oConnector.OMgetServer( OMTags.AUTHENTICATE_BY_NAME_OR_ADDR );
+				else if( PRO_iProtocol == OMTags.HTTP_TNL_PROTOCOL )
+					oStream = PRO_oConnector.OMgetTnlServer( OMTags.AUTHENTICATE_BY_NAME_OR_ADDR );
 
 				return oStream;
 			}

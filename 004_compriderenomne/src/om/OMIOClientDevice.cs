@@ -260,13 +260,13 @@ namespace com.prideren.omne.om
 					{
 						PRO_oClientStream = new OMClientStream(sMachine, 
 							oAddr.OMgetPort(), sProxyMachine, iProxyPort, sName,  oAddr.OMgetName(),
-							6);
+							OMTags.AUTHENTICATE);
 					}
 					else if (iProtocol == OMMisc.OM_NDP)
 					{
 						PRO_oClientStream = new OMTnlClientStream(sMachine, 
                             oAddr.OMgetPort(), sName, oAddr.OMgetName(),
-							6);
+							OMTags.AUTHENTICATE);
 					}
 
 					PRO_oOutputDevice = new OMOutputDevice(sName, PRO_oOutputStatus,

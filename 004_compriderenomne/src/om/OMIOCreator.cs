@@ -66,13 +66,13 @@ namespace com.prideren.omne.om {
 				{
 					PRI_oClientStream = new OMClientStream(PRI_sMachine,
 						 PRI_oAddr.OMgetPort(), PRI_sProxyMachine, PRI_iProxyPort, PRI_sName,
-						 PRI_oAddr.OMgetName(), 6);
+						 PRI_oAddr.OMgetName(), OMTags.AUTHENTICATE);
 				}
 				else if (PRI_iProtocol == OMMisc.OM_NDP)
 				{
 					PRI_oClientStream = new OMTnlClientStream(PRI_sMachine,
 						PRI_oAddr.OMgetPort(), PRI_sName, PRI_oAddr.OMgetName(),
-						6);
+						OMTags.AUTHENTICATE);
 				}
 				PRI_oOutputDevice = new OMOutputDevice(PRI_sName, PRI_oOutputStatus,
 					PRI_oClientStream, PRI_oController, PRI_oDeviceInfo, PRI_oLock,

@@ -36,14 +36,14 @@ namespace com.prideren.omne.om
             // in_buf_size from env
             string sSize;
             int iBufSize;
-            if ((sSize = OMMisc.OMgetEnv("MML_INIT_INBUF_SIZE")) != null)
+            if ((sSize = OMMisc.OMgetEnv(OMTags.INPUT_BUFFER_SIZE)) != null)
             {
                 iBufSize = System.Convert.ToInt32(sSize);
             }
-            else { iBufSize = 8192; }
+            else { iBufSize = OMTags.DEFAULT_BUFFER_SIZE; }
 
             if (oStream == null)
-            { throw OMErrors.OMcreate(11, this, "initInputDevice"); }
+            { throw OMErrors.OMcreate(OMErrors.NULL_POINTER, this, "initInputDevice"); }
             PRO_oStream = oStream;
             PRO_oIdleBuffer = new OMByteBuffer(iBufSize);
             PRO_oBuffer = PRO_oIdleBuffer;
@@ -145,7 +145,7 @@ namespace com.prideren.omne.om
                 {
                     return;
                 }
-                throw OMErrors.OMcreate(1001, this, "OMrun");
+                throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMrun");
             }
 
             PRO_oBuffer = oMsg.OMgetBuffer();

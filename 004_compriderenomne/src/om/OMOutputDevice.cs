@@ -33,11 +33,11 @@ namespace com.prideren.omne.om
             // out_buf_size from env
             string sSize;
             int iBufSize;
-            if ((sSize = OMMisc.OMgetEnv("MML_INIT_OUTBUF_SIZE")) != null)
+            if ((sSize = OMMisc.OMgetEnv(OMTags.OUTPUT_BUFFER_SIZE)) != null)
             {
                 iBufSize = System.Convert.ToInt32(sSize);
             }
-            else { iBufSize = 8192; }
+            else { iBufSize = OMTags.DEFAULT_BUFFER_SIZE; }
 
             setStream(oStream);       // can't be null
             PRO_bDeferClose = false; // by default, call if needed, close per req/sec

@@ -33,7 +33,7 @@ namespace com.prideren.omne.om
 		{
 			if (oMsg == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMaddToQueue");
+				throw OMErrors.OMcreate(OMErrors.NULL_POINTER, this, "OMaddToQueue");
 			}
 			lock (PRO_oTrigger)
 			{
@@ -82,7 +82,7 @@ namespace com.prideren.omne.om
 			OMQueueDeviceInfo oDeviceInfo;
 			if ((oDeviceInfo = (OMQueueDeviceInfo) OMgetDeviceInfo()) != null)
 			{
-				oDeviceInfo.OMsetState(3);
+				oDeviceInfo.OMsetState(OMStatus.DEVICE_OPEN_IN_PROGRESS);
 
 				OMOpenCloseCallback oUserCallBack = oDeviceInfo.OMgetFinishOpen();
 				PRO_oEx = null;
@@ -98,15 +98,15 @@ namespace com.prideren.omne.om
 					}
 					catch (System.Exception e)
 					{
-						PRO_oEx = OMErrors.OMcreate(1009, this, "Exception : " + e);
+						PRO_oEx = OMErrors.OMcreate(OMErrors.RUNTIME_ERROR, this, "Exception : " + e);
 					}
 					finally
 					{
 						if (PRO_oEx != null)
 						{
-							oDeviceInfo.OMsetState(2);
+							oDeviceInfo.OMsetState(OMStatus.DEVICE_CLOSED);
 							doSignal();
-							throw OMErrors.OMcreate(1004, this, "doOpen");
+							throw OMErrors.OMcreate(OMErrors.CREATE_ERROR, this, "doOpen");
 						}
 					}
 				}
@@ -114,7 +114,7 @@ namespace com.prideren.omne.om
 				oDeviceInfo.OMsetDeviceMeters(OMgetDeviceMeters());
 				oDeviceInfo.OMsetStatus(OMgetStatus());
 				oDeviceInfo.OMincOpenCount();
-				oDeviceInfo.OMsetState(5);
+				oDeviceInfo.OMsetState(OMStatus.DEVICE_OPEN);
 			}
 		}
 
@@ -133,7 +133,7 @@ namespace com.prideren.omne.om
 
 			if ((oDeviceInfo = (OMQueueDeviceInfo) OMgetDeviceInfo()) != null)
 			{
-				oDeviceInfo.OMsetState(7);
+				oDeviceInfo.OMsetState(OMStatus.DEVICE_CLOSE_IN_PROGRESS);
 				OMOpenCloseCallback oUserCallback = oDeviceInfo.OMgetStartClose();
 				if (oUserCallback != null)
 				{
@@ -147,13 +147,13 @@ namespace com.prideren.omne.om
 					}
 					catch (System.Exception e)
 					{
-						oCallEx = OMErrors.OMcreate(1009, this, "Exception : " + e);
+						oCallEx = OMErrors.OMcreate(OMErrors.RUNTIME_ERROR, this, "Exception : " + e);
 					}
 				}
 				oDeviceInfo.OMincCloseCount();
 				oDeviceInfo.OMsetDevice(null);
 				oDeviceInfo.OMsetDeviceMeters(null);
-				oDeviceInfo.OMsetState(2);
+				oDeviceInfo.OMsetState(OMStatus.DEVICE_CLOSED);
 			}
 
 			// wake the queue thread so that it can end

@@ -263,13 +263,13 @@ namespace com.prideren.omne.om
 			System.String sEnv;
 			int iInitSize;
 
-			if ((sEnv = com.prideren.omne.om.OMMisc.OMgetEnv("MML_INIT_INBUF_SIZE")) != null)
+			if ((sEnv = com.prideren.omne.om.OMMisc.OMgetEnv(OMTags.INPUT_BUFFER_SIZE)) != null)
 			{
 				iInitSize = System.Convert.ToInt32(sEnv);
 			}
 			else // does not have envvar set
 			 {
-				iInitSize = 8192;
+				iInitSize = OMTags.DEFAULT_BUFFER_SIZE;
 			 } // does not have envvar set
 
 			PRO_oMeters = new OMStreamMeters();

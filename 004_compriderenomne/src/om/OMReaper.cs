@@ -108,12 +108,12 @@ namespace com.prideren.omne.om
 				{
 					oDvInfo = (OMDeviceInfo) oIter.Current;
 
-					if ((oDvInfo.OMgetType() != 2) || !oDvInfo.OMgetRecoveryFlag())
+					if ((oDvInfo.OMgetType() != OMDeviceInfo.IO_DEVICE) || !oDvInfo.OMgetRecoveryFlag())
 						continue;
 
 					oInfo = (OMIODeviceInfo) oDvInfo;
 
-					if (oInfo.OMgetIOType() == 1)
+					if (oInfo.OMgetIOType() == OMIODeviceInfo.CLIENT_TYPE)
 					{
 						try
 						{

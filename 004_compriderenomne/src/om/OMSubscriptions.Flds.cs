@@ -32,7 +32,7 @@ namespace com.prideren.omne.om
             OMField oFld = (OMField)PRI_oNumToFld[iNum];
             if (oFld == null)
             {
-                throw OMErrors.OMcreate(1010, this, "removeFld");
+                throw OMErrors.OMcreate(OMErrors.INTERNAL_ERROR, this, "removeFld");
             }
             FldInfo oFldInfo = (FldInfo)PRI_oFldToNum[oFld];
             if (--oFldInfo.iSubscribers > 0)

@@ -28,7 +28,7 @@ namespace com.prideren.omne.pages
 			{
 				sDeviceName = sCurDevice;
 			}
-			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
+			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false)) == null)
 			{
 				throw OMErrors.OMcreate(OM_ERR_DV_NOT_IN_LIST, this, GetType().Name);
 			}
@@ -130,7 +130,7 @@ namespace com.prideren.omne.pages
 		public override void OMrunPage(OMNEVerse oVerse, String sCurDevice,
 		OMNM oReadNM, OMMessage oWriteMsg, String sLang)
 		{
-			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(getParam(oReadNM, DI_DEVICE_NAME), 8, 6, false);
+			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(getParam(oReadNM, DI_DEVICE_NAME), OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false);
 
 			if (oDvInfo == null)
 			{
@@ -159,7 +159,7 @@ namespace com.prideren.omne.pages
 			OMStdCB		oStdCB = null;
 			OMNM		oSndNM = null;
 
-			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
+			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false)) == null)
 			{
 				throw OMErrors.OMcreate(OM_ERR_DV_NOT_IN_LIST, this, "unset_device_enc");
 			}
@@ -334,7 +334,7 @@ namespace com.prideren.omne.pages
 		OMNM oReadNM, OMMessage oWriteMsg, String sLang)
 		{
 			String sName = getParam(oReadNM, DI_DEVICE_NAME);
-			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(sName, 8, 6, false);
+			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(sName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false);
 
 			if (oDvInfo == null)
 			{

@@ -11,7 +11,7 @@ namespace com.prideren.omne.pages
 
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
-            oVerse.OMaddCallbackEnc(this.getParam(oReadNM, 0x271d));
+            oVerse.OMaddCallbackEnc(this.getParam(oReadNM, OMFieldIds.MNM_ENC_NAME));
         }
     }
 }

@@ -39,22 +39,22 @@ namespace com.prideren.omne.pages
             string  queue = "open_queue";
             string external = "open_external";
             long num = 0x0fa0L;
-            sDeviceName = this.getParam(oReadNM, 0x2710);
-            sDType = this.getParam(oReadNM, 0x2711);
-            sGroupName = this.getOptParam(oReadNM, 0x2971);
-            sDeviceCat = this.getOptParam(oReadNM, 0x278a);
-            sRelDevice = this.getOptParam(oReadNM, 0x2713);
-            sPhyDevice = this.getOptParam(oReadNM, 0x2737);
+            sDeviceName = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_NAME);
+            sDType = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_TYPE);
+            sGroupName = this.getOptParam(oReadNM, OMFieldIds.MNM_GROUP_NAME);
+            sDeviceCat = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_CATEGORY);
+            sRelDevice = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_RELATED_NAME);
+            sPhyDevice = this.getOptParam(oReadNM, OMFieldIds.MNM_PHYSICAL_DEVICE_NAME);
             if (sPhyDevice.Length == 0)
             {
                 sPhyDevice = sDeviceName;
             }
-            sOpenRtn = this.getParam(oReadNM, 0x2715);
-            sServiceRtn = this.getOptParam(oReadNM, 0x2716);
-            sFinOpenRtn = this.getOptParam(oReadNM, 0x2907);
-            sStartCloseRtn = this.getOptParam(oReadNM, 0x2908);
-            sFreq = this.getOptParam(oReadNM, 0x5dc0);
-            sReConnFreq = this.getOptParam(oReadNM, 0x5dc0, 1);
+            sOpenRtn = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_OPEN_ROUTINE_NAME);
+            sServiceRtn = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_SERVICE_ROUTINE_NAME);
+            sFinOpenRtn = this.getOptParam(oReadNM, OMFieldIds.MNM_FINISH_OPEN_ROUTINE_NAME);
+            sStartCloseRtn = this.getOptParam(oReadNM, OMFieldIds.MNM_START_CLOSE_ROUTINE_NAME);
+            sFreq = this.getOptParam(oReadNM, OMFieldIds.MNM_GENERIC_PARAMETER);
+            sReConnFreq = this.getOptParam(oReadNM, OMFieldIds.MNM_GENERIC_PARAMETER, 1);
             if (sDType.CompareTo("timer") == 0)
             {
                 if (sOpenRtn.CompareTo(timer) != 0)
@@ -65,7 +65,7 @@ namespace com.prideren.omne.pages
                 {
                     throw OMErrors.OMcreate(7, this, "add_device");
                 }
-                sReConnFreq = this.getParam(oReadNM, 0x271c);
+                sReConnFreq = this.getParam(oReadNM, OMFieldIds.MNM_TM_EXEC_FREQUENCY);
                 try
                 {
                     num = (long) (1000.0 * double.Parse(sReConnFreq));
@@ -108,7 +108,7 @@ namespace com.prideren.omne.pages
                     {
                         throw OMErrors.OMcreate(7, this, "add_device");
                     }
-                    sFreq = this.getOptParam(oReadNM, 0x2714);
+                    sFreq = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_RECOVER_FREQUENCY);
                     if (sFreq.Length > 0)
                     {
                         try

@@ -24,27 +24,27 @@ namespace com.prideren.omne.pages
             string sFinOpenRtn = "";
             string sStartCloseRtn = "";
             long num = 0x0fa0L;
-            sDeviceName = this.getParam(oReadNM, 0x2710);
-            sDType = this.getParam(oReadNM, 0x2711);
-            sRelDevice = this.getOptParam(oReadNM, 0x2713);
-            sPhyDevice = this.getOptParam(oReadNM, 0x2737);
+            sDeviceName = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_NAME);
+            sDType = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_TYPE);
+            sRelDevice = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_RELATED_NAME);
+            sPhyDevice = this.getOptParam(oReadNM, OMFieldIds.MNM_PHYSICAL_DEVICE_NAME);
             if (sPhyDevice.Length == 0)
             {
                 sPhyDevice = sDeviceName;
             }
-            sServiceRtn = this.getOptParam(oReadNM, 0x2716);
-            sAdminRtn = this.getOptParam(oReadNM, 0x2716, 1);
-            sFinOpenRtn = this.getOptParam(oReadNM, 0x2907);
-            sStartCloseRtn = this.getOptParam(oReadNM, 0x2908);
-            sCbkEnc = this.getOptParam(oReadNM, 0x271d);
-            sEncName = this.getOptParam(oReadNM, 0x271d, 1);
+            sServiceRtn = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_SERVICE_ROUTINE_NAME);
+            sAdminRtn = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_SERVICE_ROUTINE_NAME, 1);
+            sFinOpenRtn = this.getOptParam(oReadNM, OMFieldIds.MNM_FINISH_OPEN_ROUTINE_NAME);
+            sStartCloseRtn = this.getOptParam(oReadNM, OMFieldIds.MNM_START_CLOSE_ROUTINE_NAME);
+            sCbkEnc = this.getOptParam(oReadNM, OMFieldIds.MNM_ENC_NAME);
+            sEncName = this.getOptParam(oReadNM, OMFieldIds.MNM_ENC_NAME, 1);
             if (sDType.CompareTo("timer") == 0)
             {
                 if (sCbkEnc.Length == 0)
                 {
                     throw OMErrors.OMcreate(7, this, "add_device_int");
                 }
-                sFreq = this.getParam(oReadNM, 0x271c);
+                sFreq = this.getParam(oReadNM, OMFieldIds.MNM_TM_EXEC_FREQUENCY);
                 if ((num = long.Parse(sFreq)) <= 0L)
                 {
                     throw OMErrors.OMcreate(6, this, "add_device_int");
@@ -63,7 +63,7 @@ namespace com.prideren.omne.pages
                 {
                     throw OMErrors.OMcreate(6, this, "add_device_int");
                 }
-                sDIODevType = this.getParam(oReadNM, 0x7aa8);
+                sDIODevType = this.getParam(oReadNM, OMFieldIds.MNM_IO_TYPE);
                 if (sDIODevType.CompareTo("client") != 0 && sDIODevType.CompareTo("broadcast_client") != 0)
                 {
                     if (sDIODevType.CompareTo("input_file") != 0)
@@ -87,9 +87,9 @@ namespace com.prideren.omne.pages
                     {
                         throw OMErrors.OMcreate(7, this, "add_device_int");
                     }
-                    if (oReadNM.OMgetFieldCount(0x2714) > 0)
+                    if (oReadNM.OMgetFieldCount(OMFieldIds.MNM_DEVICE_RECOVER_FREQUENCY) > 0)
                     {
-                        sFreq = this.getParam(oReadNM, 0x2714);
+                        sFreq = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_RECOVER_FREQUENCY);
                         if ((num = long.Parse(sFreq)) <= 0L)
                         {
                             throw OMErrors.OMcreate(6, this, "add_device_int");

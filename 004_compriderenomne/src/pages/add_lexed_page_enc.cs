@@ -14,12 +14,12 @@ namespace com.prideren.omne.pages
         {
             string encName = null;
             OMNM onm = null;
-            encName = this.getParam(oReadNM, 0x271d);
+            encName = this.getParam(oReadNM, OMFieldIds.MNM_ENC_NAME);
             oVerse.OMaddLexedPageEnc(encName);
             if (sLang.CompareTo("english") == 0)
             {
                 onm = new OMNM();
-                onm.OMaddData(0x4e28, "(Lexed) Encyclopaedia " + encName + " has been added.\n");
+                onm.OMaddData(OMFieldIds.MNM_TEXT, "(Lexed) Encyclopaedia " + encName + " has been added.\n");
                 oWriteMsg.OMappendMsg(onm.OMwriteMsg());
             }
         }

@@ -11,8 +11,8 @@ namespace com.prideren.omne.pages
 
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
-            string encName = this.getParam(oReadNM, 0x271d);
-            string sPackage = this.getParam(oReadNM, 0xa411);
+            string encName = this.getParam(oReadNM, OMFieldIds.MNM_ENC_NAME);
+            string sPackage = this.getParam(oReadNM, OMFieldIds.MNM_PACKAGE);
             oVerse.OMgetEnc(encName).OMaddPackage(sPackage);
         }
     }

@@ -12,7 +12,7 @@ namespace com.prideren.omne.pages
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
             string encName = null;
-            encName = this.getParam(oReadNM, 0x271d);
+            encName = this.getParam(oReadNM, OMFieldIds.MNM_ENC_NAME);
             oVerse.OMaddPageEnc(encName);
         }
     }

@@ -21,11 +21,11 @@ namespace com.prideren.omne.pages
             string sIsFullyLexedStr = "";
             bool bLexed = false;
             bool bFullyQualified = false;
-            encName = this.getParam(oReadNM, 0x271d);
-            sLexRef = this.getParam(oReadNM, 0x2720);
-            sPage = this.getParam(oReadNM, 0x2721);
-            helpFmt = this.getOptParam(oReadNM, 0x2722);
-            sIsFullyLexedStr = this.getOptParam(oReadNM, 0xa412);
+            encName = this.getParam(oReadNM, OMFieldIds.MNM_ENC_NAME);
+            sLexRef = this.getParam(oReadNM, OMFieldIds.MNM_LEX_REF);
+            sPage = this.getParam(oReadNM, OMFieldIds.MNM_PAGE_ROUTINE_NAME);
+            helpFmt = this.getOptParam(oReadNM, OMFieldIds.MNM_HELP_FMT);
+            sIsFullyLexedStr = this.getOptParam(oReadNM, OMFieldIds.MNM_IS_FULLY_QUALIFIED);
             if (sIsFullyLexedStr.CompareTo("yes") == 0)
             {
                 bFullyQualified = true;

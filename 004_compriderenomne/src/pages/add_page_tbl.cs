@@ -13,8 +13,8 @@ namespace com.prideren.omne.pages
         public override void OMrunPage(OMNEVerse oVerse, string sCurDevice, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
         {
             OMLexedEnc oLexedEnc;
-            string encName = this.getParam(oReadNM, 0x271d);
-            string tblName = this.getParam(oReadNM, 0x2724);
+            string encName = this.getParam(oReadNM, OMFieldIds.MNM_ENC_NAME);
+            string tblName = this.getParam(oReadNM, OMFieldIds.MNM_TBL_NAME);
             try
             {
                 oLexedEnc = oVerse.OMgetLexedPageEnc(encName);

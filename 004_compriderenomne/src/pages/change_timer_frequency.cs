@@ -18,8 +18,8 @@ namespace com.prideren.omne.pages
             OMTimerDeviceInfo info2 = null;
             OMTimerDevice device = null;
             long num = 0L;
-            sDeviceName = this.getParam(oReadNM, 0x2710);
-            sFreq = this.getParam(oReadNM, 0x271c);
+            sDeviceName = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_NAME);
+            sFreq = this.getParam(oReadNM, OMFieldIds.MNM_TM_EXEC_FREQUENCY);
             try
             {
                 num = (long) (1000.0 * double.Parse(sFreq));
@@ -38,7 +38,7 @@ namespace com.prideren.omne.pages
             }
             info2 = (OMTimerDeviceInfo) info;
             info2.OMsetFrequency(num);
-            if (info2.OMgetState() == 2)
+            if (info2.OMgetState() == OMStatus.DEVICE_CLOSED)
             {
                 throw OMErrors.OMcreate(11, this, "change_timer_frequency");
             }

@@ -14,7 +14,7 @@ namespace com.prideren.omne.pages
             string sDeviceName = "";
             OMDeviceInfo info = null;
             OMIODeviceInfo info2 = null;
-            sDeviceName = this.getParam(oReadNM, 0x2710);
+            sDeviceName = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_NAME);
             if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
             {
                 throw OMErrors.OMcreate(7, this, "close_device");
@@ -22,42 +22,42 @@ namespace com.prideren.omne.pages
             int num = info.OMgetType();
             switch (num)
             {
-                case 1:
+                case OMDeviceInfo.TIMER_DEVICE:
                     oVerse.OMcloseTimer(sDeviceName);
                     return;
 
-                case 2:
+                case OMDeviceInfo.IO_DEVICE:
                     info2 = (OMIODeviceInfo)info;
                     num = info2.OMgetIOType();
                     switch (num)
                     {
-                        case 1:
+                        case OMIODeviceInfo.CLIENT_TYPE:
                             oVerse.OMcloseClient(sDeviceName);
                             return;
 
-                        case 2:
+                        case OMIODeviceInfo.SERVER_TYPE:
                             oVerse.OMcloseServer(sDeviceName);
                             return;
 
-                        case 3:
+                        case OMIODeviceInfo.INPUT_FILE_TYPE:
                             oVerse.OMcloseInputFile(sDeviceName);
                             return;
 
-                        case 4:
+                        case OMIODeviceInfo.OUTPUT_FILE_TYPE:
                             oVerse.OMcloseOutputFile(sDeviceName);
                             return;
                     }
                     return;
 
-                case 3:
+                case OMDeviceInfo.CONNECTOR_DEVICE:
                     oVerse.OMcloseConnector(sDeviceName);
                     return;
 
-                case 4:
+                case OMDeviceInfo.QUEUE_DEVICE:
                     oVerse.OMcloseQueue(sDeviceName);
                     return;
 
-                case 5:
+                case OMDeviceInfo.EXT_DEVICE:
                     oVerse.OMcloseExt(sDeviceName);
                     return;
             }
