@@ -28,7 +28,7 @@ namespace com.prideren.omne.om
 			: base(OMMisc.OM_INOUTDEV, sName, sName, oCallback, null, null)
         {
 
-            initIOClientDevice(sName, sName, null, oCallback, null, null, null, OMMisc.OM_BLOCKING_IO, OMMisc.OM_UDP);
+            initIOClientDevice(sName, sName, null, oCallback, null, null, null, OMMisc.OM_BLOCKING_IO, OMTags.OS_PROTOCOL);
         }
 
 		/// <summary>Creates a client device.
@@ -69,7 +69,7 @@ namespace com.prideren.omne.om
 		{
 
             initIOClientDevice(sName, sPhysicalName, null, oCallback, oFinishOpen,
-				oContext, oDeviceInfo, iBlocking, OMMisc.OM_UDP);
+				oContext, oDeviceInfo, iBlocking, OMTags.OS_PROTOCOL);
 		}
 
 		/// <summary>Creates a client device.
@@ -98,7 +98,7 @@ namespace com.prideren.omne.om
 		{
 
             initIOClientDevice(sName, sPhysicalName, null, oCallback, oFinishOpen,
-				oContext, oDeviceInfo, OMMisc.OM_NON_BLOCKING_IO, OMMisc.OM_UDP);
+				oContext, oDeviceInfo, OMMisc.OM_NON_BLOCKING_IO, OMTags.OS_PROTOCOL);
 		}
 
 		/// <summary>Creates a client device.
@@ -124,7 +124,7 @@ namespace com.prideren.omne.om
 		/// Verse.</param>
 		/// <param name="oDeviceInfo">The device's device info.</param>
 		/// <param name="iBlocking">OMMisc.OM_BLOCKING_IO or OMMisc.OM_NON_BLOCKING_IO.</param>
-		/// <param name="iProtocol">The protocol - OMMisc.OM_UDP or OMMisc.OM_NDP.</param>
+		/// <param name="iProtocol">The protocol - OMTags.OS_PROTOCOL or OMTags.HTTP_TNL_PROTOCOL.</param>
 
 		protected internal OMIOClientDevice(string sName, string sPhysicalName,
 			string sProxyAddr, OMStreamCallback oCallback, OMOpenCloseCallback
@@ -185,7 +185,7 @@ namespace com.prideren.omne.om
 				throw OMErrors.OMcreate(6, this, "OMIOClientDevice");
 			}
 
-			if (iProtocol != OMMisc.OM_UDP && iProtocol != OMMisc.OM_NDP)
+			if (iProtocol != OMTags.OS_PROTOCOL && iProtocol != OMTags.HTTP_TNL_PROTOCOL)
 			{
 				throw OMErrors.OMcreate(6, this, "OMIOClientDevice");
 			}
@@ -256,13 +256,13 @@ namespace com.prideren.omne.om
 					{
 						oDeviceInfo.OMsetState(3);
 					}
-                    if (iProtocol == OMMisc.OM_UDP)
+                    if (iProtocol == OMTags.OS_PROTOCOL)
 					{
 						PRO_oClientStream = new OMClientStream(sMachine, 
 							oAddr.OMgetPort(), sProxyMachine, iProxyPort, sName,  oAddr.OMgetName(),
 							OMTags.AUTHENTICATE);
 					}
-					else if (iProtocol == OMMisc.OM_NDP)
+					else if (iProtocol == OMTags.HTTP_TNL_PROTOCOL)
 					{
 						PRO_oClientStream = new OMTnlClientStream(sMachine, 
                             oAddr.OMgetPort(), sName, oAddr.OMgetName(),

@@ -62,13 +62,13 @@ namespace com.prideren.omne.om {
 					PRI_oDeviceInfo.OMsetState(3);
 				}
 
-				if (PRI_iProtocol == OMMisc.OM_UDP)
+				if (PRI_iProtocol == OMTags.OS_PROTOCOL)
 				{
 					PRI_oClientStream = new OMClientStream(PRI_sMachine,
 						 PRI_oAddr.OMgetPort(), PRI_sProxyMachine, PRI_iProxyPort, PRI_sName,
 						 PRI_oAddr.OMgetName(), OMTags.AUTHENTICATE);
 				}
-				else if (PRI_iProtocol == OMMisc.OM_NDP)
+				else if (PRI_iProtocol == OMTags.HTTP_TNL_PROTOCOL)
 				{
 					PRI_oClientStream = new OMTnlClientStream(PRI_sMachine,
 						PRI_oAddr.OMgetPort(), PRI_sName, PRI_oAddr.OMgetName(),

@@ -62,7 +62,7 @@ namespace com.prideren.omne.om
                 /* Bad device type */
                 throw OMErrors.OMcreate(OMConsts.OM_INVALID_VALUE, this, "OMIODeviceInfo");
             }
-            if (iProtocol != OMTags.STREAM_TCP && iProtocol != OMTags.STREAM_SSL)
+            if (iProtocol != OMTags.OS_PROTOCOL && iProtocol != OMTags.HTTP_TNL_PROTOCOL)
             {
                 throw OMErrors.OMcreate(OMConsts.OM_INVALID_VALUE, this, "OMIODeviceInfo");
             }

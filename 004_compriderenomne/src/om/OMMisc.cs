@@ -22,9 +22,6 @@ namespace com.prideren.omne.om
         /// <summary>Client open modes (OMTags.IO_BLOCKING_MODE, IO_NON_BLOCKING_MODE).</summary>
         public const int OM_BLOCKING_IO = OMTags.BLOCKING;
         public const int OM_NON_BLOCKING_IO = OMTags.NON_BLOCKING;
-        /// <summary>Client protocols: plain stream, HTTP tunnel (OMTags.IO_PROTOCOL_TCPNODELAY, IO_PROTOCOL_TCP).</summary>
-        public const int OM_UDP = OMTags.OS_PROTOCOL;
-        public const int OM_NDP = OMTags.HTTP_TNL_PROTOCOL;
 
         internal static ArrayList PRI_sProcGroup;
         internal static String PRI_sProcName;

@@ -1737,7 +1737,7 @@ public class OMNEVerse : OMPrimal, OMNotifier
 
     public virtual void OMaddTnlClient(String sName, String sPhysicalName, String sRelatedDevice, String sPageEnc, String sCallbackEnc, String sCallback, String sFinishOpen, String sStartClose, String sSalvager, long lFrequency, Object oContext)
     {
-        initAddClient(sName, sPhysicalName, null, sRelatedDevice, sPageEnc, sCallbackEnc, sCallback, sFinishOpen, sStartClose, null, sSalvager, lFrequency, oContext, false, OMTags.IO_PROTOCOL_TCP);
+        initAddClient(sName, sPhysicalName, null, sRelatedDevice, sPageEnc, sCallbackEnc, sCallback, sFinishOpen, sStartClose, null, sSalvager, lFrequency, oContext, false, OMTags.HTTP_TNL_PROTOCOL);
     }
 
     /**
@@ -1786,7 +1786,7 @@ public class OMNEVerse : OMPrimal, OMNotifier
 
     public virtual void OMaddBroadcastTnlClient(String sName, String sPhysicalName, String sRelatedDevice, String sPageEnc, String sCallbackEnc, String sCallback, String sFinishOpen, String sStartClose, String sSalvager, long lFrequency, Object oContext)
     {
-        initAddClient(sName, sPhysicalName, null, sRelatedDevice, sPageEnc, sCallbackEnc, sCallback, sFinishOpen, sStartClose, null, sSalvager, lFrequency, oContext, true, OMTags.IO_PROTOCOL_TCP);
+        initAddClient(sName, sPhysicalName, null, sRelatedDevice, sPageEnc, sCallbackEnc, sCallback, sFinishOpen, sStartClose, null, sSalvager, lFrequency, oContext, true, OMTags.HTTP_TNL_PROTOCOL);
     }
 
     /**
@@ -2077,7 +2077,7 @@ public class OMNEVerse : OMPrimal, OMNotifier
 
     public virtual void OMaddTnlConnector(String sName, String sPhysicalDevice, String sRelatedDevice, String sCallbackEnc, String sPageEnc, String sCnnctrCallback, String sAdminCallback, String sFinishOpen, String sStartClose, Object oContext)
     {
-        initAddConnector(sName, sPhysicalDevice, sRelatedDevice, sCallbackEnc, sPageEnc, sCnnctrCallback, sAdminCallback, sFinishOpen, sStartClose, oContext, false, OMTags.IO_PROTOCOL_TCP);
+        initAddConnector(sName, sPhysicalDevice, sRelatedDevice, sCallbackEnc, sPageEnc, sCnnctrCallback, sAdminCallback, sFinishOpen, sStartClose, oContext, false, OMTags.HTTP_TNL_PROTOCOL);
     }
 
     /**
@@ -2114,7 +2114,7 @@ public class OMNEVerse : OMPrimal, OMNotifier
 
     public virtual void OMaddBroadcastTnlConnector(String sName, String sPhysicalDevice, String sRelatedDevice, String sCallbackEnc, String sPageEnc, String sCnnctrCallback, String sAdminCallback, String sFinishOpen, String sStartClose, Object oContext)
     {
-        initAddConnector(sName, sPhysicalDevice, sRelatedDevice, sCallbackEnc, sPageEnc, sCnnctrCallback, sAdminCallback, sFinishOpen, sStartClose, oContext, true, OMTags.IO_PROTOCOL_TCP);
+        initAddConnector(sName, sPhysicalDevice, sRelatedDevice, sCallbackEnc, sPageEnc, sCnnctrCallback, sAdminCallback, sFinishOpen, sStartClose, oContext, true, OMTags.HTTP_TNL_PROTOCOL);
     }
 
     public virtual void OMaddOutputFile(String sName)

@@ -22,7 +22,7 @@ namespace com.prideren.omne.om
 			if (oSock == null)
 				throw OMErrors.OMcreate(11, this, "OMServerStream");
 
-			this.initServerStream(oSock, null, sName, OMnlayer.OM_AUTH_FLAG_NO_CREDIT_CHECK);
+			this.initServerStream(oSock, null, sName, OMTags.DO_NOT_AUTHENTICATE);
 
 			return;
 		}
@@ -51,11 +51,11 @@ namespace com.prideren.omne.om
 			switch (iAuthFlag)
 			{
 				case OMnlayer.OM_AUTH_FLAG: // Normal Auth Check
-				case OMnlayer.OM_AUTH_FLAG_AND_CREDIT: // And RelayServerDevice, so we can't be the catchall, return the address.
+				case OMTags.AUTHENTICATE_BY_NAME_OR_ADDR: // And RelayServerDevice, so we can't be the catchall, return the address.
 					if (asAuthNames == null || asAuthNames.Length == 0)
 						throw OMErrors.OMcreate(11, this, "OMServerStream");
 					break;
-				case OMnlayer.OM_AUTH_FLAG_NO_CREDIT_CHECK: // the catch-all, don't look at the authentication.
+				case OMTags.DO_NOT_AUTHENTICATE: // the catch-all, don't look at the authentication.
 					initServerStream(oSock, asAuthNames, sName, iAuthFlag);
 					return;
 				default:
@@ -121,9 +121,9 @@ namespace com.prideren.omne.om
                 iPort = plocal.Port;
 
 				//If this is OMclient be the catch all for anything that connects.
-				if (iAuthFlag != OMnlayer.OM_AUTH_FLAG_NO_CREDIT_CHECK)
+				if (iAuthFlag != OMTags.DO_NOT_AUTHENTICATE)
 				{
-					if (iAuthFlag == OMnlayer.OM_AUTH_FLAG_AND_CREDIT)
+					if (iAuthFlag == OMTags.AUTHENTICATE_BY_NAME_OR_ADDR)
 					{
 						int iStrCount = asAuthNames.Length;
                       

@@ -81,7 +81,7 @@ namespace com.prideren.omne.om
 
 				// we need to set the device state to ready so the subsystems don't try and
 				// reset it to an active state when the I/O devices are initialized.
-				oDeviceInfo.OMsetState(OMnlayer.OM_DEVICE_STATE_READY);
+				oDeviceInfo.OMsetState(OMStatus.DEVICE_OPEN_IN_PROGRESS);
 
 				PRO_oClientStream = new OMSslClientStream(sResolveAddr, oResolveAddress.OMgetPort(), 
 					sName, oResolveAddress.OMgetName(), OMnlayer.OM_RELAY_FLAG_PASS_NO_ENTITLEMENT_CHECK,

@@ -142,11 +142,8 @@ namespace com.prideren.omne.om
         public const int ENC_CALLBACK = OMEnc.CALLBACK_TYPE;
         public const int ENC_STD_PAGE = OMEnc.PAGE_TYPE;
 
-        // Protocols: OMMisc.OM_UDP/OM_NDP, OMConnectorDevice 17/18
+        // Protocol of the plain stream
         public const int IO_PROTOCOL_TCPNODELAY = OS_PROTOCOL;
-        public const int IO_PROTOCOL_TCP = HTTP_TNL_PROTOCOL;
-        public const int STREAM_TCP = OS_PROTOCOL;
-        public const int STREAM_SSL = HTTP_TNL_PROTOCOL;
         public const int IO_BLOCKING_MODE = BLOCKING;
         public const int IO_NON_BLOCKING_MODE = NON_BLOCKING;
         public const int FILE_INPUT = INPUT_TAG;

@@ -1,17 +1,13 @@
 namespace com.prideren.omne.om
 {
     /// <summary>
-    /// Network layer constants: server authentication flags (OMTags 7/8/9),
+    /// Network layer constants: authentication flags of the server and the SSL client,
     /// port range, client device type and states.
     /// </summary>
     public class OMnlayer
     {
         /// <summary>check the client's name against the server's names</summary>
         public const int OM_AUTH_FLAG = OMTags.AUTHENTICATE_BY_NAME;
-        /// <summary>as OM_AUTH_FLAG, also accepting host:port and ip:port of the server</summary>
-        public const int OM_AUTH_FLAG_AND_CREDIT = OMTags.AUTHENTICATE_BY_NAME_OR_ADDR;
-        /// <summary>no authentication exchange</summary>
-        public const int OM_AUTH_FLAG_NO_CREDIT_CHECK = OMTags.DO_NOT_AUTHENTICATE;
         /// <summary>client authentication flag of the SSL client (sends its name, as every client)</summary>
         public const int OM_RELAY_FLAG_PASS_NO_ENTITLEMENT_CHECK = OMTags.AUTHENTICATE;
 
@@ -19,7 +15,6 @@ namespace com.prideren.omne.om
         public const int OM_MAX_PORT = 65535;
 
         public const int OM_OBJ_TYPE_CLIENT = OMMisc.OM_INOUTDEV;
-        public const int OM_DEVICE_STATE_READY = OMStatus.DEVICE_OPEN_IN_PROGRESS;
         public const int OM_DEVICE_STATE_CLOSED = OMStatus.DEVICE_CLOSED;
     }
 
