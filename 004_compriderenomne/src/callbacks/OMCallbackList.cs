@@ -3,7 +3,7 @@ using com.prideren.omne.om;
 using com.prideren.omne.pages;
 
 // The callbacks OMNEVerse.setCallBackList registers that have no file
-// of their own, each written from its name and its twin.
+// of their own, one class per callback name.
 namespace com.prideren.omne.callbacks
 {
 

@@ -8,18 +8,18 @@ namespace com.prideren.omne.om
   /// </summary>
   public class OMError
   {
-    // null argument (OMField.OMsetData: NO_HANDLE_ERROR)
+    // null argument
     public const int ErrBAD_ARG			  = OMErrors.NO_HANDLE_ERROR;
     public const int NULL_PARAMETERS		  = OMErrors.NO_HANDLE_ERROR;
     public const int OM_NULL_POINTER		  = OMErrors.NO_HANDLE_ERROR;
 
-    // bad parameter (6 in the twin OMNM2)
+    // bad parameter
     public const int ErrBAD_PARAM		  = OMErrors.BAD_INPUT_ERROR;
     public const int ErrBAD_FIELD		  = OMErrors.BAD_INPUT_ERROR;
     public const int INVALID_INDEX		  = OMErrors.BAD_INPUT_ERROR;
     public const int OM_INVALID_OP		  = OMErrors.BAD_INPUT_ERROR;
 
-    // nothing there (7 in the twin OMNM2)
+    // nothing there
     public const int ErrBAD_BUFFER		  = OMErrors.NO_DATA_ERROR;
     public const int INVALID_KEY		  = OMErrors.NO_DATA_ERROR;
 

@@ -162,7 +162,7 @@ namespace com.prideren.omne.om
     // Other names of the codes above, so that OMgetErrorDesc describes them.
     //
 
-    // null argument or object (as the literal 11 throughout)
+    // null argument or object
     public const int NULL_POINTER			  = NO_HANDLE_ERROR;
     public const int NULL_INPUT				  = NO_HANDLE_ERROR;
 
@@ -174,7 +174,7 @@ namespace com.prideren.omne.om
     public const int WRONG_OBJECT			  = BAD_INPUT_ERROR;
     public const int page_param_type			  = BAD_INPUT_ERROR;
 
-    // not found (OMPage.getParam throws 7 for a missing parameter)
+    // not found
     public const int NO_SUCH_DEVICE			  = NO_DATA_ERROR;
     public const int COULD_NOT_FIND_DEVICE		  = NO_DATA_ERROR;
     public const int OM_ERR_NO_DEVICE			  = NO_DATA_ERROR;
@@ -184,10 +184,10 @@ namespace com.prideren.omne.om
     public const int ERR_FOUND				  = NO_DATA_ERROR;
     public const int page_param_bad			  = NO_DATA_ERROR;
 
-    // empty message given to OMNM (OMError.ErrBAD_BUFFER)
+    // empty message given to OMNM
     public const int last				  = OMError.ErrBAD_BUFFER;
 
-    // already in the asked state (as OMDevice enable/disable/OMclose)
+    // already in the asked state
     public const int ALREADY_EXIST			  = ALREADY_EXISTS_ERROR;
     public const int ALREADY_BROADCASTER		  = ALREADY_EXISTS_ERROR;
     public const int ALREADY_OPEN			  = ALREADY_EXISTS_ERROR;
@@ -195,15 +195,15 @@ namespace com.prideren.omne.om
     public const int ALREADY_DISABLED			  = ALREADY_EXISTS_ERROR;
     public const int ALREADY_CLOSED			  = ALREADY_EXISTS_ERROR;
 
-    // open or close under way (as OMDevice.OMclose)
+    // open or close under way
     public const int ALREADY_OPENING			  = IN_PROGRESS_ERROR;
     public const int ALREADY_CLOSING			  = IN_PROGRESS_ERROR;
 
-    // device still enabled or open (as OMIODevice.OMcloseIO)
+    // device still enabled or open
     public const int MUST_DISABLE			  = IN_USE_ERROR;
     public const int MUST_CLOSE				  = IN_USE_ERROR;
 
-    // device not open, so no output (as OMIODevice.checkDevice)
+    // device not open, so no output
     public const int DEVICE_NOT_OPEN			  = NO_HANDLE_ERROR;
     public const int CANNOT_SEND			  = NO_HANDLE_ERROR;
     public const int CANT_SEND				  = NO_HANDLE_ERROR;

@@ -20,8 +20,8 @@ namespace com.prideren.omne.om
             initInputDevice(sName, oStream, iPriority);
         }
 
-        /// <summary>bListen: "listen" of OMIOFileDevice.cs (false for a file,
-        /// true for a socket); every stream here is read the same way.</summary>
+        /// <summary>bListen: false for a file, true for a socket; every stream
+        /// here is read the same way.</summary>
         protected internal OMInputDevice(string sName, OMStreamCallback oCallback, object oContext, OMStatus oStatus,
                                          OMStream oStream, OMNotifier oController, OMDeviceInfo oDeviceInfo, OMRendezvous oLock,
                                          bool bListen, bool bLockClose)

@@ -95,7 +95,9 @@ namespace com.prideren.omne.om
 		 * names on the list the client will be disconnected.  If the client's authorization name
 		 * is OMclient.OM_VAR_NULL_AUTH_NAMES then this class assumes it is connecting to the appropriate
 		 * server and will send it's authorization names in the authorization response.
-		 * @param iAuthFlag Debug issues.
+		 * @param iAuthFlag How the client is authenticated: OMnlayer.OM_AUTH_FLAG checks its name against
+		 * vAuthNames, OMTags.AUTHENTICATE_BY_NAME_OR_ADDR also accepts this server's host:port and
+		 * ip:port, and OMTags.DO_NOT_AUTHENTICATE skips the exchange.
 		 * 
 		 */
 		protected internal virtual void initServerStream(Socket oSock, String[] asAuthNames,

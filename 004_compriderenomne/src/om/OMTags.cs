@@ -127,7 +127,7 @@ namespace com.prideren.omne.om
         public const int MASK_CONNECTOR = OMStatus.DEVICE_STATE_ANY;
         public const int STATE_OPENSERVERNEW = OMStatus.DEVICE_OPEN;
 
-        // Callback types (OMStdCB.OMgetType); 002 OmneChannel uses 4 (nm) and 5 (open/close)
+        // Callback types (OMStdCB.OMgetType)
         public const int TIMER_CALLBACK = 1;
         public const int STREAM_CALLBACK = 2;
         public const int CONNECTOR_CALLBACK = 3;

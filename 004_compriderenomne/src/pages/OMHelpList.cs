@@ -4,7 +4,8 @@ using com.prideren.omne.om;
 using com.prideren.omne.callbacks;
 
 // The pages OMNEVerse.setHelpList registers that have no file of their
-// own, each written from its name and its twin.
+// own, one class per page name, and the base of those that set or clear
+// one name of a device.
 namespace com.prideren.omne.pages
 {
 	/// <summary>
