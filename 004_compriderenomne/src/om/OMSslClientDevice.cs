@@ -79,7 +79,7 @@ namespace com.prideren.omne.om
 					sResolveAddr = oResolveAddress.OMgetAddress();
 				}
 
-				// we need to set the device state to ready so the subsystems don't try and
+				// we need to set the device state to open in progress so the subsystems don't try and
 				// reset it to an active state when the I/O devices are initialized.
 				oDeviceInfo.OMsetState(OMStatus.DEVICE_OPEN_IN_PROGRESS);
 
