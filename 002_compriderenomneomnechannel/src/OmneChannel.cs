@@ -992,7 +992,7 @@ namespace com.prideren.omne.omnechannel
                     throw OMErrors.OMcreate(11, this, "setEnc");
     
                 try {
-                    ((OMStdCB)PRO_oNmCB).OMsetPageEnc(PRO_oVerse.OMgetPageEncRef(sEnc));
+                    PRO_oNmCB.OMsetPageEnc(PRO_oVerse.OMgetPageEncRef(sEnc));
                 } catch (OMException e) {
                     throw OMErrors.OMappend(e, 1009, this, "setEnc");
                 }
@@ -1005,8 +1005,8 @@ namespace com.prideren.omne.omnechannel
                 if (PRO_sEnc == null)
                     throw OMErrors.OMcreate(8, this, "unsetEnc");
 
-                PRO_oVerse.OMputEncRef((OMEnc) ((OMStdCB)PRO_oNmCB).OMgetPageEnc());
-                ((OMStdCB)PRO_oNmCB).OMsetPageEnc(null);
+                PRO_oVerse.OMputEncRef(PRO_oNmCB.OMgetPageEnc());
+                PRO_oNmCB.OMsetPageEnc(null);
                 PRO_sEnc = null;
             }
         }

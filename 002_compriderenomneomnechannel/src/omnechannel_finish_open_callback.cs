@@ -7,9 +7,9 @@ public class omnechannel_finish_open_callback: OMStdOpenCloseCB{
 	public omnechannel_finish_open_callback() {
 	}
 	public override void  OMcall( string sDevice , Object oContext) {
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext ) ;
+		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		 OmneChannelMeters oMyMeters  = new  OmneChannelMeters() ;
-		 OMMessage oRq  =  OMMisc.OMcreateDeviceInfoRequest((OMNEVerse)this.PRO_oVerse, sDevice);
+		 OMMessage oRq  =  OMMisc.OMcreateDeviceInfoRequest(this.PRO_oVerse, sDevice);
 		oChannel.measure(oRq, oMyMeters);
 		this.PRO_oVerse.OMqueueMessage(sDevice, oRq);
 		oChannel.PRO_oMeters.accumulate(oMyMeters);

@@ -8,7 +8,7 @@ public class omnechannel_heartbeat_timer_callback: OMStdTimerCB{
 	public omnechannel_heartbeat_timer_callback() {
 	}
 	public override void  OMcall( string sDeviceName , Object oContext) {
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext ) ;
+		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		if(oChannel.getStatus() != 1  ) {
 			return ;
 		}

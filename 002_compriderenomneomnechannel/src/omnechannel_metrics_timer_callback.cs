@@ -12,7 +12,7 @@ public class omnechannel_metrics_timer_callback: OMStdTimerCB{
 		 this.PRO_bFirstTime= true;
 	}
 	public override void  OMcall( string sDeviceName , Object oContext) {
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext ) ;
+		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		 DateTime oCurTick ;
 		 long lCurTickMillies;
 		 double lElapsed ;
@@ -20,7 +20,7 @@ public class omnechannel_metrics_timer_callback: OMStdTimerCB{
 		if(this.PRO_bFirstTime ) {
 			oCurTick = DateTime.Now;
 			this.PRO_bFirstTime = false;
-			lElapsed = (double) oChannel.PRO_oMeters.OMelapsedSinceCreation();
+			lElapsed = oChannel.PRO_oMeters.OMelapsedSinceCreation();
 			this.PRO_oLastTick = DateTime.Now;
 		}
 		else {

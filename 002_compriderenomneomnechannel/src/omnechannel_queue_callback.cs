@@ -7,7 +7,7 @@ public class omnechannel_queue_callback: OMStdStreamCB{
 	public omnechannel_queue_callback() {
 	}
 	public override void  OMcall( string sDeviceName , OMMessage oReadMsg , Object oContext) {
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext);
+		 OmneChannel oChannel  =  (OmneChannel) oContext;
 		oChannel.PRO_oLastMsgRcpt = DateTime.Now;
 		long lBytesQueued;
 		 int iFlowControl  =  oChannel.PRO_iFlowControl;

@@ -12,9 +12,9 @@ public class omnechannel_salvager_callback: OMStdTimerCB{
 		 PRI_bFirstPass = true;
 	}
 	public override void  OMcall( string sDeviceName , Object oContext) {
-		 OMDeviceInfo oMyDevInfo  =  (OMDeviceInfo) ((Object) this.PRO_oVerse.OMgetDeviceInState(sDeviceName, 8, 1, false)) ;
-		 OMDeviceInfo oMyParent  =  (OMDeviceInfo) ((Object) this.PRO_oVerse.OMgetDeviceInState(oMyDevInfo.OMgetRelatedDevice(), 8, 2, false)) ;
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext) ;
+		 OMDeviceInfo oMyDevInfo  =  this.PRO_oVerse.OMgetDeviceInState(sDeviceName, 8, 1, false) ;
+		 OMDeviceInfo oMyParent  =  this.PRO_oVerse.OMgetDeviceInState(oMyDevInfo.OMgetRelatedDevice(), 8, 2, false) ;
+		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		// RECOVERY PIECE
 		 if(oChannel.PRO_bExtinguish )
 		 {
@@ -85,7 +85,7 @@ public class omnechannel_salvager_callback: OMStdTimerCB{
 				if(iDevice == oChannel.PRO_oPhysDvList.Count - 1) {
 					// finished one iteration of recovery.  Now use larger timer.
 					if(PRI_bFirstPass) {
-						this.resetFreq((OMTimerDeviceInfo) ((Object) oMyDevInfo), oChannel.PRO_lRecoverFreq, oChannel.PRO_oVerse);
+						this.resetFreq((OMTimerDeviceInfo) oMyDevInfo, oChannel.PRO_lRecoverFreq, oChannel.PRO_oVerse);
 					}
 					PRI_bFirstPass = false;
 				}
@@ -124,7 +124,7 @@ public class omnechannel_salvager_callback: OMStdTimerCB{
 		}
 	}
 	private  bool isOpen( string sDevice) {
-		 OMDeviceInfo oData  =  (OMDeviceInfo) ((Object) this.PRO_oVerse.OMgetDeviceInState(sDevice, 5, 2, false)) ;
+		 OMDeviceInfo oData  =  this.PRO_oVerse.OMgetDeviceInState(sDevice, 5, 2, false) ;
 		if(oData != null ) {
 			return true;
 		}

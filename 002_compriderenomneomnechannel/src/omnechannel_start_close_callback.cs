@@ -7,7 +7,7 @@ public class omnechannel_start_close_callback: OMStdOpenCloseCB{
 	public omnechannel_start_close_callback() {
 	}
 	public override void  OMcall( string sDevice , Object oContext) {
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext) ;
+		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		 OmneChannelMeters oLocalMeters  = new  OmneChannelMeters( ) ;
 		 OMMessage rqX;
 		if(oChannel.PRO_oCloseBuffer.OMgetCurLen() > 0) {

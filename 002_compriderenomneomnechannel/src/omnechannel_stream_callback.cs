@@ -7,10 +7,10 @@ namespace com.prideren.omne.omnechannel {
 public class omnechannel_stream_callback: OMStdStreamCB{
 	private  OMNM PRI_oNM;
 	public omnechannel_stream_callback() {
-		 PRI_oNM  =  (OMNM) new  OMNM2() ;
+		 PRI_oNM  =  new  OMNM2() ;
 	}
 	public override void  OMcall( string sDevice , OMMessage oMsg , Object oContext) {
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext);
+		 OmneChannel oChannel  =  (OmneChannel) oContext;
 		if(oChannel.PRO_sInputClone  !=  null ) {
 			try {
 				this.PRO_oVerse.OMsendMessage(oChannel.PRO_sInputClone, oMsg);

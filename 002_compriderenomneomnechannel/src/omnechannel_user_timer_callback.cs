@@ -7,8 +7,8 @@ public class omnechannel_user_timer_callback: OMStdTimerCB{
 	public omnechannel_user_timer_callback() {
 	}
 	public override void  OMcall( string sDeviceName , Object oContext) {
-		 OmneChannel oChannel  =  (OmneChannel) ((Object) oContext );
-		 TimerPair oPair  =  (TimerPair) ((Object) oChannel.PRO_oTimerMap[(Object) sDeviceName] ) ;
+		 OmneChannel oChannel  =  (OmneChannel) oContext;
+		 TimerPair oPair  =  (TimerPair) oChannel.PRO_oTimerMap[sDeviceName] ;
 		if(oPair == null) {
 			oChannel.extinguishTimer(sDeviceName);
 			return ;
