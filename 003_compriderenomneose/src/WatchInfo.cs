@@ -157,7 +157,6 @@ namespace com.prideren.omne.ose
 			}
 
 			PRO_asKeys = new string[asKeys.Length];
-			int[] theKeys = oRqInfo.getKeys();
 
 			for (int i = 0; i < asKeys.Length; i++) 
 			{
