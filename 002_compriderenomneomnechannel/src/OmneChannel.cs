@@ -148,7 +148,7 @@ namespace com.prideren.omne.omnechannel
         public virtual int getPendingOutput()
         {
             OMIODeviceInfo      oInDv = null;
-            int                 lRes = 0;
+            int                 iRes = 0;
     
             lock (this)
             {
@@ -160,15 +160,15 @@ namespace com.prideren.omne.omnechannel
                                                                        2,
                                                                        false);
 
-                lRes = oInDv.OMgetIODevice().OMgetOutputBuffer().OMgetCurLen();
+                iRes = oInDv.OMgetIODevice().OMgetOutputBuffer().OMgetCurLen();
             }
-            return lRes;
+            return iRes;
         }
 
         public virtual int getPendingInput()
         {
             OMIODeviceInfo      oInDv = null;
-            int                 lRes = 0;
+            int                 iRes = 0;
     
             lock (this)
             {
@@ -180,9 +180,9 @@ namespace com.prideren.omne.omnechannel
                                                                        2,
                                                                        false);
     
-                lRes = oInDv.OMgetIODevice().OMgetInputBuffer().OMgetCurLen();
+                iRes = oInDv.OMgetIODevice().OMgetInputBuffer().OMgetCurLen();
             }
-            return lRes;
+            return iRes;
         }
 
         public virtual void suspendInput()
@@ -1089,10 +1089,10 @@ namespace com.prideren.omne.omnechannel
 
                     DateTime now = System.DateTime.Now;
                     TimeSpan tDiff = now.Subtract(PRO_oLastMsgRcpt);
-                    long difsec = (long)tDiff.TotalMilliseconds;
+                    long lDiffMillis = (long)tDiff.TotalMilliseconds;
 
                  oBuf.Append("Last message received : " + 
-			                   (difsec / 1000f)
+			                   (lDiffMillis / 1000f)
 		                   + " seconds ago\n");
               } else
                 oBuf.Append("    Heartbeat enabled : no\n");

@@ -321,18 +321,18 @@ namespace com.prideren.omne.omnechannel
 			/* Create line with Request in the middle */
 			sBuf.Append("|");
 		
-			int temp1;
+			int iRequestCol;
 		
-			temp1 = (totalColumns-sRequest.Length)/2 - 1;
+			iRequestCol = (totalColumns-sRequest.Length)/2 - 1;
 
-			if (temp1 < 1 + sTime_s.Length) { temp1 = 1 + sTime_s.Length; }
+			if (iRequestCol < 1 + sTime_s.Length) { iRequestCol = 1 + sTime_s.Length; }
 		
-			for (loop=0; loop<temp1; ++loop)
+			for (loop=0; loop<iRequestCol; ++loop)
 				sBuf.Append(" ");
 		
 			sBuf.Append(sRequest);
 
-			for (loop=0; loop<(totalColumns-temp1-sRequest.Length-1); ++loop)
+			for (loop=0; loop<(totalColumns-iRequestCol-sRequest.Length-1); ++loop)
 				sBuf.Append(" ");
 		
 		

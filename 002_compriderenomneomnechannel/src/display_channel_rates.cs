@@ -60,90 +60,90 @@ namespace com.prideren.omne.omnechannel
 			string s4;
 			double d1;
 
-			double seed = oChannel.PRO_oMeters.OMelapsedSinceReset();
-			if(seed == 0)
-				seed = SEED_DEFAULT;		// sec
+			double dElapsedSecs = oChannel.PRO_oMeters.OMelapsedSinceReset();
+			if(dElapsedSecs == 0)
+				dElapsedSecs = SEED_DEFAULT;		// sec
 
 			DateTime ts = meters.OMgetResetTime();
 			s2 = OMMisc.OMgetFmtTime(ts, 1);
 			s1 = OMMisc.OMgetFmtTime(ts, 3);
-			sb.Append("             Rates start time : " + s1 + " " + s2 + " (" + OMMisc.OMfmtDbl(seed,2) + " seconds ago)\n\n");
+			sb.Append("             Rates start time : " + s1 + " " + s2 + " (" + OMMisc.OMfmtDbl(dElapsedSecs,2) + " seconds ago)\n\n");
 
-			d1 = oChannel.PRO_oMeters.OMgetLogicalReads() / seed;
+			d1 = oChannel.PRO_oMeters.OMgetLogicalReads() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("             Buffers read/sec : " + s4 + "\n");
 
-			d1 = oChannel.PRO_oMeters.getMsgsRcvd() / seed;
+			d1 = oChannel.PRO_oMeters.getMsgsRcvd() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("            Messages read/sec : " + s4 + "\n");
 
-			d1 = oChannel.PRO_oMeters.OMgetBytesRecv() / seed;
+			d1 = oChannel.PRO_oMeters.OMgetBytesRecv() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("               Bytes read/sec : " + s4 + "\n\n");
 
-			d1 = oChannel.PRO_oMeters.getRqsRcvd() / seed;
+			d1 = oChannel.PRO_oMeters.getRqsRcvd() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("            Requests read/sec : " + s4 + "\n");
-			d1 = oChannel.PRO_oMeters.getImplicitRqsRcvd() / seed;
+			d1 = oChannel.PRO_oMeters.getImplicitRqsRcvd() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("   Implicit requests read/sec : " + s4 + "\n");
-			d1 = oChannel.PRO_oMeters.getRpsRcvd() / seed;
+			d1 = oChannel.PRO_oMeters.getRpsRcvd() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("           Responses read/sec : " + s4 + "\n");
 
-			d1 = oChannel.PRO_oMeters.getElseRcvd() / seed;
+			d1 = oChannel.PRO_oMeters.getElseRcvd() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("\n");
 			sb.Append("       Data messages read/sec : " + s4 + "\n");
 					       
-			d1 = oChannel.PRO_oMeters.getEmptyRcvd() / seed;
+			d1 = oChannel.PRO_oMeters.getEmptyRcvd() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("      Empty messages read/sec : " + s4 + "\n\n");
 
-			d1 = oChannel.PRO_oMeters.OMgetLogicalWrites() / seed;
+			d1 = oChannel.PRO_oMeters.OMgetLogicalWrites() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("          Buffers written/sec : " + s4 + "\n");
 
-			d1 = oChannel.PRO_oMeters.getMsgsSent() / seed;
+			d1 = oChannel.PRO_oMeters.getMsgsSent() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("         Messages written/sec : " + s4 + "\n");
 
-			d1 = oChannel.PRO_oMeters.OMgetBytesSent() / seed;
+			d1 = oChannel.PRO_oMeters.OMgetBytesSent() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("            Bytes written/sec : " + s4 + "\n\n");
 
-			d1 = oChannel.PRO_oMeters.getRqsSent() / seed;
+			d1 = oChannel.PRO_oMeters.getRqsSent() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("         Requests written/sec : " + s4 + "\n");
 
-			d1 = oChannel.PRO_oMeters.getImplicitRqsSent() / seed;
+			d1 = oChannel.PRO_oMeters.getImplicitRqsSent() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("Implicit requests written/sec : " + s4 + "\n");
 
-			d1 = oChannel.PRO_oMeters.getRpsSent() / seed;
+			d1 = oChannel.PRO_oMeters.getRpsSent() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("        Responses written/sec : " + s4 + "\n\n");
 
-			d1 = oChannel.PRO_oMeters.getElseSent() / seed;
+			d1 = oChannel.PRO_oMeters.getElseSent() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("    Data messages written/sec : " + s4 + "\n");
 			       
-			d1 = oChannel.PRO_oMeters.getEmptySent() / seed;
+			d1 = oChannel.PRO_oMeters.getEmptySent() / dElapsedSecs;
 			s3 = OMMisc.OMfmtDbl(d1,2);
 			s4 = OMMisc.OMrightAdjust(s3, 12);
 			sb.Append("   Empty messages written/sec : " + s4 + "\n");

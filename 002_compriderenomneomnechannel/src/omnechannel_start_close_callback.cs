@@ -9,7 +9,7 @@ public class omnechannel_start_close_callback: OMStdOpenCloseCB{
 	public override void  OMcall( string sDevice , Object oContext) {
 		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		 OmneChannelMeters oLocalMeters  = new  OmneChannelMeters( ) ;
-		 OMMessage rqX;
+		 OMMessage oDestroyRq;
 		if(oChannel.PRO_oCloseBuffer.OMgetCurLen() > 0) {
 			this.PRO_oVerse.OMsendMessage(sDevice, new  OMMessage( oChannel.PRO_oCloseBuffer));
 			oChannel.PRO_oMeters.OMincLogicalWrites();
@@ -22,13 +22,13 @@ public class omnechannel_start_close_callback: OMStdOpenCloseCB{
 		if(oChannel.PRO_oStrtClsCB  !=  null ) {
 			oChannel.PRO_oStrtClsCB.OMcall(sDevice, oChannel.PRO_oContext);
 		}
-		rqX = OMMisc.OMcreateDestroyRequest();
-		this.PRO_oVerse.OMqueueMessage(sDevice, rqX);
-		oChannel.measure(rqX, oLocalMeters);
+		oDestroyRq = OMMisc.OMcreateDestroyRequest();
+		this.PRO_oVerse.OMqueueMessage(sDevice, oDestroyRq);
+		oChannel.measure(oDestroyRq, oLocalMeters);
 		oChannel.PRO_oMeters.accumulate(oLocalMeters);
 		oChannel.PRO_oMeters.OMincLogicalWrites();
-		if(rqX.OMgetMsgLen() > oChannel.PRO_oMeters.OMgetLargestLogicalSent()) {
-			oChannel.PRO_oMeters.OMsetLargestLogicalSent(rqX.OMgetMsgLen());
+		if(oDestroyRq.OMgetMsgLen() > oChannel.PRO_oMeters.OMgetLargestLogicalSent()) {
+			oChannel.PRO_oMeters.OMsetLargestLogicalSent(oDestroyRq.OMgetMsgLen());
 		}
 		oChannel.notifyCaller(sDevice, 2, 3);
 	}
