@@ -148,12 +148,12 @@ namespace com.prideren.omne.ose
 			IList lWatchList;
 
 			//getting the StreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
-			if (oField == null)
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "disable_all_watches"));
 
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "disable_all_watches");
 			}
@@ -236,12 +236,12 @@ namespace com.prideren.omne.ose
 			IList lWatchList;
 
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
-			if (oField == null)
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "disable_watch"));
 			
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "disable_watch");
 			}
@@ -295,14 +295,14 @@ namespace com.prideren.omne.ose
 		  StringBuilder sb;
 
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			
-			if (oField == null)
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "display_callout_info"));
 
 
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "display_callout_info");
 			}
@@ -353,12 +353,12 @@ namespace com.prideren.omne.ose
 			StringBuilder sb;
 
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
-			if (oField == null)
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "display_request_info"));
 
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "display_request_info");
 			}
@@ -414,13 +414,13 @@ namespace com.prideren.omne.ose
 			StringBuilder sb;
 
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			
-			if (oField == null)
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "display_request_key_info"));
 
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "display_request_key_info");
 			}
@@ -472,12 +472,12 @@ namespace com.prideren.omne.ose
 			StringBuilder sb;
 
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
-			if (oField == null)
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "display_streamengine_info"));
 			
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "display_streamengine_info");
 			}
@@ -597,12 +597,12 @@ namespace com.prideren.omne.ose
 			StringBuilder sb;
 
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
-			if (oField == null)
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "display_watch_info"));
 			
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "display_watch_info");
 			}
@@ -655,12 +655,12 @@ namespace com.prideren.omne.ose
 			IList lWatchList;
 			
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
-			if (oField == null)
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "enable_all_watches"));
 			
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "enable_all_watches");
 			}
@@ -735,12 +735,12 @@ namespace com.prideren.omne.ose
 			IList lWatchList;
 
 			// Try to get OmneStreamEngine
-			Object oField = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
-			if (oField == null)
+			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
+			if (oObj == null)
 				throw (OMErrors.OMcreate(7, this, "enable_watch"));
 
 			try {
-				oEngine = (OmneStreamEngine) oField;
+				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
 				throw OMErrors.OMcreate(6, this, "enable_watch");
 			}
