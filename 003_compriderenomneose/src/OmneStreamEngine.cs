@@ -642,7 +642,7 @@ namespace com.prideren.omne.ose
         /// @param oRqInfo The RqInfo object this WatchInfo observes.
         /// @param asKeysIn The key values matching the keys of the RqInfo
         ///                 object.
-        /// @param iType    IMAGE, UPDATES or TIMEOUT.
+        /// @param iType    WatchInfo.WATCH_IMAGE, WATCH_UPDATES or WATCH_IMAGE_AND_UPDATES.
         /// @param oNotify  The callback to invoke when this watch is triggered.
         /// @param oContext An object that the user can reference within the
         ///                 callback.
@@ -670,7 +670,7 @@ namespace com.prideren.omne.ose
         /// @param oRqInfo The RqInfo object this WatchInfo observes.
         /// @param asKeysIn The key values matching the keys of the RqInfo
         ///                 object.
-        /// @param iType    IMAGE, UPDATES or TIMEOUT.
+        /// @param iType    WatchInfo.WATCH_IMAGE, WATCH_UPDATES or WATCH_IMAGE_AND_UPDATES.
         /// @param oNotify  The callback to invoke when this watch is triggered.
         /// @param oContext An object that the user can reference within the
         ///                 callback.
@@ -1906,7 +1906,7 @@ namespace com.prideren.omne.ose
         /// @param oRqInfo The RqInfo object this WatchInfo observes.
         /// @param asKeysIn The key values matching the keys of the RqInfo
         ///                 object.
-        /// @param iType    IMAGE, UPDATES or TIMEOUT.
+        /// @param iType    WatchInfo.WATCH_IMAGE, WATCH_UPDATES or WATCH_IMAGE_AND_UPDATES.
         /// @param oNotify  The callback to invoke when this watch is triggered.
         /// @param oContext An object that the user can reference within the
         ///                 callback.
