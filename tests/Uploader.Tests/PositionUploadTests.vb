@@ -154,7 +154,7 @@ Public Class PositionUploadTests
 
     ''' <summary>
     ''' Opens the PS03 form of oItem, loads its contracts (Upload Contract), then converts the NSE FO
-    ''' position file asLines for sDest and uploads it.
+    ''' position file written from fLines for sDest and uploads it.
     ''' </summary>
     Private Shared Sub Ps03(Of T As frmPS03Upload)(ByVal oItem As MenuItem, ByVal sDest As String, ByVal fLines As Func(Of String()), ByVal fDone As Func(Of Boolean))
         Dim sFile As String = Path.GetTempFileName()
