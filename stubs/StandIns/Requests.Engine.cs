@@ -138,12 +138,12 @@ namespace StandIns
 
         /// <summary>
         /// Serves the back office on a (host:port) for good, logging to [port].log: a stopped listener may keep
-        /// its port, so while a is dropped the listener closes what it accepts.
+        /// its port, so while sAddr is dropped the listener closes what it accepts.
         /// </summary>
-        static void Listen(string a)
+        static void Listen(string sAddr)
         {
-            int i = a.LastIndexOf(':');
-            var l = new TcpListener(IPAddress.Parse(a.Substring(0, i)), int.Parse(a.Substring(i + 1)));
+            int i = sAddr.LastIndexOf(':');
+            var l = new TcpListener(IPAddress.Parse(sAddr.Substring(0, i)), int.Parse(sAddr.Substring(i + 1)));
             l.Start();
             Background(() =>
             {
@@ -152,9 +152,9 @@ namespace StandIns
                     TcpClient t = l.AcceptTcpClient();
                     List<TcpClient> c;
                     lock (Listeners)
-                        if ((c = Listeners[a]) != null) c.Add(t);
+                        if ((c = Listeners[sAddr]) != null) c.Add(t);
                     if (c == null) t.Close();
-                    else Background(() => { using (t) Serve(t.GetStream(), a.Substring(i + 1) + ".log"); });
+                    else Background(() => { using (t) Serve(t.GetStream(), sAddr.Substring(i + 1) + ".log"); });
                 }
             });
         }
