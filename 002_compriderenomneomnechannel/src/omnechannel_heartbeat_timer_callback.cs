@@ -9,7 +9,7 @@ public class omnechannel_heartbeat_timer_callback: OMStdTimerCB{
 	}
 	public override void  OMcall( string sDeviceName , Object oContext) {
 		 OmneChannel oChannel  =  (OmneChannel) oContext ;
-		if(oChannel.getStatus() != 1  ) {
+		if(oChannel.getStatus() != OmneChannel.OPEN  ) {
 			return ;
 		}
 		 OMNM oNM;

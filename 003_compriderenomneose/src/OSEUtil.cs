@@ -499,13 +499,13 @@ namespace com.prideren.omne.ose
 			//getting info about the stream engine channel's state
 			iRc=oEngine.getConnectionStatus();
 			switch (iRc) {
-				case 1:
+				case OmneChannel.OPEN:
 					sChannelState = "open";
 					break;
-				case 3:
+				case OmneChannel.IN_RECOVERY:
 					sChannelState = "in recovery";
 					break;
-				case 2:
+				case OmneChannel.CLOSED:
 					sChannelState = "closed";
 					break;
 				default:

@@ -504,7 +504,7 @@ namespace com.prideren.omne.ose
 
                 PRO_oRegistrations[sSrvc] = oRegInfo;
 
-                if (getConnectionStatus() == 1)
+                if (getConnectionStatus() == OmneChannel.OPEN)
                 {
                     try
                     {
@@ -551,7 +551,7 @@ namespace com.prideren.omne.ose
                     throw OMErrors.OMappend(e, 1011, this, "unregisterSrvc");
                 }
 
-                if (getConnectionStatus() == 1)
+                if (getConnectionStatus() == OmneChannel.OPEN)
                 {
                     try
                     {
@@ -582,7 +582,7 @@ namespace com.prideren.omne.ose
                 if (PRO_sHotSpareGrp != null)
                     throw OMErrors.OMcreate(9, this, "registerHotSpare");
 
-                if (getConnectionStatus() == 1)
+                if (getConnectionStatus() == OmneChannel.OPEN)
                 {
                     try
                     {
@@ -608,7 +608,7 @@ namespace com.prideren.omne.ose
             if (PRO_sHotSpareGrp == null)
                 throw OMErrors.OMcreate(8, this, "unregisterHotSpare");
 
-            if (getConnectionStatus() == 1)
+            if (getConnectionStatus() == OmneChannel.OPEN)
             {
                 try
                 {
@@ -752,7 +752,7 @@ namespace com.prideren.omne.ose
                 if (bFlash)
                     oWatch.PRO_oFlasher.addObserver(PRO_oFlashHandler);
 
-                if (getConnectionStatus() == 1) // Try sending Request
+                if (getConnectionStatus() == OmneChannel.OPEN) // Try sending Request
                 {
                     try
                     {
@@ -1003,7 +1003,7 @@ namespace com.prideren.omne.ose
                 oWatch.PRO_bEnabled = false;
                 oWatch.PRO_bNotifyFlash = false;
 
-                if (getConnectionStatus() == 1)
+                if (getConnectionStatus() == OmneChannel.OPEN)
                 {
                     if (oWatch.getType() == WatchInfo.WATCH_UPDATES ||
                         oWatch.getType() == WatchInfo.WATCH_IMAGE_AND_UPDATES)
@@ -1117,7 +1117,7 @@ namespace com.prideren.omne.ose
                 if (!PRO_oWatches.Contains(oWatch))
                     throw OMErrors.OMcreate(7, this, "refreshImage");
 
-                if (getConnectionStatus() != 1)
+                if (getConnectionStatus() != OmneChannel.OPEN)
                     throw OMErrors.OMcreate(11, this, "refreshImage");
 
                 if ((oWatch.getType() != WatchInfo.WATCH_IMAGE) &&
@@ -1184,7 +1184,7 @@ namespace com.prideren.omne.ose
                 if (oNotify == null)
                     throw OMErrors.OMcreate(7, this, "resendRq");
 
-                if (getConnectionStatus() != 1)
+                if (getConnectionStatus() != OmneChannel.OPEN)
                     throw OMErrors.OMcreate(11, this, "resendRq");
 
                 lTimeOut = oRq.OMgetTimeOut();
@@ -1221,7 +1221,7 @@ namespace com.prideren.omne.ose
         /// 
         public void sendMsg(OMNM oMsg)
         {
-            if (getConnectionStatus() == 1)
+            if (getConnectionStatus() == OmneChannel.OPEN)
                 PRO_oChannel.sendMsg(oMsg);
             else
                 throw OMErrors.OMcreate(11, this, "sendMsg");
@@ -1233,7 +1233,7 @@ namespace com.prideren.omne.ose
         /// 
         public void sendRawMsg(OMMessage oMsg)
         {
-            if (getConnectionStatus() == 1)
+            if (getConnectionStatus() == OmneChannel.OPEN)
                 PRO_oChannel.sendRawMsg(oMsg);
             else
                 throw OMErrors.OMcreate(11, this, "sendRawMsg");
@@ -1992,7 +1992,7 @@ namespace com.prideren.omne.ose
                 if (bFlash)
                     oWatch.PRO_oFlasher.addObserver(PRO_oFlashHandler);
 
-                if (getConnectionStatus() == 1) // Try sending Request
+                if (getConnectionStatus() == OmneChannel.OPEN) // Try sending Request
                 {
                     try
                     {
@@ -2066,7 +2066,7 @@ namespace com.prideren.omne.ose
             if (lTimeOut < 0)
                 throw OMErrors.OMcreate(6, this, "configureRq");
 
-            if (getConnectionStatus() != 1)
+            if (getConnectionStatus() != OmneChannel.OPEN)
                 throw OMErrors.OMcreate(11, this, "configureRq");
 
             OMRequest oRq = null;
