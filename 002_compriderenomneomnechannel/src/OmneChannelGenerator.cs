@@ -10,7 +10,7 @@ public class OmneChannelGenerator{
 	  internal  static  string PRI_sFnshOpnCB = null;
 	  internal  static  string PRI_sStrtClsCB = null;
 	  internal  static  string PRI_sProxyAddr = null;
-	  internal  static  int PRI_iFlowControlType = 2;
+	  internal  static  int PRI_iFlowControlType = OmneChannel.NO_FLOW_CONTROL;
 	  internal  static  long PRI_lMemThreshold = 134217728L;
 	  internal  static  OMNEVerse PRI_oVerse = null;
 	  internal  static  Object PRI_oContext = null;

@@ -11,7 +11,7 @@ public class omnechannel_queue_callback: OMStdStreamCB{
 		oChannel.PRO_oLastMsgRcpt = DateTime.Now;
 		long lBytesQueued;
 		 int iFlowControl  =  oChannel.PRO_iFlowControl;
-		if(iFlowControl == 1 ) {
+		if(iFlowControl == OmneChannel.THROTTLED_FLOW_CONTROL ) {
 			lock(oChannel.PRO_oMsgStoreLock) {
 				// now let's see if we've overwhelmed the queue...
 				lBytesQueued = oChannel.PRO_oQueueMeters.OMgetBytesQueued() - oChannel.PRO_oQueueMeters.OMgetBytesConsumed();

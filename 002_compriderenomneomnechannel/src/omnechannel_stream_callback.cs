@@ -60,7 +60,7 @@ public class omnechannel_stream_callback: OMStdStreamCB{
 			}
 			oChannel.PRO_bMore = PRI_oNM.OMmore();
 			 int iFlowControl = oChannel.PRO_iFlowControl;
-			if(iFlowControl == 1 ) {
+			if(iFlowControl == OmneChannel.THROTTLED_FLOW_CONTROL ) {
 				lock(oChannel.PRO_oMsgStoreLock) {
 					// now let's see if we've drained the queue...
 					if(oChannel.PRO_oQueueMeters.OMgetBytesQueued() - oChannel.PRO_oQueueMeters.OMgetBytesConsumed() == 0L && !oChannel.PRO_bSuspended ) {

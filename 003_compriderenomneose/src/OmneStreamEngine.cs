@@ -182,7 +182,7 @@ namespace com.prideren.omne.ose
         /// </summary>
         public OmneStreamEngine(string sAdmin, string sDevice)
         {
-            initOmneStreamEngine(sAdmin, "ose_channel", null, false, null, null, sDevice, true, 2, 0);
+            initOmneStreamEngine(sAdmin, "ose_channel", null, false, null, null, sDevice, true, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         /// <summary>
@@ -197,7 +197,7 @@ namespace com.prideren.omne.ose
         /// </summary>
         public OmneStreamEngine(OMNEVerse oVerse, string sDevice)
         {
-            initOmneStreamEngine(null, "ose_channel", oVerse, false, null, null, sDevice, true, 2, 0);
+            initOmneStreamEngine(null, "ose_channel", oVerse, false, null, null, sDevice, true, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         /// <summary>
@@ -213,7 +213,7 @@ namespace com.prideren.omne.ose
         /// </summary>
         public OmneStreamEngine(string sAdmin, string sName, string sDevice)
         {
-            initOmneStreamEngine(sAdmin, sName, null, false, null, null, sDevice, true, 2, 0);
+            initOmneStreamEngine(sAdmin, sName, null, false, null, null, sDevice, true, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         /// <summary>
@@ -229,27 +229,27 @@ namespace com.prideren.omne.ose
         /// </summary>
         public OmneStreamEngine(OMNEVerse oVerse, string sName, string sDevice)
         {
-            initOmneStreamEngine(null, sName, oVerse, false, null, null, sDevice, true, 2, 0);
+            initOmneStreamEngine(null, sName, oVerse, false, null, null, sDevice, true, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         public OmneStreamEngine(string sAdmin, string sName, bool bSecure, string sDevice, bool bQueued)
         {
-            initOmneStreamEngine(sAdmin, sName, null, bSecure, null, null, sDevice, bQueued, 2, 0);
+            initOmneStreamEngine(sAdmin, sName, null, bSecure, null, null, sDevice, bQueued, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         public OmneStreamEngine(OMNEVerse oVerse, string sName, bool bSecure, string sDevice, bool bQueued)
         {
-            initOmneStreamEngine(null, sName, oVerse, bSecure, null, null, sDevice, bQueued, 2, 0);
+            initOmneStreamEngine(null, sName, oVerse, bSecure, null, null, sDevice, bQueued, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         public OmneStreamEngine(string sAdmin, string sName, bool bSecure, string sCertFile, string sProxyAddr, string sDevice, bool bQueued)
         {
-            initOmneStreamEngine(sAdmin, sName, null, bSecure, sCertFile, sProxyAddr, sDevice, bQueued, 2, 0);
+            initOmneStreamEngine(sAdmin, sName, null, bSecure, sCertFile, sProxyAddr, sDevice, bQueued, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         public OmneStreamEngine(OMNEVerse oVerse, string sName, bool bSecure, string sCertFile, string sProxyAddr, string sDevice, bool bQueued)
         {
-            initOmneStreamEngine(null, sName, oVerse, bSecure, sCertFile, sProxyAddr, sDevice, bQueued, 2, 0);
+            initOmneStreamEngine(null, sName, oVerse, bSecure, sCertFile, sProxyAddr, sDevice, bQueued, OmneChannel.NO_FLOW_CONTROL, 0);
         }
 
         public OmneStreamEngine(string sAdmin, string sName, bool bSecure, string sCertFile, string sProxyAddr, string sDevice, bool bQueued, int iFlowControlType, long lMemThreshold)
@@ -1768,11 +1768,11 @@ namespace com.prideren.omne.ose
 
             switch (iFlowControlType)
             {
-                case 1:
+                case OmneChannel.THROTTLED_FLOW_CONTROL:
                     if (lMemThreshold <= 0)
                         throw OMErrors.OMcreate(6, this, "initOmneStreamEngine");
                     break;
-                case 2:
+                case OmneChannel.NO_FLOW_CONTROL:
                     break;
                 default:
                     throw OMErrors.OMcreate(6, this, "initOmneStreamEngine");
@@ -1864,7 +1864,7 @@ namespace com.prideren.omne.ose
             OmneChannelGenerator.setProxyAddr(sProxyAddr);
 
             // set congestion params if need be
-            if (iFlowControlType == 1)
+            if (iFlowControlType == OmneChannel.THROTTLED_FLOW_CONTROL)
             {
                 OmneChannelGenerator.setFlowControl(iFlowControlType);
                 OmneChannelGenerator.setQueueThreshold(lMemThreshold);
