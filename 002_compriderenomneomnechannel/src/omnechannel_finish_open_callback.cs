@@ -29,7 +29,7 @@ public class omnechannel_finish_open_callback: OMStdOpenCloseCB{
 		if(oChannel.PRO_oFnshOpnCB  !=  null ) {
 			oChannel.PRO_oFnshOpnCB.OMcall(sDevice, oChannel.PRO_oContext);
 		}
-		oChannel.notifyCaller(sDevice, 3, 2);
+		oChannel.notifyCaller(sDevice, OmneChannel.EV_IN_FINISH_OPEN, OMConnectionEvent.OM_CONNECTION_OPENED);
 	}
 }
 } // end namespace com.prideren.omne.omnechannel

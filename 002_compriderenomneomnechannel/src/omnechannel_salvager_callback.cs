@@ -41,7 +41,7 @@ public class omnechannel_salvager_callback: OMStdTimerCB{
 				PRI_bInit = false;
 				oChannel.PRO_lTpBreakCount++;
 				// fire recovery callback:
-				oChannel.notifyCaller(oMyParent.OMgetDeviceName(), 1, 4);
+				oChannel.notifyCaller(oMyParent.OMgetDeviceName(), OmneChannel.EV_IN_RECOVERY, OMConnectionEvent.OM_CONNECTION_BROKEN);
 				if(!oChannel.PRO_bInRecovery)
 					{
 					// recovery has been aborted!

@@ -30,7 +30,7 @@ public class omnechannel_start_close_callback: OMStdOpenCloseCB{
 		if(oDestroyRq.OMgetMsgLen() > oChannel.PRO_oMeters.OMgetLargestLogicalSent()) {
 			oChannel.PRO_oMeters.OMsetLargestLogicalSent(oDestroyRq.OMgetMsgLen());
 		}
-		oChannel.notifyCaller(sDevice, 2, 3);
+		oChannel.notifyCaller(sDevice, OmneChannel.EV_IN_START_CLOSE, OMConnectionEvent.OM_CONNECTION_CLOSED);
 	}
 }
 } // end namespace com.prideren.omne.omnechannel
