@@ -29,7 +29,7 @@ namespace com.prideren.omne.ose
 					if (oWatch.PRO_bNotifyFlash && oWatch.PRO_bEnabled)
 					{
 						//flash end
-						oWatch.PRO_oNotify.notify(null,5,oWatch,oWatch.PRO_oContext);
+						oWatch.PRO_oNotify.notify(null,OmneStreamEngine.FLASH_OFF_CB,oWatch,oWatch.PRO_oContext);
 					}
 
 					if (oWatch.PRO_bDeleted)

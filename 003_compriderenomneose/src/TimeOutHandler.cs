@@ -19,7 +19,7 @@ namespace com.prideren.omne.ose
 				try
 				{
 					//timed out
-					oWatch.PRO_oNotify.notify(null,3,oWatch,oWatch.PRO_oContext);
+					oWatch.PRO_oNotify.notify(null,OmneStreamEngine.TIMEOUT_CB,oWatch,oWatch.PRO_oContext);
 				}
 				catch (om.OMException e) {}
 			}

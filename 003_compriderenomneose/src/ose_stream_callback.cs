@@ -53,7 +53,7 @@ namespace com.prideren.omne.ose
 								try 
 								{
 									//image
-									oWatch.PRO_oNotify.notify(oReadNM,1,
+									oWatch.PRO_oNotify.notify(oReadNM,OmneStreamEngine.IMAGE_CB,
 										oWatch,oWatch.PRO_oContext);
 								}
 								catch (Exception e) {}
@@ -166,7 +166,7 @@ namespace com.prideren.omne.ose
 						try 
 						{
 							//update
-							oWatch.PRO_oNotify.notify(oReadNM, 2, 
+							oWatch.PRO_oNotify.notify(oReadNM, OmneStreamEngine.UPDATE_CB, 
 								oWatch, oWatch.PRO_oContext);
 						}
 						catch (Exception e) {}
@@ -203,7 +203,7 @@ namespace com.prideren.omne.ose
 					try 
 					{
 						//flash start
-						oWatch.PRO_oNotify.notify(oReadNM, 4, 
+						oWatch.PRO_oNotify.notify(oReadNM, OmneStreamEngine.FLASH_ON_CB, 
 							oWatch, oWatch.PRO_oContext);
 					}
 					catch (om.OMException e) {}
