@@ -197,7 +197,7 @@ namespace com.prideren.omne.ose
 			if(oEngine.PRO_oCmdCb!=null)
 			{
 				try {
-					oEngine.PRO_oCmdCb.notify(2,null);
+					oEngine.PRO_oCmdCb.notify(OmneStreamEngine.DISABLE_QUIET_MODE,null);
 				} catch (Exception e2) { }
 			}
 		}
@@ -698,7 +698,7 @@ namespace com.prideren.omne.ose
 			if(oEngine.PRO_oCmdCb!=null)
 			{
 				try {
-					oEngine.PRO_oCmdCb.notify(1,null);
+					oEngine.PRO_oCmdCb.notify(OmneStreamEngine.ENABLE_QUIET_MODE,null);
 				} catch (Exception e2) { }
 			}
 		}
