@@ -1295,7 +1295,7 @@ namespace com.prideren.omne.omnechannel
                 } else {
                     try {
                         PRO_oNmCB = (OMStdNmCB)createCB("callbacks_encyclopaedia",
-                                                        sNmCB, 4);
+                                                        sNmCB, OMTags.NM_CALLBACK);
                     } catch (OMException e) {
                         throw OMErrors.OMappend(e, 1004, this,
                                                 "OmneChannel");
@@ -1310,7 +1310,7 @@ namespace com.prideren.omne.omnechannel
 
                 if (sFnshOpnCB != null) {
                     try {
-                        PRO_oFnshOpnCB = (OMStdOpenCloseCB)createCB("callbacks_encyclopaedia", sFnshOpnCB, 5);
+                        PRO_oFnshOpnCB = (OMStdOpenCloseCB)createCB("callbacks_encyclopaedia", sFnshOpnCB, OMTags.OPENCLOSE_CALLBACK);
                     } catch (OMException e) {
                         throw OMErrors.OMappend(e, 1004, this, "OmneChannel");
                     }
@@ -1318,7 +1318,7 @@ namespace com.prideren.omne.omnechannel
         
                 if (sStrtClsCB != null) {
                     try {
-                        PRO_oStrtClsCB = (OMStdOpenCloseCB)createCB("callbacks_encyclopaedia",sStrtClsCB,5);
+                        PRO_oStrtClsCB = (OMStdOpenCloseCB)createCB("callbacks_encyclopaedia",sStrtClsCB,OMTags.OPENCLOSE_CALLBACK);
                     } catch (OMException e) {
                         throw OMErrors.OMappend(e, 1004, this, "OmneChannel");
                     }
