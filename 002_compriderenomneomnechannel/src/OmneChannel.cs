@@ -763,7 +763,7 @@ namespace com.prideren.omne.omnechannel
                     throw OMErrors.OMcreate(11,
                                             this, "addOpenMsgFile");
     
-                   oIn = new OMFileStream(1, sFile, "input_file");
+                   oIn = new OMFileStream(OMFileStream.INPUT, sFile, "input_file");
     
                 try {
                     while ((oMsg = oIn.OMgetMessage()) != null) {
@@ -791,7 +791,7 @@ namespace com.prideren.omne.omnechannel
                     throw OMErrors.OMcreate(11,
                                             this, "addCloseMsgFile");
 
-                oIn = new OMFileStream(1, sFile, 
+                oIn = new OMFileStream(OMFileStream.INPUT, sFile, 
                                               "input_file");
     
                 try {
