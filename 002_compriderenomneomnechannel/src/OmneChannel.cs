@@ -435,11 +435,11 @@ namespace com.prideren.omne.omnechannel
                     if (lBufLen > PRO_oMeters.getLargestMsgSent())
                         PRO_oMeters.setLargestMsgSent(lBufLen);
     
-                    if (oNm.OMgetFieldCount(32767) > 0) {
+                    if (oNm.OMgetFieldCount(OMFieldIds.MNM_RESPONSE) > 0) {
                         PRO_oMeters.incRpsSent();
                     } else {
-                        if (oNm.OMgetFieldCount(0) > 0) {
-                            if (oNm.OMgetDataItem(0, 0) != null)
+                        if (oNm.OMgetFieldCount(OMFieldIds.MNM_REQUEST) > 0) {
+                            if (oNm.OMgetDataItem(OMFieldIds.MNM_REQUEST, 0) != null)
                                 PRO_oMeters.incRqsSent();
                             else
                                 PRO_oMeters.incImplicitRqsSent();
@@ -1919,11 +1919,11 @@ namespace com.prideren.omne.omnechannel
                 if (lMsgLen > oMeters.getLargestMsgSent())
                     oMeters.setLargestMsgSent(lMsgLen);
             
-                if (oNm.OMgetFieldCount(32767) > 0) {
+                if (oNm.OMgetFieldCount(OMFieldIds.MNM_RESPONSE) > 0) {
                     oMeters.incRpsSent();
                 } else {
-                    if (oNm.OMgetFieldCount(0) > 0) {
-                        if (oNm.OMgetDataItem(0, 0) != null)
+                    if (oNm.OMgetFieldCount(OMFieldIds.MNM_REQUEST) > 0) {
+                        if (oNm.OMgetDataItem(OMFieldIds.MNM_REQUEST, 0) != null)
                             oMeters.incRqsSent();
                         else
                             oMeters.incImplicitRqsSent();

@@ -32,7 +32,7 @@ public class omnechannel_heartbeat_timer_callback: OMStdTimerCB{
 		}
 		if(lMilliSpan >= ( lMilliSendPeriod  -  APPROX_TRANSIT_TIME )) {
 			oNM = new  OMNM();
-			oNM.OMaddData(0, oChannel.PRO_sHeartBeatRq);
+			oNM.OMaddData(OMFieldIds.MNM_REQUEST, oChannel.PRO_sHeartBeatRq);
 			try {
 				oChannel.sendMsg(oNM);
 			}

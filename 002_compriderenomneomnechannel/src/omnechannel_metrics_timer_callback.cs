@@ -32,63 +32,63 @@ public class omnechannel_metrics_timer_callback: OMStdTimerCB{
 		}
 		 OMNM oMsg = new  OMNM() ;
 		 OMNM oNmFmt = new  OMNM() ;
-		oMsg.OMaddData(30003, oChannel.PRO_oVerse.OMgetUniqueName());
-		oNmFmt.OMaddData(30003, oChannel.PRO_oVerse.OMgetUniqueName());
-		oMsg.OMaddData(23000, oChannel.PRO_sChannel);
-		oNmFmt.OMaddData(23000, oChannel.PRO_sChannel);
-		oMsg.OMaddData(10123, OMMisc.OMgetProcCategory());
-		oNmFmt.OMaddData(10123, OMMisc.OMgetProcCategory());
-		oMsg.OMaddData(31227, OMMisc.OMfmtDbl(dElapsed, 2));
-		oNmFmt.OMaddData(31227, OMMisc.OMfmtDbl(dElapsed, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_UNIQUE_NAME, oChannel.PRO_oVerse.OMgetUniqueName());
+		oNmFmt.OMaddData(OMFieldIds.MNM_UNIQUE_NAME, oChannel.PRO_oVerse.OMgetUniqueName());
+		oMsg.OMaddData(OMFieldIds.MNM_OMNECHANNEL_NAME, oChannel.PRO_sChannel);
+		oNmFmt.OMaddData(OMFieldIds.MNM_OMNECHANNEL_NAME, oChannel.PRO_sChannel);
+		oMsg.OMaddData(OMFieldIds.MNM_PROCESS_CATEGORY, OMMisc.OMgetProcCategory());
+		oNmFmt.OMaddData(OMFieldIds.MNM_PROCESS_CATEGORY, OMMisc.OMgetProcCategory());
+		oMsg.OMaddData(OMFieldIds.MNM_SECONDS_ELAPSED_SINCE_LAST_RESET, OMMisc.OMfmtDbl(dElapsed, 2));
+		oNmFmt.OMaddData(OMFieldIds.MNM_SECONDS_ELAPSED_SINCE_LAST_RESET, OMMisc.OMfmtDbl(dElapsed, 2));
 		 DateTime oOrig ;
 		oOrig=new DateTime(1970, 1, 1, 0, 0, 0);
 		lCurTickMillies = (long)(this.PRO_oLastTick.ToUniversalTime().Subtract(oOrig).TotalMilliseconds / 1000.0);
-		oMsg.OMaddData(31222, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(31222, Convert.ToString(lCurTickMillies));
+		oMsg.OMaddData(OMFieldIds.MNM_RESET_TIME_SECS_SINCE_BOE, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_RESET_TIME_SECS_SINCE_BOE, Convert.ToString(lCurTickMillies));
 		try {
 			lCurTickMillies = oChannel.getPendingInput();
 		}
 		catch (OMException e) {
 			lCurTickMillies = 0L;
 		}
-		oMsg.OMaddData(31210, Convert.ToString(lCurTickMillies));
+		oMsg.OMaddData(OMFieldIds.MNM_INPUT_BUFFER_BYTES_BEHIND, Convert.ToString(lCurTickMillies));
 		try {
 			lCurTickMillies = oChannel.getPendingOutput();
 		}
 		catch (OMException e) {
 			lCurTickMillies = 0L;
 		}
-		oMsg.OMaddData(31211, Convert.ToString(lCurTickMillies));
+		oMsg.OMaddData(OMFieldIds.MNM_OUTPUT_BUFFER_BYTES_BEHIND, Convert.ToString(lCurTickMillies));
 		// l reads/sec
 		lCurTickMillies = oChannel.PRO_oMeters.OMgetLogicalReads() - this.PRO_oPrevMeters.OMgetLogicalReads();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60113, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60213, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_BUFFERS_RECEIVED, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_BUFFERS_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// msgs/sec
 		lCurTickMillies = oChannel.PRO_oMeters.getMsgsRcvd() - this.PRO_oPrevMeters.getMsgsRcvd();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60100, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60200, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_MESSAGES_RECEIVED, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_MESSAGES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// bytes recvd /sec
 		lCurTickMillies = oChannel.PRO_oMeters.OMgetBytesRecv() - this.PRO_oPrevMeters.OMgetBytesRecv();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60114, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60214, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_BYTES_RECEIVED, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_BYTES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rq recvd /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getRqsRcvd() - this.PRO_oPrevMeters.getRqsRcvd();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60104, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60204, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_REQUESTS_RECEIVED, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_REQUESTS_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// implicit rq recvd /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getImplicitRqsRcvd() - this.PRO_oPrevMeters.getImplicitRqsRcvd();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60107, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60207, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_RECEIVED, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rp recvd /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getRpsRcvd() - this.PRO_oPrevMeters.getRpsRcvd();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60101, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60201, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_RESPONSES_RECEIVED, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_RESPONSES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// else recvd /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getElseRcvd() - this.PRO_oPrevMeters.getElseRcvd();
 		dRate = (double) lCurTickMillies / dElapsed;
@@ -97,38 +97,38 @@ public class omnechannel_metrics_timer_callback: OMStdTimerCB{
 		// empty rcvd /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getEmptyRcvd() - this.PRO_oPrevMeters.getEmptyRcvd();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60119, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60217, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_RECEIVED, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// l writes /sec
 		lCurTickMillies = oChannel.PRO_oMeters.OMgetLogicalWrites() - this.PRO_oPrevMeters.OMgetLogicalWrites();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60300, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60400, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_BUFFERS_SENT, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_BUFFERS_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// msgs sent /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getMsgsSent() - this.PRO_oPrevMeters.getMsgsSent();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60301, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60401, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_MESSAGES_SENT, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_MESSAGES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// bytes sent /sec
 		lCurTickMillies = oChannel.PRO_oMeters.OMgetBytesSent() - this.PRO_oPrevMeters.OMgetBytesSent();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60314, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60412, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_BYTES_SENT, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_BYTES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rqs sent /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getRqsSent() - this.PRO_oPrevMeters.getRqsSent();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60311, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60409, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_REQUESTS_SENT, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_REQUESTS_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// implicit rqs sent /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getImplicitRqsSent() - this.PRO_oPrevMeters.getImplicitRqsSent();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60122, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60415, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_SENT, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rps sent /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getRpsSent() - this.PRO_oPrevMeters.getRpsSent();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60308, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60406, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_RESPONSES_SENT, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_RESPONSES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// else sent /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getElseSent() - this.PRO_oPrevMeters.getElseSent();
 		dRate = (double) lCurTickMillies / dElapsed;
@@ -137,8 +137,8 @@ public class omnechannel_metrics_timer_callback: OMStdTimerCB{
 		// empty sent /sec
 		lCurTickMillies = oChannel.PRO_oMeters.getEmptySent() - this.PRO_oPrevMeters.getEmptySent();
 		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60315, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(60413, OMMisc.OMfmtDbl(dRate, 2));
+		oMsg.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_SENT, Convert.ToString(lCurTickMillies));
+		oNmFmt.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		OMMisc.OMlogNet(oMsg);
 		OMMisc.OMlogNet(oNmFmt);
 		this.PRO_oPrevMeters = new  OmneChannelMeters(oChannel.PRO_oMeters);

@@ -33,11 +33,11 @@ public class omnechannel_stream_callback: OMStdStreamCB{
 		}
 		for(bDone = PRI_oNM.OMfirst(); bDone ; bDone = PRI_oNM.OMnext()) {
 			oChannel.PRO_oMeters.incMsgsRcvd();
-			if(PRI_oNM.OMgetFieldCount(32767) > 0 ) {
+			if(PRI_oNM.OMgetFieldCount(OMFieldIds.MNM_RESPONSE) > 0 ) {
 				oChannel.PRO_oMeters.incRpsRcvd();
 			}
-			else if(PRI_oNM.OMgetFieldCount(0) > 0 ) {
-				if(PRI_oNM.OMgetDataItem(0, 0) != null) {
+			else if(PRI_oNM.OMgetFieldCount(OMFieldIds.MNM_REQUEST) > 0 ) {
+				if(PRI_oNM.OMgetDataItem(OMFieldIds.MNM_REQUEST, 0) != null) {
 					 // It's an EXPLICIT request!!!
 					oChannel.PRO_oMeters.incRqsRcvd();
 				}

@@ -111,8 +111,8 @@ namespace com.prideren.omne.ose
 		{
 		    OMNM oWriteNM=new OMNM();
 
-			oWriteNM.OMaddData(20008,"     OmneChannel : "+getChannel().ToString()+"\n");
-			oWriteNM.OMaddData(20008,"OmneStreamEngine : "+getEngine().ToString()+"\n");
+			oWriteNM.OMaddData(OMFieldIds.MNM_TEXT,"     OmneChannel : "+getChannel().ToString()+"\n");
+			oWriteNM.OMaddData(OMFieldIds.MNM_TEXT,"OmneStreamEngine : "+getEngine().ToString()+"\n");
 
             oWriteMsg.OMappendMsg(oWriteNM.OMwriteMsg());
 		}
@@ -144,7 +144,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);										    //Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);										    //Read engine name
 			IList lWatchList;
 
 			//getting the StreamEngine
@@ -230,7 +230,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);												//Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);												//Read engine name
 			String sIndex;
 			Int32 iIndex;
 			IList lWatchList;
@@ -247,7 +247,7 @@ namespace com.prideren.omne.ose
 			}
 
 			//convert the index string to type int
-			sIndex=getParam(oReadNM, 53005);
+			sIndex=getParam(oReadNM, OMFieldIds.MNM_INDEX_FIELD);
 			try {
 				iIndex = Convert.ToInt32(sIndex);
 			}
@@ -290,7 +290,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 		  OmneStreamEngine oEngine;
-		  String sEngineName=getParam(oReadNM, 23001);								//Read engine name
+		  String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);								//Read engine name
 		  OMNM oWriteNM;
 		  StringBuilder sb;
 
@@ -312,7 +312,7 @@ namespace com.prideren.omne.ose
 			sb=new StringBuilder();
 			//do callout info dump
 			oEngine.PRO_oCallOut.OMdump(sb);
-			oWriteNM.OMaddData(20008, sb.ToString());
+			oWriteNM.OMaddData(OMFieldIds.MNM_TEXT, sb.ToString());
 			oWriteMsg.OMappendMsg(oWriteNM.OMwriteMsg());
 		}
 	}
@@ -344,7 +344,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);				//Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);				//Read engine name
 			String sAll;
 			Boolean bAll=false;
 			OMNM oWriteNM;
@@ -377,7 +377,7 @@ namespace com.prideren.omne.ose
 				oWriteNM = new OMNM();
 				sb= new StringBuilder();
 				oRequest.OMdump(bAll,sb);
-				oWriteNM.OMaddData(20008, sb.ToString());
+				oWriteNM.OMaddData(OMFieldIds.MNM_TEXT, sb.ToString());
 				oWriteMsg.OMappendMsg(oWriteNM.OMwriteMsg());
 			}
 		}
@@ -407,7 +407,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);			//Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);			//Read engine name
 			OMNM oWriteNM;
 			RqInfo oRqInfo;
 			IList lRqInfoList;
@@ -432,7 +432,7 @@ namespace com.prideren.omne.ose
 				oWriteNM = new OMNM();  
 				sb = new StringBuilder();
 				oRqInfo.OMdump(sb);
-				oWriteNM.OMaddData(20008,sb.ToString());
+				oWriteNM.OMaddData(OMFieldIds.MNM_TEXT,sb.ToString());
 				oWriteMsg.OMappendMsg(oWriteNM.OMwriteMsg());
 			}
 		}
@@ -462,7 +462,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);							//Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);							//Read engine name
 			OMNM oWriteNM;
 
 			String sEngineState;
@@ -557,7 +557,7 @@ namespace com.prideren.omne.ose
 			sb.Append("Requests Unregistered : " + OMMisc.OMrightAdjust(sRv, 12) + "\n");
 
 			//write the message to be returned
-			oWriteNM.OMaddData(20008, sb.ToString());
+			oWriteNM.OMaddData(OMFieldIds.MNM_TEXT, sb.ToString());
 			oWriteMsg.OMappendMsg(oWriteNM.OMwriteMsg());
 		}
 	}
@@ -588,7 +588,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);					//Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);					//Read engine name
 			String sAll;
 			Boolean bAll=false;
 			OMNM oWriteNM;
@@ -621,7 +621,7 @@ namespace com.prideren.omne.ose
 				sb = new StringBuilder();
 				sb.Append("Watch #"+i+"\n");
 				oWatch.dump(sb,bAll);
-				oWriteNM.OMaddData(20008,sb.ToString());
+				oWriteNM.OMaddData(OMFieldIds.MNM_TEXT,sb.ToString());
 				oWriteMsg.OMappendMsg(oWriteNM.OMwriteMsg());
 			}
 		}
@@ -651,7 +651,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);													//Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);													//Read engine name
 			IList lWatchList;
 			
 			// Try to get OmneStreamEngine
@@ -729,7 +729,7 @@ namespace com.prideren.omne.ose
 		public override void OMrunPage(OMNEVerse oVerse, string sDeviceName, OMNM oReadNM, OMMessage oWriteMsg, string sLang)
 		{
 			OmneStreamEngine oEngine;
-			String sEngineName=getParam(oReadNM, 23001);						//Read engine name
+			String sEngineName=getParam(oReadNM, OMFieldIds.MNM_OMNESTREAMENGINE_NAME);						//Read engine name
 			String sIndex;
 			Int32 iIndex;
 			IList lWatchList;
@@ -746,7 +746,7 @@ namespace com.prideren.omne.ose
 			}
 
 			//convert the index string to type int
-			sIndex=getParam(oReadNM, 53005);
+			sIndex=getParam(oReadNM, OMFieldIds.MNM_INDEX_FIELD);
 			try {
 				iIndex = Convert.ToInt32(sIndex);
 			}

@@ -1644,9 +1644,9 @@ namespace com.prideren.omne.ose
         {
             OMNM result = new OMNM();
 
-            result.OMaddData(0, "register");
-            result.OMaddData(0, oRegInfo.getSrvc());
-            result.OMaddData(10025, Convert.ToString(oRegInfo.getRule()));
+            result.OMaddData(OMFieldIds.MNM_REQUEST, "register");
+            result.OMaddData(OMFieldIds.MNM_REQUEST, oRegInfo.getSrvc());
+            result.OMaddData(OMFieldIds.MNM_RULE, Convert.ToString(oRegInfo.getRule()));
 
             return result;
         }
@@ -1659,8 +1659,8 @@ namespace com.prideren.omne.ose
         {
             OMNM result = new OMNM();
 
-            result.OMaddData(0, "unregister");
-            result.OMaddData(0, oRegInfo.getSrvc());
+            result.OMaddData(OMFieldIds.MNM_REQUEST, "unregister");
+            result.OMaddData(OMFieldIds.MNM_REQUEST, oRegInfo.getSrvc());
 
             return result;
         }
@@ -1673,8 +1673,8 @@ namespace com.prideren.omne.ose
         {
             OMNM result = new OMNM();
 
-            result.OMaddData(0, "add_hot_spare");
-            result.OMaddData(32756, sGroup);
+            result.OMaddData(OMFieldIds.MNM_REQUEST, "add_hot_spare");
+            result.OMaddData(OMFieldIds.MNM_HOT_SPARE_GROUP, sGroup);
 
             return result;
         }
@@ -1687,8 +1687,8 @@ namespace com.prideren.omne.ose
         {
             OMNM result = new OMNM();
 
-            result.OMaddData(0, "remove_hot_spare");
-            result.OMaddData(32756, sGroup);
+            result.OMaddData(OMFieldIds.MNM_REQUEST, "remove_hot_spare");
+            result.OMaddData(OMFieldIds.MNM_HOT_SPARE_GROUP, sGroup);
 
             return result;
         }

@@ -647,14 +647,14 @@ namespace com.prideren.omne.ose
 					}
 					else 
 					{
-						oNM.OMaddData(32762,
+						oNM.OMaddData(om.OMFieldIds.MNM_FIELD_LIST,
 							          Convert.ToString(PRO_aiFlds[i]));			
 					}					
 				}
 			}
 
 			//the remaining mandatory fields
-			oNM.OMaddData(0, "subscribe");
+			oNM.OMaddData(om.OMFieldIds.MNM_REQUEST, "subscribe");
 
 
 
@@ -698,14 +698,14 @@ namespace com.prideren.omne.ose
 					}
 					else 
 					{
-						oNM.OMaddData(32762,
+						oNM.OMaddData(om.OMFieldIds.MNM_FIELD_LIST,
 							          Convert.ToString(PRO_aiFlds[i]));			
 					}					
 				}
 			}
 
 			//the remaining mandatory fields
-			oNM.OMaddData(0, "unsubscribe");
+			oNM.OMaddData(om.OMFieldIds.MNM_REQUEST, "unsubscribe");
 
 
 
@@ -734,7 +734,7 @@ namespace com.prideren.omne.ose
 				oNM.OMaddData(theFlds[i], PRO_asKeys[i]);
 			}
 
-			oNM.OMaddData(0, PRO_oRqInfo.getRqName());
+			oNM.OMaddData(om.OMFieldIds.MNM_REQUEST, PRO_oRqInfo.getRqName());
 
 			return oNM;
 		}
