@@ -184,7 +184,7 @@ Public Class frmPS03Upload
     ''' </summary>
     Private Sub read_ps03(ByVal strExch As String, ByVal strDestExch As String)
         Dim strpath As String
-        Dim sr As System.IO.StreamReader, utfx As String
+        Dim sr As System.IO.StreamReader, strLine As String
         Dim strArr() As String
         Dim strrec_type As String, str_sp As String, strParticipantClientCode As String, strAccountCode As String, strContractSymbol As String, strContractSymbol1 As String
         Dim strIncome_Tax_No As String, strInstrmentType As String, strUnderlying_Asset_Symbol As String, strExpiryDate As String, strStrikePrice As String, strOption_Type As String, strSec_Name_Long As String, strSec_Name_Short As String, strBUY_OPEN_POS_QTY As String, strbuy_trade_qty As String, strbuy_exct_qty As String, strsell_open_trade_qty As String, strsell_exct_qty As String, strCl_price As String, strNaN As String, straction As String
@@ -204,14 +204,14 @@ Public Class frmPS03Upload
         ' Blank lines are skipped, but no header line is skipped. A header whose quantity fields
         ' do not start with digits gives Val 0 and is dropped as a zero-quantity row.
         While sr.Peek() <> -1
-            utfx = sr.ReadLine()
+            strLine = sr.ReadLine()
 
-            If utfx = "" Then
+            If strLine = "" Then
             Else
                 ' Fields are split on every comma with no quote handling, so a value containing a
                 ' comma shifts all later indexes. A line too short for the indexes read below
                 ' throws, and read_ps03 has no handler of its own.
-                strArr = Split(utfx, ",")
+                strArr = Split(strLine, ",")
                 If strExch = "NSEFO" Then
                     ' Rows with zero buy quantity (field 28) and zero sell quantity (field 30) are
                     ' dropped and counted in reccnt.

@@ -100,7 +100,7 @@ Public Class frmSLBMPosition
     Private Sub btnNewPS03_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewPS03.Click
         Dim strline As String
         Dim objReader As StreamReader
-        Dim strCpntclntPro As String
+        Dim strFileLine As String
         Dim intcnt As Integer = 0
         Dim strValues() As String
         Dim intVal As Integer
@@ -177,16 +177,16 @@ Public Class frmSLBMPosition
                 ' and its fourth field is shown as the position date. That row is also loaded by
                 ' the loop below, which starts with it already read. A first data line with fewer
                 ' than four fields throws here, and the handler at the end reports it.
-                strCpntclntPro = objReader.ReadLine
-                strCpntclntPro = objReader.ReadLine
-                strValues = Split(strCpntclntPro, ",")
+                strFileLine = objReader.ReadLine
+                strFileLine = objReader.ReadLine
+                strValues = Split(strFileLine, ",")
                 ' Answering No stops before any transaction row is loaded, so nothing is written
                 ' or submitted.
                 If MsgBox("Uploading Position dated " & strValues(3), MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                     Exit Sub
                 End If
-                While Not strCpntclntPro Is Nothing
-                    strValues = Split(strCpntclntPro, ",")
+                While Not strFileLine Is Nothing
+                    strValues = Split(strFileLine, ",")
                     ' Only lines with exactly 17 fields are kept, and any other line is skipped
                     ' without notice. Field 2 is the trade number and 13 the account; 14 to 16
                     ' hold quantity, price and amount.
@@ -205,7 +205,7 @@ Public Class frmSLBMPosition
                         drdata("TradeAmt") = strValues(16)
                         SLBMFirstLegTransactions.Rows.Add(drdata)
                     End If
-                    strCpntclntPro = objReader.ReadLine
+                    strFileLine = objReader.ReadLine
                 End While
                 objReader.Close()
 
@@ -217,10 +217,10 @@ Public Class frmSLBMPosition
                 WriteLog("Uploading the Reverse Leg Transaction File dated " & Format(System.IO.File.GetLastWriteTime(sAppPath & "security_slb.txt"), "dd-MM-yyyy hh:mm:ss tt"), "")
                 WritetoFullLog("Uploading the Reverse Leg Transaction File dated " & Format(System.IO.File.GetLastWriteTime(sAppPath & "security_slb.txt"), "dd-MM-yyyy hh:mm:ss tt"))
 
-                strCpntclntPro = objReader.ReadLine
-                strCpntclntPro = objReader.ReadLine
-                While Not strCpntclntPro Is Nothing
-                    strValues = Split(strCpntclntPro, ",")
+                strFileLine = objReader.ReadLine
+                strFileLine = objReader.ReadLine
+                While Not strFileLine Is Nothing
+                    strValues = Split(strFileLine, ",")
                     ' A reverse-leg line needs at least 14 fields; fields past those read here are
                     ' ignored.
                     If Not UBound(strValues) < 13 Then
@@ -238,7 +238,7 @@ Public Class frmSLBMPosition
                         SLBMReverseLegTransactions.Rows.Add(drdata)
 
                     End If
-                    strCpntclntPro = objReader.ReadLine
+                    strFileLine = objReader.ReadLine
                 End While
 
             End If
@@ -592,7 +592,7 @@ Public Class frmSLBMPosition
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim strline As String
         Dim objReader As StreamReader
-        Dim strCpntclntPro As String
+        Dim strFileLine As String
         Dim intcnt As Integer = 0
         Dim strValues() As String
         Dim intVal As Integer
@@ -635,14 +635,14 @@ Public Class frmSLBMPosition
             WriteLog("Uploading the First Leg Transaction File dated " & Format(System.IO.File.GetLastWriteTime(sAppPath & "security_slb.txt"), "dd-MM-yyyy hh:mm:ss tt"), "")
             WritetoFullLog("Uploading the First Leg Transaction File dated " & Format(System.IO.File.GetLastWriteTime(sAppPath & "security_slb.txt"), "dd-MM-yyyy hh:mm:ss tt"))
 
-            strCpntclntPro = objReader.ReadLine
-            strCpntclntPro = objReader.ReadLine
-            strValues = Split(strCpntclntPro, ",")
+            strFileLine = objReader.ReadLine
+            strFileLine = objReader.ReadLine
+            strValues = Split(strFileLine, ",")
             If MsgBox("Uploading Position dated " & strValues(3), MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 Exit Sub
             End If
-            While Not strCpntclntPro Is Nothing
-                strValues = Split(strCpntclntPro, ",")
+            While Not strFileLine Is Nothing
+                strValues = Split(strFileLine, ",")
                 If UBound(strValues) = 16 Then
                     Dim drdata As DataRow
                     drdata = SLBMFirstLegTransactions.NewRow
@@ -661,7 +661,7 @@ Public Class frmSLBMPosition
                     drdata("TradeAmt") = strValues(16)
                     SLBMFirstLegTransactions.Rows.Add(drdata)
                 End If
-                strCpntclntPro = objReader.ReadLine
+                strFileLine = objReader.ReadLine
             End While
 
         End If
@@ -672,10 +672,10 @@ Public Class frmSLBMPosition
             WriteLog("Uploading the Reverse Leg Transaction File dated " & Format(System.IO.File.GetLastWriteTime(sAppPath & "security_slb.txt"), "dd-MM-yyyy hh:mm:ss tt"), "")
             WritetoFullLog("Uploading the Reverse Leg Transaction File dated " & Format(System.IO.File.GetLastWriteTime(sAppPath & "security_slb.txt"), "dd-MM-yyyy hh:mm:ss tt"))
 
-            strCpntclntPro = objReader.ReadLine
-            strCpntclntPro = objReader.ReadLine
-            While Not strCpntclntPro Is Nothing
-                strValues = Split(strCpntclntPro, ",")
+            strFileLine = objReader.ReadLine
+            strFileLine = objReader.ReadLine
+            While Not strFileLine Is Nothing
+                strValues = Split(strFileLine, ",")
                 If Not UBound(strValues) < 13 Then
                     Dim drdata As DataRow
                     drdata = SLBMReverseLegTransactions.NewRow
@@ -691,7 +691,7 @@ Public Class frmSLBMPosition
                     drdata("LendingPrice") = strValues(12)
                     SLBMReverseLegTransactions.Rows.Add(drdata)
                 End If
-                strCpntclntPro = objReader.ReadLine
+                strFileLine = objReader.ReadLine
             End While
 
         End If

@@ -365,8 +365,8 @@ Partial Module modGeneral
             Dim oCBKNoReturn As New CRqCbNoResponseNeeded
             Dim oUserObj As New Object
 
-            Dim oPayMailRq As New com.prideren.omne.om.OMRequest("nmc_mail")
-            Dim oPayMailMsg As New com.prideren.omne.om.OMNM(oPayMailRq.OMgetRqMsg)
+            Dim oMailRq As New com.prideren.omne.om.OMRequest("nmc_mail")
+            Dim oMailMsg As New com.prideren.omne.om.OMNM(oMailRq.OMgetRqMsg)
 
             strMessage = ""
             fetche_config_value("FROM_ADDRESS", strMessage)
@@ -375,7 +375,7 @@ Partial Module modGeneral
             fetche_config_value("TO_ADDRESS", strMessage)
             strToAddress = strMessage
 
-            With oPayMailMsg
+            With oMailMsg
                 .OMaddData(50001, Trim(strFromAddress)) '50001
                 .OMaddData(50002, Trim(strToAddress)) '50002
                 .OMaddData(50006, strSubject) '50006
@@ -385,8 +385,8 @@ Partial Module modGeneral
                 .OMaddData(55555, "text/plain") 'Content-Type
             End With
 
-            Dim oRs As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oPayMailMsg, oCBKNoReturn, oUserObj)
-            oPayMailMsg = Nothing
+            Dim oRs As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oMailMsg, oCBKNoReturn, oUserObj)
+            oMailMsg = Nothing
 
         Catch ex As Exception
             ' A mail failure is only logged, so the caller never learns that the log was not sent.

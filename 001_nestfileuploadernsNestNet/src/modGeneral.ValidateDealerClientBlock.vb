@@ -358,8 +358,8 @@ ErrHandler:
                         ' Array.BinarySearch finds a match only if ProductList is sorted with the
                         ' default string comparer. A negative result means not found. If
                         ' ProductList is Nothing, the exception goes to ErrHandler.
-                        Dim bolFn As Integer = Array.BinarySearch(ProductList, Trim(arrRow(4)))
-                        If bolFn < 0 Then
+                        Dim iProductIndex As Integer = Array.BinarySearch(ProductList, Trim(arrRow(4)))
+                        If iProductIndex < 0 Then
                             theFileUploadForm.lstValidationError.Items.Add("Product Enabled to be " & strProductList & " in Row " & iline)
                             iErrorRow = iErrorRow + 1
                         End If

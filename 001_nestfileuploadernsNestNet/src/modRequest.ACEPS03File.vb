@@ -313,15 +313,15 @@ endingLoop:
         Dim intQtyFactor, oCreditHit, oOneSide As String
         Dim strMaturity As String
         Dim strFutOptType As String
-        Dim intACEDi, intTotUPloadedRow As Integer
+        Dim intSentRows, intSkippedRows As Integer
         Dim strPriceUnit As String
         Dim strPriceLot As String 'mnimum tradible lot f ace
         intValCount = theFileUploadForm.lstValidationFine.Items.Count
         dblTotal = theFileUploadForm.lstValidationFine.Items.Count
         strRemarks = ""
         Dim oRq As OMRequest = New OMRequest("om_publish_cf_positions_fu")
-        intACEDi = 0
-        intTotUPloadedRow = 0
+        intSentRows = 0
+        intSkippedRows = 0
         For intNO = 0 To (intValCount - 1)
             Dim dblLS As Double = 0
             Dim dblSS As Double = 0
@@ -334,7 +334,7 @@ endingLoop:
 
             If Val(strTemp(10)) = 0 And Val(strTemp(12)) = 0 And Val(strTemp(14)) - Val(strTemp(16)) = 0 Then
                 ' This counter holds the skipped zero rows and is not reported.
-                intTotUPloadedRow = intTotUPloadedRow + 1
+                intSkippedRows = intSkippedRows + 1
                 GoTo endingLoop
             End If
 
@@ -414,7 +414,7 @@ endingLoop:
                 Call oNm.OMaddData(54247, Trim(SourceUserId))
                 Call oNm.OMaddData(64056, UserIdBroker)
 
-                intACEDi = intACEDi + 1
+                intSentRows = intSentRows + 1
                 Dim oReq_ACE As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, oRqCbNoRes, oContextData)
 
             End If

@@ -13,7 +13,7 @@ Partial Module modRequest
     ''' <param name="strAdd"></param>
     Public Function AddClientInformation(ByVal strAdd As String)
         Dim counter As Integer
-        Dim strTraderNo As String
+        Dim strRqName As String
         Dim strErrorFile As String
         'request
         Dim oCallBack As New CRqCb_client
@@ -27,11 +27,11 @@ Partial Module modRequest
         ' Only "Add" and "Modify" are handled. The choice selects the request template, the
         ' client-code rules and the loop used below.
         If strAdd = "Add" Then
-            strTraderNo = "om_add_account_fu"
+            strRqName = "om_add_account_fu"
         ElseIf strAdd = "Modify" Then
-            strTraderNo = "om_modify_account_fu"
+            strRqName = "om_modify_account_fu"
         End If
-        Dim action_mess As New OMRequest(strTraderNo)
+        Dim action_mess As New OMRequest(strRqName)
         Dim mVarCounter As Long
         Dim str As String
         Dim mVarUserSplit() As String

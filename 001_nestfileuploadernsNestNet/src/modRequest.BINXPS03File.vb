@@ -12,7 +12,7 @@ Partial Module modRequest
     Function ReqBINXPS03File()
         Dim rqCb1 As New CRqCb
         Dim oContext As New Object
-        Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strExpiry As String
+        Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strStrike As String
         Dim icount As Integer = theFileUploadForm.lstValidationFine.Items.Count
         noOfRows = theFileUploadForm.lstValidationFine.Items.Count
         strRemarks = ""
@@ -48,14 +48,14 @@ Partial Module modRequest
                 ' fields 8 and 9. The contract table must hold futures under those values, or no
                 ' row matches.
                 If Mid(arrNEWdata(5), 1, 3) = "FUT" Or Mid(arrNEWdata(5), 1, 3) = "CPF" Then
-                    strExpiry = -1
+                    strStrike = -1
                     arrNEWdata(9) = "XX"
                 ElseIf Mid(arrNEWdata(5), 1, 3) = "OPT" Or Mid(arrNEWdata(5), 1, 3) = "CPO" Then
-                    strExpiry = arrNEWdata(8)
+                    strStrike = arrNEWdata(8)
                 End If
                 ' The match is on instrument, symbol, expiry, strike and option type, and only the
                 ' first matching row's token and lot size are used.
-                Dim drContractRow() As DataRow = BINXContractTable.Select("InstrumentName='" & Trim(arrNEWdata(5)) & " ' AND Symbol='" & Trim(arrNEWdata(6)) & "' AND ExpiryDate='" & Trim(arrNEWdata(7)) & "' AND StrikePrice ='" & strExpiry & "' and OptionType='" & Trim(arrNEWdata(9)) & "'")
+                Dim drContractRow() As DataRow = BINXContractTable.Select("InstrumentName='" & Trim(arrNEWdata(5)) & " ' AND Symbol='" & Trim(arrNEWdata(6)) & "' AND ExpiryDate='" & Trim(arrNEWdata(7)) & "' AND StrikePrice ='" & strStrike & "' and OptionType='" & Trim(arrNEWdata(9)) & "'")
                 If drContractRow.Length > 0 Then
                     vartoken = drContractRow(0)("Token").ToString
                     Dim iLot As Long
@@ -174,7 +174,7 @@ Partial Module modRequest
     Function ReqBINXPS03File_cf()
         Dim rqCb1 As New CRqCbNoResponseNeeded
         Dim oContext As New Object
-        Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strExpiry As String
+        Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strStrike As String
         Dim icount As Integer = theFileUploadForm.lstValidationFine.Items.Count
         noOfRows = theFileUploadForm.lstValidationFine.Items.Count
         strRemarks = ""
@@ -192,12 +192,12 @@ Partial Module modRequest
             If Val(arrNEWdata(24)) = 0 And Val(arrNEWdata(26)) = 0 Then
             Else
                 If Mid(arrNEWdata(5), 1, 3) = "FUT" Or Mid(arrNEWdata(5), 1, 3) = "CPF" Then
-                    strExpiry = -1
+                    strStrike = -1
                     arrNEWdata(9) = "XX"
                 ElseIf Mid(arrNEWdata(5), 1, 3) = "OPT" Or Mid(arrNEWdata(5), 1, 3) = "CPO" Then
-                    strExpiry = arrNEWdata(8)
+                    strStrike = arrNEWdata(8)
                 End If
-                Dim drContractRow() As DataRow = BINXContractTable.Select("InstrumentName='" & Trim(arrNEWdata(5)) & " ' AND Symbol='" & Trim(arrNEWdata(6)) & "' AND ExpiryDate='" & Trim(arrNEWdata(7)) & "' AND StrikePrice ='" & strExpiry & "' and OptionType='" & Trim(arrNEWdata(9)) & "'")
+                Dim drContractRow() As DataRow = BINXContractTable.Select("InstrumentName='" & Trim(arrNEWdata(5)) & " ' AND Symbol='" & Trim(arrNEWdata(6)) & "' AND ExpiryDate='" & Trim(arrNEWdata(7)) & "' AND StrikePrice ='" & strStrike & "' and OptionType='" & Trim(arrNEWdata(9)) & "'")
                 If drContractRow.Length > 0 Then
                     vartoken = drContractRow(0)("Token").ToString
                     Dim iLot As Long
@@ -286,7 +286,7 @@ Partial Module modRequest
     Function ReqBCXPS03File()
         Dim rqCb1 As New CRqCb
         Dim oContext As New Object
-        Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strExpiry As String
+        Dim arrNEWdata() As String, noOfRows As Double, ele As Object, strStrike As String
         Dim icount As Integer = theFileUploadForm.lstValidationFine.Items.Count
         noOfRows = theFileUploadForm.lstValidationFine.Items.Count
         strRemarks = ""
@@ -312,27 +312,27 @@ Partial Module modRequest
                 End If
             Else
                 If Mid(arrNEWdata(5), 1, 3) = "FUT" Then
-                    strExpiry = -1
+                    strStrike = -1
                     arrNEWdata(9) = "XX"
                 ElseIf Mid(arrNEWdata(5), 1, 3) = "OPT" Then
-                    strExpiry = arrNEWdata(8)
+                    strStrike = arrNEWdata(8)
 
                 End If
                 ' All spaces become dashes, so the expiry splits into day, month and year. At
-                ' least three parts are needed, or vv(2) fails.
+                ' least three parts are needed, or arrDateParts(2) fails.
                 arrNEWdata(7) = Replace(arrNEWdata(7), " ", "-", 1, , vbBinaryCompare)
-                Dim vv As Object = Split(Trim(arrNEWdata(7)), "-")
+                Dim arrDateParts As Object = Split(Trim(arrNEWdata(7)), "-")
                 ' Only a two-digit year is widened, using the first two digits of the current
                 ' year, so "25" becomes "2025" in a year starting with 20. Years of any other
                 ' length are passed on unchanged.
-                If Len(vv(2)) <> 4 Then
-                    If Len(vv(2)) = 2 Then
-                        Dim vy = Mid(Year(Now), 1, 2)
-                        vv(2) = vy & vv(2)
-                        arrNEWdata(7) = UCase(vv(0) & "-" & vv(1) & "-" & vv(2))
+                If Len(arrDateParts(2)) <> 4 Then
+                    If Len(arrDateParts(2)) = 2 Then
+                        Dim sCentury = Mid(Year(Now), 1, 2)
+                        arrDateParts(2) = sCentury & arrDateParts(2)
+                        arrNEWdata(7) = UCase(arrDateParts(0) & "-" & arrDateParts(1) & "-" & arrDateParts(2))
                     End If
                 End If
-                Dim drContractRow() As DataRow = BCX_CO_ContractTable.Select("InstrumentName='" & Trim(arrNEWdata(5)) & " ' AND Symbol='" & Trim(arrNEWdata(6)) & "' AND ExpiryDate='" & Trim(arrNEWdata(7)) & "' AND StrikePrice ='" & strExpiry & "' and OptionType='" & Trim(arrNEWdata(9)) & "'")
+                Dim drContractRow() As DataRow = BCX_CO_ContractTable.Select("InstrumentName='" & Trim(arrNEWdata(5)) & " ' AND Symbol='" & Trim(arrNEWdata(6)) & "' AND ExpiryDate='" & Trim(arrNEWdata(7)) & "' AND StrikePrice ='" & strStrike & "' and OptionType='" & Trim(arrNEWdata(9)) & "'")
                 If drContractRow.Length > 0 Then
                     'Execute bcx 
                     vartoken = drContractRow(0)("Token").ToString

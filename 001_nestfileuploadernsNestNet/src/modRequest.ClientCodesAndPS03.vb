@@ -151,7 +151,7 @@ Partial Module modRequest
         Dim stringarray() As String
         Dim dr() As DataRow
         Dim contract_Rs_code1 As String
-        Dim strExpiry As String
+        Dim strCentury As String
         Dim variable As Object
         Dim intStrickPrice As Long
         Dim intValiadateProgress As Integer
@@ -188,8 +188,8 @@ Partial Module modRequest
                 variable = Split(Trim(stringarray(10)), "-")
                 If Len(variable(2)) <> 4 Then
                     If Len(variable(2)) = 2 Then
-                        strExpiry = Mid(CStr(Year(Now)), 1, 2)
-                        variable(2) = strExpiry & variable(2)
+                        strCentury = Mid(CStr(Year(Now)), 1, 2)
+                        variable(2) = strCentury & variable(2)
                         If Len(variable(0)) = 1 Then variable(0) = "0" & variable(0)
                         stringarray(10) = UCase(variable(0) & "-" & variable(1) & "-" & variable(2))
                     End If

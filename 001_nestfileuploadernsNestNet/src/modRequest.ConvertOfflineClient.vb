@@ -12,7 +12,7 @@ Partial Module modRequest
     ''' columns, and a column is sent only when the row reaches it and it is not blank.
     ''' </summary>
     Public Function ReqConvertOfflinetoInvestorClient(ByVal strAdd As String)
-        Dim objRad As modCallBack.CRqCb_client = New modCallBack.CRqCb_client()
+        Dim objRqCb As modCallBack.CRqCb_client = New modCallBack.CRqCb_client()
         Dim oContext = New Object()
         Dim NST_REQ As String
         If strAdd = "Add" Then
@@ -360,7 +360,7 @@ Partial Module modRequest
                 ' the first of five rows.
                 objNm.OMaddData(32760, lngLoop & "," & count)
                 Dim objCbData As com.prideren.omne.om.OMRequest = _
-                             oNestNexusEngine.addRq(objNm, objRad, oContext)
+                             oNestNexusEngine.addRq(objNm, objRqCb, oContext)
                 objNm = Nothing
 
             End If
@@ -373,7 +373,7 @@ Partial Module modRequest
     ''' "E" on every user.
     ''' </summary>
     Public Function ReqDealerPasswordReset()
-        Dim objRad As modCallBack.CRqCb = New modCallBack.CRqCb()
+        Dim objRqCb As modCallBack.CRqCb = New modCallBack.CRqCb()
         Dim oContext = New Object()
         Dim NST_REQ = "om_change_user_details_fu"
         Dim objRq As com.prideren.omne.om.OMRequest = New com.prideren.omne.om.OMRequest(NST_REQ)
@@ -411,7 +411,7 @@ Partial Module modRequest
                 objNm.OMaddData(32760, lngLoop & "," & count)
 
                 Dim objCbData As com.prideren.omne.om.OMRequest = _
-                             oNestNexusEngine.addRq(objNm, objRad, oContext)
+                             oNestNexusEngine.addRq(objNm, objRqCb, oContext)
                 objNm = Nothing
             End If
         Next
@@ -426,7 +426,7 @@ Partial Module modRequest
         ' Any exception shows its message and ends the loop, so rows after the failing one are not
         ' sent.
         Try
-            Dim objRad As modCallBack.CRqCb_Response_count = New modCallBack.CRqCb_Response_count()
+            Dim objRqCb As modCallBack.CRqCb_Response_count = New modCallBack.CRqCb_Response_count()
             Dim oContext = New Object()
             Dim NST_REQ = "om_modify_user_fu"
 
@@ -482,7 +482,7 @@ Partial Module modRequest
                     objNm.OMaddData(32760, lngLoop & "," & lngLength)
 
                     Dim objCbData As com.prideren.omne.om.OMRequest = _
-                                 oNestNexusEngine.addRqDontStore(objNm, objRad, oContext)
+                                 oNestNexusEngine.addRqDontStore(objNm, objRqCb, oContext)
                     objNm = Nothing
                 End If
             Next
@@ -497,7 +497,7 @@ Partial Module modRequest
     ''' Sends a single role change for one user. An empty role string sends nothing.
     ''' </summary>
     Public Function ReqDealerUploaderRoles(ByVal strUser As String, ByVal strRoles As String)
-        Dim objRad As modCallBack.CRqCb = New modCallBack.CRqCb()
+        Dim objRqCb As modCallBack.CRqCb = New modCallBack.CRqCb()
         Dim oContext = New Object()
 
         Dim NST_REQ = "om_modify_user_fu"
@@ -518,7 +518,7 @@ Partial Module modRequest
             objNm.OMaddData(32760, 0 & "," & 0)
 
             Dim objCbData As com.prideren.omne.om.OMRequest = _
-                         oNestNexusEngine.addRq(objNm, objRad, oContext)
+                         oNestNexusEngine.addRq(objNm, objRqCb, oContext)
             objNm = Nothing
         End If
     End Function
@@ -529,7 +529,7 @@ Partial Module modRequest
     ''' An empty count sends nothing.
     ''' </summary>
     Public Function ReqUploadCountSetting(ByVal strUser As String, ByVal strcount As String)
-        Dim objRad As modCallBack.CRqCbNoResponseNeeded = New modCallBack.CRqCbNoResponseNeeded()
+        Dim objRqCb As modCallBack.CRqCbNoResponseNeeded = New modCallBack.CRqCbNoResponseNeeded()
         Dim oContext = New Object()
         Dim NST_REQ = "om_modify_user_fu" ' Request
         Dim objRq As com.prideren.omne.om.OMRequest = _
@@ -542,7 +542,7 @@ Partial Module modRequest
             objNm.OMaddData(31003, strUser)
             objNm.OMaddData(32760, 0 & "," & 0)
             Dim objCbData As com.prideren.omne.om.OMRequest = _
-                         oNestNexusEngine.addRq(objNm, objRad, oContext)
+                         oNestNexusEngine.addRq(objNm, objRqCb, oContext)
             objNm = Nothing
         End If
 

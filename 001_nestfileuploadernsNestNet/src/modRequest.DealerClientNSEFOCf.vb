@@ -45,11 +45,11 @@ Partial Module modRequest
       Progress_Count = theFileUploadForm.lstValidationFine.Items.Count
 
       Dim mOMCfPosition As OMRequest = New OMRequest("om_publish_cf_positions_fu")
-      Dim valbroker As String = ""
+      Dim strInWeights As String = ""
       Dim cg_values As String
       cg_values = "INWEIGHTS"
       Dim filterstr As Object
-      fetche_config_value(cg_values, valbroker)
+      fetche_config_value(cg_values, strInWeights)
 
       ' Row columns: 0 user, 1 account, 2 segment, 3 instrument, 4 symbol, 5 expiry, 6 strike, 7
       ' option type, 8/9 buy quantity and price, 10/11 sell quantity and price, 12 the value for
@@ -243,7 +243,7 @@ Partial Module modRequest
             ' When the INWEIGHTS setting is "N", quantities are multiplied by lot size. When it is
             ' "Y", they are sent as given. With any other value neither side is added, but the
             ' request is still submitted.
-            If UCase(valbroker) = "N" Then
+            If UCase(strInWeights) = "N" Then
               If Val(commodityString(8)) <> 0 Then
                 omcfPos.OMaddData(12003, "B")
                 omcfPos.OMaddData(64770, Val(commodityString(8)) * LotSize)
@@ -257,7 +257,7 @@ Partial Module modRequest
                 omcfPos.OMaddData(64773, Val(commodityString(11)) * 100 / ((GeneralNum / GeneralDen) * (PriceNum / PriceDen)))
               End If
 
-            ElseIf UCase(valbroker) = "Y" Then
+            ElseIf UCase(strInWeights) = "Y" Then
               If Val(commodityString(8)) <> 0 Then
                 omcfPos.OMaddData(12003, "B")
                 omcfPos.OMaddData(64770, Val(commodityString(8)))

@@ -27,7 +27,7 @@ Partial Module modRequest
         Dim strText() As String
         Dim rqFO As OMRequest
         Dim rqReply As OMRequest
-        Dim rqBuyNeedMsg As OMNM
+        Dim posMsg As OMNM
         Dim mystring As String
 
         Dim accountid As String
@@ -41,7 +41,7 @@ Partial Module modRequest
             ' The message template is created once and each row builds a fresh OMNM from it, so
             ' fields never carry over between rows.
             For i As Integer = 0 To iTempCounter - 1
-                rqBuyNeedMsg = New OMNM(rqFO.OMgetRqMsg())
+                posMsg = New OMNM(rqFO.OMgetRqMsg())
                 mystring = theFileUploadForm.lstValidationFine.Items.Item(i)
 
                 ' Progress advances for every row, including skipped ones, so the bar still
@@ -63,10 +63,10 @@ Partial Module modRequest
                     ' stays Nothing, and VB treats Nothing <> "" as False, so every row lands in
                     ' the mismatch list.
                     accountid = GetToken("NSE", Trim(strText(2)), Trim(strText(3)), "", "", 0, "", "", "", "", "", "")
-                    rqBuyNeedMsg.OMaddData(63001, "nse_cm")
+                    posMsg.OMaddData(63001, "nse_cm")
                 ElseIf theFileUploadForm.cboOptions.Text = "Dealer-Client Position Information - MCXSX-CM" Then
                     accountid = GetToken("MCXSX-EQ", Trim(strText(2)), Trim(strText(3)), "", "", 0, "", "", "", "", "", "")
-                    rqBuyNeedMsg.OMaddData(63001, "mcx_cm")
+                    posMsg.OMaddData(63001, "mcx_cm")
                 End If
 
                 If accountid <> "" Then
@@ -75,52 +75,52 @@ Partial Module modRequest
                         ' With the postfix box checked, "-" and BrokerCode are appended after
                         ' trimming and upper-casing, e.g. " ab1" becomes "AB1-" & BrokerCode. The
                         ' same rule is applied to 54001 and 64050 so all three stay consistent.
-                        rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
+                        posMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
                     Else
-                        rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))))
+                        posMsg.OMaddData(31003, Trim(UCase(strText(0))))
                     End If
 
                     If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                        rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
+                        posMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
                     Else
-                        rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))))
+                        posMsg.OMaddData(54001, Trim(UCase(strText(1))))
                     End If
 
                     If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                        rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
+                        posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
                     Else
-                        rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
+                        posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
                     End If
 
-                    rqBuyNeedMsg.OMaddData(10100, Trim(accountid))
+                    posMsg.OMaddData(10100, Trim(accountid))
 
                     ' Buy takes precedence. When both quantities are nonzero, the sell side of
                     ' that row is not sent.
                     If Val(strText(4)) <> 0 Then
-                        rqBuyNeedMsg.OMaddData(12003, "B")
-                        rqBuyNeedMsg.OMaddData(54041, Val(strText(4)))
+                        posMsg.OMaddData(12003, "B")
+                        posMsg.OMaddData(54041, Val(strText(4)))
                         ' Price is sent in hundredths: 123.45 becomes 12345.
-                        rqBuyNeedMsg.OMaddData(54043, (Val(strText(5)) * 100))
+                        posMsg.OMaddData(54043, (Val(strText(5)) * 100))
                     ElseIf Val(strText(6)) <> 0 Then
-                        rqBuyNeedMsg.OMaddData(12003, "S")
-                        rqBuyNeedMsg.OMaddData(54042, Val(strText(6)))
-                        rqBuyNeedMsg.OMaddData(54044, (Val(strText(7)) * 100))
+                        posMsg.OMaddData(12003, "S")
+                        posMsg.OMaddData(54042, Val(strText(6)))
+                        posMsg.OMaddData(54044, (Val(strText(7)) * 100))
                     End If
-                    rqBuyNeedMsg.OMaddData(64030, Trim(strText(8)))
+                    posMsg.OMaddData(64030, Trim(strText(8)))
 
-                    rqBuyNeedMsg.OMaddData(54211, "NP")
-                    rqBuyNeedMsg.OMaddData(64056, UserIdBroker)
-                    rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
-                    rqBuyNeedMsg.OMaddData(50100, getDateBOE(Now()))
-                    rqBuyNeedMsg.OMaddData(63059, "1")
+                    posMsg.OMaddData(54211, "NP")
+                    posMsg.OMaddData(64056, UserIdBroker)
+                    posMsg.OMaddData(54247, Trim(SourceUserId))
+                    posMsg.OMaddData(50100, getDateBOE(Now()))
+                    posMsg.OMaddData(63059, "1")
                     ' Zero-based list position and total, e.g. "4,10" for the fifth of ten rows.
                     ' Skipped rows leave gaps, so these numbers are not a count of messages sent.
-                    rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
+                    posMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
-                    rqBuyNeedMsg = Nothing
+                    rqReply = oNestNexusEngine.addRq(posMsg, crq, oContext)
+                    posMsg = Nothing
                 Else
-                    rqBuyNeedMsg = Nothing
+                    posMsg = Nothing
                     theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the Contract file uploaded")
                     theFileUploadForm.lstUpdationFailure.Items.Add(theFileUploadForm.lstValidationFine.Items.Item(i))
                     theFileUploadForm.lstUpdationFailure.Items.Add("----------------------------------------------")
@@ -145,7 +145,7 @@ Partial Module modRequest
         Dim strText() As String
         Dim rqFO As OMRequest
         Dim rqReply As OMRequest
-        Dim rqBuyNeedMsg As OMNM
+        Dim posMsg As OMNM
         Dim mystring As String
 
         Dim accountid As String
@@ -157,7 +157,7 @@ Partial Module modRequest
             rqFO = New OMRequest("om_publish_cf_positions_fu")
 
             For i As Integer = 0 To iTempCounter - 1
-                rqBuyNeedMsg = New OMNM(rqFO.OMgetRqMsg())
+                posMsg = New OMNM(rqFO.OMgetRqMsg())
                 mystring = theFileUploadForm.lstValidationFine.Items.Item(i)
 
                 Progress_Bar(iTotalCount, i + 1)
@@ -169,56 +169,56 @@ Partial Module modRequest
 
                 If theFileUploadForm.cboOptions.Text = "Dealer-Client Position Information - NSE" Then
                     accountid = GetToken("NSE", Trim(strText(2)), Trim(strText(3)), "", "", 0, "", "", "", "", "", "")
-                    rqBuyNeedMsg.OMaddData(63001, "nse_cm")
+                    posMsg.OMaddData(63001, "nse_cm")
                 ElseIf theFileUploadForm.cboOptions.Text = "Dealer-Client Position Information - MCXSX-CM" Then
                     accountid = GetToken("MCXSX-EQ", Trim(strText(2)), Trim(strText(3)), "", "", 0, "", "", "", "", "", "")
-                    rqBuyNeedMsg.OMaddData(63001, "mcx_cm")
+                    posMsg.OMaddData(63001, "mcx_cm")
                 End If
 
                 If accountid <> "" Then
 
                     If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                        rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
+                        posMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
                     Else
-                        rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))))
+                        posMsg.OMaddData(31003, Trim(UCase(strText(0))))
                     End If
 
                     If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                        rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
+                        posMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
                     Else
-                        rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))))
+                        posMsg.OMaddData(54001, Trim(UCase(strText(1))))
                     End If
 
                     If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                        rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
+                        posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
                     Else
-                        rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
+                        posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
                     End If
 
-                    rqBuyNeedMsg.OMaddData(10100, Trim(accountid))
+                    posMsg.OMaddData(10100, Trim(accountid))
 
                     If Val(strText(4)) <> 0 Then
-                        rqBuyNeedMsg.OMaddData(12003, "B")
-                        rqBuyNeedMsg.OMaddData(64770, Val(strText(4)))
-                        rqBuyNeedMsg.OMaddData(64772, (Val(strText(5)) * 100))
+                        posMsg.OMaddData(12003, "B")
+                        posMsg.OMaddData(64770, Val(strText(4)))
+                        posMsg.OMaddData(64772, (Val(strText(5)) * 100))
                     ElseIf Val(strText(6)) <> 0 Then
-                        rqBuyNeedMsg.OMaddData(12003, "S")
-                        rqBuyNeedMsg.OMaddData(64771, Val(strText(6)))
-                        rqBuyNeedMsg.OMaddData(64773, (Val(strText(7)) * 100))
+                        posMsg.OMaddData(12003, "S")
+                        posMsg.OMaddData(64771, Val(strText(6)))
+                        posMsg.OMaddData(64773, (Val(strText(7)) * 100))
                     End If
-                    rqBuyNeedMsg.OMaddData(64030, Trim(strText(8)))
+                    posMsg.OMaddData(64030, Trim(strText(8)))
 
-                    rqBuyNeedMsg.OMaddData(54211, "user cf pos")
-                    rqBuyNeedMsg.OMaddData(64056, UserIdBroker)
-                    rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
-                    rqBuyNeedMsg.OMaddData(50100, getDateBOE(Now()))
-                    rqBuyNeedMsg.OMaddData(63059, "1")
-                    rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
+                    posMsg.OMaddData(54211, "user cf pos")
+                    posMsg.OMaddData(64056, UserIdBroker)
+                    posMsg.OMaddData(54247, Trim(SourceUserId))
+                    posMsg.OMaddData(50100, getDateBOE(Now()))
+                    posMsg.OMaddData(63059, "1")
+                    posMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
-                    rqBuyNeedMsg = Nothing
+                    rqReply = oNestNexusEngine.addRq(posMsg, crq, oContext)
+                    posMsg = Nothing
                 Else
-                    rqBuyNeedMsg = Nothing
+                    posMsg = Nothing
                 End If
             Next
         Catch ex As Exception
@@ -239,7 +239,7 @@ Partial Module modRequest
         Dim strText() As String
         Dim rqFO As OMRequest
         Dim rqReply As OMRequest
-        Dim rqBuyNeedMsg As OMNM
+        Dim posMsg As OMNM
         Dim mystring As String
 
         Try
@@ -258,52 +258,52 @@ Partial Module modRequest
                     Continue For
                 End If
                 ' Created only after the skip check, so skipped rows build no message.
-                rqBuyNeedMsg = New OMNM(rqFO.OMgetRqMsg())
+                posMsg = New OMNM(rqFO.OMgetRqMsg())
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
+                    posMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))))
+                    posMsg.OMaddData(31003, Trim(UCase(strText(0))))
                 End If
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
+                    posMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))))
+                    posMsg.OMaddData(54001, Trim(UCase(strText(1))))
                 End If
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
+                    posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
+                    posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
                 End If
 
-                rqBuyNeedMsg.OMaddData(63001, Trim(strText(2)))
+                posMsg.OMaddData(63001, Trim(strText(2)))
                 ' Val drops leading zeros and turns non-numeric text into 0, e.g. "00532" becomes
                 ' 532.
-                rqBuyNeedMsg.OMaddData(10100, Val(strText(3)))
+                posMsg.OMaddData(10100, Val(strText(3)))
 
                 If Val(strText(4)) <> 0 Then
-                    rqBuyNeedMsg.OMaddData(12003, "B")
-                    rqBuyNeedMsg.OMaddData(54041, Val(strText(4)))
-                    rqBuyNeedMsg.OMaddData(54043, (Val(strText(5)) * 100))
+                    posMsg.OMaddData(12003, "B")
+                    posMsg.OMaddData(54041, Val(strText(4)))
+                    posMsg.OMaddData(54043, (Val(strText(5)) * 100))
                 ElseIf Val(strText(6)) <> 0 Then
-                    rqBuyNeedMsg.OMaddData(12003, "S")
-                    rqBuyNeedMsg.OMaddData(54042, Val(strText(6)))
-                    rqBuyNeedMsg.OMaddData(54044, (Val(strText(7)) * 100))
+                    posMsg.OMaddData(12003, "S")
+                    posMsg.OMaddData(54042, Val(strText(6)))
+                    posMsg.OMaddData(54044, (Val(strText(7)) * 100))
                 End If
-                rqBuyNeedMsg.OMaddData(64030, Trim(strText(8)))
-                rqBuyNeedMsg.OMaddData(63059, Trim(strText(9)))
-                rqBuyNeedMsg.OMaddData(54211, "NP")
-                rqBuyNeedMsg.OMaddData(64056, UserIdBroker)
-                rqBuyNeedMsg.OMaddData(50100, getDateBOE(Now()))
-                rqBuyNeedMsg.OMaddData(63059, "1")
-                rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
-                rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
+                posMsg.OMaddData(64030, Trim(strText(8)))
+                posMsg.OMaddData(63059, Trim(strText(9)))
+                posMsg.OMaddData(54211, "NP")
+                posMsg.OMaddData(64056, UserIdBroker)
+                posMsg.OMaddData(50100, getDateBOE(Now()))
+                posMsg.OMaddData(63059, "1")
+                posMsg.OMaddData(54247, Trim(SourceUserId))
+                posMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
+                rqReply = oNestNexusEngine.addRq(posMsg, crq, oContext)
 
-                rqBuyNeedMsg = Nothing
+                posMsg = Nothing
             Next
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -323,7 +323,7 @@ Partial Module modRequest
         Dim strText() As String
         Dim rqFO As OMRequest
         Dim rqReply As OMRequest
-        Dim rqBuyNeedMsg As OMNM
+        Dim posMsg As OMNM
         Dim mystring As String
 
         Try
@@ -341,50 +341,50 @@ Partial Module modRequest
                 If Val(strText(4)) = 0 And Val(strText(6)) = 0 Then
                     Continue For
                 End If
-                rqBuyNeedMsg = New OMNM(rqFO.OMgetRqMsg())
+                posMsg = New OMNM(rqFO.OMgetRqMsg())
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
+                    posMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))))
+                    posMsg.OMaddData(31003, Trim(UCase(strText(0))))
                 End If
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
+                    posMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))))
+                    posMsg.OMaddData(54001, Trim(UCase(strText(1))))
                 End If
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
+                    posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
+                    posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
                 End If
 
-                rqBuyNeedMsg.OMaddData(63001, Trim(strText(2)))
-                rqBuyNeedMsg.OMaddData(10100, Val(strText(3)))
+                posMsg.OMaddData(63001, Trim(strText(2)))
+                posMsg.OMaddData(10100, Val(strText(3)))
 
                 If Val(strText(4)) <> 0 Then
-                    rqBuyNeedMsg.OMaddData(12003, "B")
-                    rqBuyNeedMsg.OMaddData(64770, Val(strText(4)))
-                    rqBuyNeedMsg.OMaddData(64772, (Val(strText(5)) * 100))
+                    posMsg.OMaddData(12003, "B")
+                    posMsg.OMaddData(64770, Val(strText(4)))
+                    posMsg.OMaddData(64772, (Val(strText(5)) * 100))
                 ElseIf Val(strText(6)) <> 0 Then
-                    rqBuyNeedMsg.OMaddData(12003, "S")
-                    rqBuyNeedMsg.OMaddData(64771, Val(strText(6)))
-                    rqBuyNeedMsg.OMaddData(64773, (Val(strText(7)) * 100))
+                    posMsg.OMaddData(12003, "S")
+                    posMsg.OMaddData(64771, Val(strText(6)))
+                    posMsg.OMaddData(64773, (Val(strText(7)) * 100))
                 End If
-                rqBuyNeedMsg.OMaddData(64030, Trim(strText(8)))
-                rqBuyNeedMsg.OMaddData(63059, Trim(strText(9)))
-                rqBuyNeedMsg.OMaddData(54211, "user cf pos")
-                rqBuyNeedMsg.OMaddData(64056, UserIdBroker)
-                rqBuyNeedMsg.OMaddData(50100, getDateBOE(Now()))
-                rqBuyNeedMsg.OMaddData(63059, "1")
-                rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
-                rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
+                posMsg.OMaddData(64030, Trim(strText(8)))
+                posMsg.OMaddData(63059, Trim(strText(9)))
+                posMsg.OMaddData(54211, "user cf pos")
+                posMsg.OMaddData(64056, UserIdBroker)
+                posMsg.OMaddData(50100, getDateBOE(Now()))
+                posMsg.OMaddData(63059, "1")
+                posMsg.OMaddData(54247, Trim(SourceUserId))
+                posMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
+                rqReply = oNestNexusEngine.addRq(posMsg, crq, oContext)
 
-                rqBuyNeedMsg = Nothing
+                posMsg = Nothing
             Next
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -405,7 +405,7 @@ Partial Module modRequest
         Dim strText() As String
         Dim rqFO As OMRequest
         Dim rqReply As OMRequest
-        Dim rqBuyNeedMsg As OMNM
+        Dim posMsg As OMNM
         Dim mystring As String
 
         Dim iMultiplier As Integer
@@ -430,27 +430,27 @@ Partial Module modRequest
                 If Val(strText(4)) = 0 And Val(strText(6)) = 0 Then
                     Continue For
                 End If
-                rqBuyNeedMsg = New OMNM(rqFO.OMgetRqMsg())
+                posMsg = New OMNM(rqFO.OMgetRqMsg())
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
+                    posMsg.OMaddData(31003, Trim(UCase(strText(0))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(31003, Trim(UCase(strText(0))))
+                    posMsg.OMaddData(31003, Trim(UCase(strText(0))))
                 End If
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
+                    posMsg.OMaddData(54001, Trim(UCase(strText(1))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(54001, Trim(UCase(strText(1))))
+                    posMsg.OMaddData(54001, Trim(UCase(strText(1))))
                 End If
 
                 If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                    rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
+                    posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))) & "-" & BrokerCode)
                 Else
-                    rqBuyNeedMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
+                    posMsg.OMaddData(64050, "account-" & Trim(UCase(strText(1))))
                 End If
 
-                rqBuyNeedMsg.OMaddData(63001, Trim(strText(2)))
+                posMsg.OMaddData(63001, Trim(strText(2)))
 
                 ' Single quotes are doubled so an identifier containing an apostrophe keeps the
                 ' filter expression valid. When several rows match, only the first is used.
@@ -470,34 +470,34 @@ Partial Module modRequest
                     ' exception.
                     lotMultiplier = iMultiplier / iTradingLot
 
-                    rqBuyNeedMsg.OMaddData(10100, aceid)
+                    posMsg.OMaddData(10100, aceid)
 
                     If Val(strText(4)) <> 0 Then
-                        rqBuyNeedMsg.OMaddData(12003, "B")
+                        posMsg.OMaddData(12003, "B")
                         ' Lots become units: 3 lots with TradingLot 100 sends 300.
-                        rqBuyNeedMsg.OMaddData(54041, Val(strText(4)) * iTradingLot)
+                        posMsg.OMaddData(54041, Val(strText(4)) * iTradingLot)
                         ' Hundredths divided by lotMultiplier: price 50 with lotMultiplier 0.1
                         ' sends 50 × 100 / 0.1 = 50000. priceMultiplier is set to 1, so only
                         ' lotMultiplier changes the value.
-                        rqBuyNeedMsg.OMaddData(54043, (Val(strText(5)) * 100 / (lotMultiplier / priceMultiplier)))
+                        posMsg.OMaddData(54043, (Val(strText(5)) * 100 / (lotMultiplier / priceMultiplier)))
                     ElseIf Val(strText(6)) <> 0 Then
-                        rqBuyNeedMsg.OMaddData(12003, "S")
-                        rqBuyNeedMsg.OMaddData(54042, Val(strText(6)) * iTradingLot)
-                        rqBuyNeedMsg.OMaddData(54044, (Val(strText(7)) * 100 / (lotMultiplier / priceMultiplier)))
+                        posMsg.OMaddData(12003, "S")
+                        posMsg.OMaddData(54042, Val(strText(6)) * iTradingLot)
+                        posMsg.OMaddData(54044, (Val(strText(7)) * 100 / (lotMultiplier / priceMultiplier)))
                     End If
-                    rqBuyNeedMsg.OMaddData(64030, Trim(strText(8)))
-                    rqBuyNeedMsg.OMaddData(63059, "1")
-                    rqBuyNeedMsg.OMaddData(54211, "NP")
-                    rqBuyNeedMsg.OMaddData(64056, UserIdBroker)
-                    rqBuyNeedMsg.OMaddData(50100, getDateBOE(Now()))
-                    rqBuyNeedMsg.OMaddData(63059, "1")
-                    rqBuyNeedMsg.OMaddData(54247, Trim(SourceUserId))
-                    rqBuyNeedMsg.OMaddData(32760, i & "," & iTempCounter)
+                    posMsg.OMaddData(64030, Trim(strText(8)))
+                    posMsg.OMaddData(63059, "1")
+                    posMsg.OMaddData(54211, "NP")
+                    posMsg.OMaddData(64056, UserIdBroker)
+                    posMsg.OMaddData(50100, getDateBOE(Now()))
+                    posMsg.OMaddData(63059, "1")
+                    posMsg.OMaddData(54247, Trim(SourceUserId))
+                    posMsg.OMaddData(32760, i & "," & iTempCounter)
 
-                    rqReply = oNestNexusEngine.addRq(rqBuyNeedMsg, crq, oContext)
-                    rqBuyNeedMsg = Nothing
+                    rqReply = oNestNexusEngine.addRq(posMsg, crq, oContext)
+                    posMsg = Nothing
                 Else
-                    rqBuyNeedMsg = Nothing
+                    posMsg = Nothing
                     theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the Contract file uploaded")
                     theFileUploadForm.lstUpdationFailure.Items.Add(theFileUploadForm.lstValidationFine.Items.Item(i))
                     theFileUploadForm.lstUpdationFailure.Items.Add("----------------------------------------------")

@@ -312,22 +312,22 @@ Partial Module modRequest
                     Continue For
                 End If
 
-                Dim Mirgin_oms As OMNM
-                Mirgin_oms = New OMNM(rqholding.OMgetRqMsg)
+                Dim oHoldingMsg As OMNM
+                oHoldingMsg = New OMNM(rqholding.OMgetRqMsg)
                 dr_symbol_series = Nothing
-                If (theFileUploadForm.chkPostFixBroker.Checked) Then Mirgin_oms.OMaddData(54001, Trim(UCase(arrholdings(0))) + "-" + BrokerCode) Else Mirgin_oms.OMaddData(54001, Trim(UCase(arrholdings(0))))
+                If (theFileUploadForm.chkPostFixBroker.Checked) Then oHoldingMsg.OMaddData(54001, Trim(UCase(arrholdings(0))) + "-" + BrokerCode) Else oHoldingMsg.OMaddData(54001, Trim(UCase(arrholdings(0))))
                 ' If a row has both a scrip code and a symbol and series, both exchange and token
                 ' pairs are added, BSE first.
                 If Val(arrholdings(1)) > 0 Then
-                    Mirgin_oms.OMaddData(63001, "bse_cm")
-                    Mirgin_oms.OMaddData(10100, Val(arrholdings(1)))
+                    oHoldingMsg.OMaddData(63001, "bse_cm")
+                    oHoldingMsg.OMaddData(10100, Val(arrholdings(1)))
                 End If
                 If Trim(arrholdings(2)) <> "" And Trim(arrholdings(3)) <> "" Then
                     dr_symbol_series = SecurityTable.Select("Symbol='" + Trim(arrholdings(2)) + "' AND Series='" + Trim(arrholdings(3)) + "'")
                     If dr_symbol_series.Length > 0 Then
                         strToken = SecurityTable.Select("Symbol='" + Trim(arrholdings(2)) + "' AND Series='" + Trim(arrholdings(3)) + "'")(0)("Token").ToString()
-                        Mirgin_oms.OMaddData(63001, "nse_cm")
-                        Mirgin_oms.OMaddData(10100, strToken)
+                        oHoldingMsg.OMaddData(63001, "nse_cm")
+                        oHoldingMsg.OMaddData(10100, strToken)
                     Else
                         ' An unmatched symbol and series is listed as a failure, and the row is
                         ' skipped.
@@ -336,7 +336,7 @@ Partial Module modRequest
                     End If
                 End If
                 ' The quantity is rounded down, for example 10.7 becomes 10.
-                Mirgin_oms.OMaddData(64044, Math.Floor(Val(arrholdings(4))))
+                oHoldingMsg.OMaddData(64044, Math.Floor(Val(arrholdings(4))))
 
                 ' A haircut is sent only when column 5 equals 1. If no haircut row is found, 1 is
                 ' sent.
@@ -350,9 +350,9 @@ Partial Module modRequest
                             dr_HaircutToken = HaircutTable.Select("Token='" + strToken + "'")
                             If dr_HaircutToken.Length > 0 Then
                                 dblHircut = HaircutTable.Select("Token='" + strToken + "'")(0)("Haircut").ToString()
-                                Mirgin_oms.OMaddData(64172, dblHircut)
+                                oHoldingMsg.OMaddData(64172, dblHircut)
                             Else
-                                Mirgin_oms.OMaddData(64172, 1)
+                                oHoldingMsg.OMaddData(64172, 1)
                             End If
                         End If
                     End If
@@ -361,34 +361,34 @@ Partial Module modRequest
                     dr_HaircutChr = HaircutTable.Select("Scripcode='" + Trim(arrholdings(1)) + "'")
                     If dr_HaircutChr.Length > 0 Then
                         dblHircut = HaircutTable.Select("Scripcode='" + Trim(arrholdings(1)) + "'")(0)("Haircut").ToString()
-                        Mirgin_oms.OMaddData(64172, dblHircut)
+                        oHoldingMsg.OMaddData(64172, dblHircut)
                     Else
-                        Mirgin_oms.OMaddData(64172, 1)
+                        oHoldingMsg.OMaddData(64172, 1)
                     End If
 
                 End If
-                Mirgin_oms.OMaddData(64170, Val(arrholdings(5)))
-                Mirgin_oms.OMaddData(64171, Val(arrholdings(6)))
+                oHoldingMsg.OMaddData(64170, Val(arrholdings(5)))
+                oHoldingMsg.OMaddData(64171, Val(arrholdings(6)))
                 ' File_To_DataTable is indexed with the list index, so the table rows must be in
                 ' the same order as the validated list. Blank columns 12 and 13 default to "CNC"
                 ' and "MIS".
                 If Trim(File_To_DataTable.Rows(II)(12)) <> "" Then
-                    Mirgin_oms.OMaddData(64030, File_To_DataTable.Rows(II)(12))
+                    oHoldingMsg.OMaddData(64030, File_To_DataTable.Rows(II)(12))
                 Else
-                    Mirgin_oms.OMaddData(64030, "CNC")
+                    oHoldingMsg.OMaddData(64030, "CNC")
                 End If
 
                 If Trim(File_To_DataTable.Rows(II)(13)) <> "" Then
-                    Mirgin_oms.OMaddData(64182, File_To_DataTable.Rows(II)(13))
+                    oHoldingMsg.OMaddData(64182, File_To_DataTable.Rows(II)(13))
                 Else
-                    Mirgin_oms.OMaddData(64182, "MIS")
+                    oHoldingMsg.OMaddData(64182, "MIS")
                 End If
-                Mirgin_oms.OMaddData(64056, UserIdBroker)
-                Mirgin_oms.OMaddData(54247, Trim(SourceUserId))
-                Mirgin_oms.OMaddData(32760, II & "," & Count)
+                oHoldingMsg.OMaddData(64056, UserIdBroker)
+                oHoldingMsg.OMaddData(54247, Trim(SourceUserId))
+                oHoldingMsg.OMaddData(32760, II & "," & Count)
 
-                Dim rq As OMRequest = oNestNexusEngine.addRq(Mirgin_oms, rqholdings, aObject)
-                Mirgin_oms = Nothing
+                Dim rq As OMRequest = oNestNexusEngine.addRq(oHoldingMsg, rqholdings, aObject)
+                oHoldingMsg = Nothing
             Next II
         Catch ex As Exception
             MsgBox(ex.Message)

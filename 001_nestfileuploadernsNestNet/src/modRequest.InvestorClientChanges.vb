@@ -539,8 +539,8 @@ Partial Module modRequest
 
             Dim strDetails1() As String, intCount As Integer, intRowinnr As Integer
 
-            Dim omRqinvPosition As OMRequest
-            omRqinvPosition = New OMRequest("om_append_user_acct_data_fu")
+            Dim omRqUserAcct As OMRequest
+            omRqUserAcct = New OMRequest("om_append_user_acct_data_fu")
 
             Dim lngCount As Long, strRowDescription As String
             lngCount = theFileUploadForm.lstValidationFine.Items.Count
@@ -552,37 +552,37 @@ Partial Module modRequest
                 ' Blank rows are skipped but still advance the index used in 32760 and the
                 ' progress bar.
                 If strRow <> "" Then
-                    Dim omntPosi As OMNM = New OMNM(omRqinvPosition.OMgetRqMsg)
+                    Dim omntUserAcct As OMNM = New OMNM(omRqUserAcct.OMgetRqMsg)
                     strDetails1 = Split(strRow, "|")
 
-                    omntPosi.OMaddData(54247, Trim(SourceUserId))
+                    omntUserAcct.OMaddData(54247, Trim(SourceUserId))
                     If theFileUploadForm.chkPostFixBroker.Checked = True Then
-                        omntPosi.OMaddData(31003, Trim(strDetails1(0)) + "-" + BrokerCode)
+                        omntUserAcct.OMaddData(31003, Trim(strDetails1(0)) + "-" + BrokerCode)
                     Else
-                        omntPosi.OMaddData(31003, Trim(strDetails1(0)))
+                        omntUserAcct.OMaddData(31003, Trim(strDetails1(0)))
 
                     End If
 
                     ' Field 2 is optional, and field 1 is never read by this request.
                     If UBound(strDetails1) >= 2 Then
                         If Trim(strDetails1(2)) <> "" Then
-                            Dim mrc() As String
-                            mrc = Split(strDetails1(2), ",")
+                            Dim arrAccessTypes() As String
+                            arrAccessTypes = Split(strDetails1(2), ",")
                             ' A single value and a comma list give the same result. Each trimmed
                             ' value becomes its own 63212 field, so "A, B" adds "A" and "B".
-                            If UBound(mrc) = 0 Then
-                                omntPosi.OMaddData(63212, Trim(strDetails1(2)))
+                            If UBound(arrAccessTypes) = 0 Then
+                                omntUserAcct.OMaddData(63212, Trim(strDetails1(2)))
                             Else
-                                For i As Integer = 0 To UBound(mrc)
-                                    omntPosi.OMaddData(63212, Trim(mrc(i)))
+                                For i As Integer = 0 To UBound(arrAccessTypes)
+                                    omntUserAcct.OMaddData(63212, Trim(arrAccessTypes(i)))
                                 Next
                             End If
                         End If
                     End If
 
-                    omntPosi.OMaddData(32760, strDetails1(0) + "," + CStr(intRowinnr) + "," + CStr(lngCount))
-                    Dim omrqSent As OMRequest = oNestNexusEngine.addRq(omntPosi, RqCbParam, RqCbUserData)
-                    omntPosi = Nothing
+                    omntUserAcct.OMaddData(32760, strDetails1(0) + "," + CStr(intRowinnr) + "," + CStr(lngCount))
+                    Dim omrqSent As OMRequest = oNestNexusEngine.addRq(omntUserAcct, RqCbParam, RqCbUserData)
+                    omntUserAcct = Nothing
 
                 End If
             Next

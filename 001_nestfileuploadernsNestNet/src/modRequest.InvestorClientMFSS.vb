@@ -14,7 +14,7 @@ Partial Module modRequest
     Public Function ReqInvestorClientInformation_MFSS(ByVal strAdd As String)
         Try
             ' A single callback instance and context object are shared by every row's submission.
-            Dim theNestOrderFeedCb_Print As New modCallBack.CRq_Cb
+            Dim oRqCb As New modCallBack.CRq_Cb
             Dim oContext As New Object
             Dim count1 As Integer
             Dim tot_count As Integer
@@ -860,7 +860,7 @@ Partial Module modRequest
 
                     ' The request is handed off here. Per-row results reach the shared callback,
                     ' not this loop.
-                    Dim rq_added As OMRequest = oNestNexusEngine.addRq(m3, theNestOrderFeedCb_Print, oContext)
+                    Dim rq_added As OMRequest = oNestNexusEngine.addRq(m3, oRqCb, oContext)
                     m3 = Nothing
                 Else
                     ' Rows marked by validation only lower count1. Nothing is sent for them.

@@ -16,9 +16,9 @@ Partial Module modRequest
     Public Function ReqPS03CDFile_Interoperability(ByVal strExch As String, ByVal strProduct As String, ByVal strpostfix As Boolean) As Object
         Try
             Dim obj_cf_Response As CRqCb
-            Dim strClisDetailXML As Object
+            Dim oContext As Object
             obj_cf_Response = New CRqCb
-            strClisDetailXML = New Object
+            oContext = New Object
             Dim drr_cmp() As DataRow
             Dim dblPrice_hand As Double
             Dim i_pos As Integer
@@ -182,7 +182,7 @@ Partial Module modRequest
                     ' accumulates across calls.
                     iposition_count += 1
 
-                    Dim oom As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(local_message, CType(obj_cf_Response, com.prideren.omne.ose.RqCb), strClisDetailXML)
+                    Dim oom As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(local_message, CType(obj_cf_Response, com.prideren.omne.ose.RqCb), oContext)
 
                     local_message = Nothing
                 End If
@@ -205,9 +205,9 @@ Partial Module modRequest
     Public Function ReqPS03CDFile_cf_Interoperability(ByVal strExch As String, ByVal strProduct As String, ByVal strpostfix As Boolean) As Object
         Try
             Dim obj_cf_Response As CRqCbNoResponseNeeded
-            Dim strClisDetailXML As Object
+            Dim oContext As Object
             obj_cf_Response = New CRqCbNoResponseNeeded
-            strClisDetailXML = New Object
+            oContext = New Object
             Dim drr_cmp() As DataRow
             Dim dblPrice_hand As Double
             Dim i_pos As Integer
@@ -340,7 +340,7 @@ Partial Module modRequest
                     local_message.OMaddData(63059, "1")
                     ' Each matched row is queued as its own request. A failure in a later row does
                     ' not withdraw earlier ones.
-                    Dim oom As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(local_message, CType(obj_cf_Response, com.prideren.omne.ose.RqCb), strClisDetailXML)
+                    Dim oom As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(local_message, CType(obj_cf_Response, com.prideren.omne.ose.RqCb), oContext)
                     local_message = Nothing
                 End If
             Next

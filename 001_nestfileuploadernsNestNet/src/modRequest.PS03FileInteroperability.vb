@@ -8,7 +8,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqPS03File_Interoperability(ByVal strExch As String, ByVal strProduct As String, ByVal strpostfix As Boolean)
 
-        Dim oPortfolio As nest_file_uploader.nsNest_Net.modCallBack.CRqCb = New nest_file_uploader.nsNest_Net.modCallBack.CRqCb
+        Dim oRqCb As nest_file_uploader.nsNest_Net.modCallBack.CRqCb = New nest_file_uploader.nsNest_Net.modCallBack.CRqCb
         Dim dummy As New Object
 
         Dim strToken, strinstname, strsymbol, strexpiry, strstrike, stroptiontype As String
@@ -127,7 +127,7 @@ Partial Module modRequest
             ' Counts requests sent, not file rows, because skipped rows continue before reaching
             ' this line.
             iposition_count += 1
-            OMRequest_pf = oNestNexusEngine.addRq(oNm, oPortfolio, dummy)
+            OMRequest_pf = oNestNexusEngine.addRq(oNm, oRqCb, dummy)
             oNm = Nothing
         Next i
         If summary > 0 Then
@@ -142,7 +142,7 @@ Partial Module modRequest
     ''' </summary>
     Public Function ReqPS03File_cf_Interoperability(ByVal strExch As String, ByVal strProduct As String, ByVal strpostfix As Boolean)
 
-        Dim oPortfolio As CRqCbNoResponseNeeded = New CRqCbNoResponseNeeded
+        Dim oRqCb As CRqCbNoResponseNeeded = New CRqCbNoResponseNeeded
         Dim dummy As New Object
 
         Dim strToken, strinstname, strsymbol, strexpiry, strstrike, stroptiontype As String
@@ -242,7 +242,7 @@ Partial Module modRequest
 
             oNm.OMaddData(63059, "1") 'Insert Settlement Phase
 
-            OMRequest_pf = oNestNexusEngine.addRq(oNm, oPortfolio, dummy)
+            OMRequest_pf = oNestNexusEngine.addRq(oNm, oRqCb, dummy)
             oNm = Nothing
 
 

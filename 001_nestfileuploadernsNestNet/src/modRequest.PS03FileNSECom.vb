@@ -26,7 +26,7 @@ Partial Module modRequest
         Dim arrsplit() As String
 
         Dim lLoopCount As Integer
-        Dim strMsgClOrdId As String
+        Dim strRow As String
         Dim Mcount As Int64
         Dim Exp As Object
         Dim percent As Double
@@ -46,12 +46,12 @@ Partial Module modRequest
         For lLoopCount = 0 To LoopCount - 1
             ' A fresh message is built for every row from the same request template, so no fields
             ' carry over between rows.
-            Dim OAuthMsg As New OMNM(OM.OMgetRqMsg())
+            Dim posMsg As New OMNM(OM.OMgetRqMsg())
 
             ' percent holds the row count, and the bar is advanced with the 1-based row number.
             Progress_Bar(percent, lLoopCount + 1)
-            strMsgClOrdId = modGeneral.theFileUploadForm.lstValidationFine.Items.Item(lLoopCount)
-            arrsplit = Split(strMsgClOrdId, ",")
+            strRow = modGeneral.theFileUploadForm.lstValidationFine.Items.Item(lLoopCount)
+            arrsplit = Split(strRow, ",")
 
             ' Val yields 0 for blank or non-numeric text, so such rows count as zero-quantity.
             ' They are skipped and counted in lTmp for the closing log line.
@@ -97,48 +97,48 @@ Partial Module modRequest
                 ' code in column 7 is used, with the broker code suffixed when the checkbox is
                 ' set.
                 If Trim(arrsplit(6)) = "P" Then
-                    OAuthMsg.OMaddData(54001, Trim(modGeneral.UserFirmID))
-                    OAuthMsg.OMaddData(64050, "account" & "-" & Trim(modGeneral.UserFirmID))
+                    posMsg.OMaddData(54001, Trim(modGeneral.UserFirmID))
+                    posMsg.OMaddData(64050, "account" & "-" & Trim(modGeneral.UserFirmID))
                 Else
                     If modGeneral.theFileUploadForm.chkPostFixBroker.Checked Then
-                        OAuthMsg.OMaddData(54001, Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
-                        OAuthMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
+                        posMsg.OMaddData(54001, Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
+                        posMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
                     Else
-                        OAuthMsg.OMaddData(54001, Trim(UCase(arrsplit(7))))
-                        OAuthMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))))
+                        posMsg.OMaddData(54001, Trim(UCase(arrsplit(7))))
+                        posMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))))
                     End If
                 End If
-                OAuthMsg.OMaddData(63001, "nse_com")
-                OAuthMsg.OMaddData(10100, Trim(strtokenno))
+                posMsg.OMaddData(63001, "nse_com")
+                posMsg.OMaddData(10100, Trim(strtokenno))
                 If (Val(arrsplit(28)) <> 0) Then
-                    OAuthMsg.OMaddData(54041, CStr(Val(arrsplit(28))))
+                    posMsg.OMaddData(54041, CStr(Val(arrsplit(28))))
                     ' The value is the quantity times the price in column 32, scaled by
                     ' 10^precision of the contract. For example, 10 at 125.5 with precision 2
                     ' gives 125500.
-                    OAuthMsg.OMaddData(54043, CStr(Val(arrsplit(28)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
+                    posMsg.OMaddData(54043, CStr(Val(arrsplit(28)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
                 Else
-                    OAuthMsg.OMaddData(54041, "0")
-                    OAuthMsg.OMaddData(54043, "0")
+                    posMsg.OMaddData(54041, "0")
+                    posMsg.OMaddData(54043, "0")
                 End If
                 If (Val(arrsplit(30)) <> 0) Then
-                    OAuthMsg.OMaddData(54042, CStr(Val(arrsplit(30))))
-                    OAuthMsg.OMaddData(54044, CStr(Val(arrsplit(30)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
+                    posMsg.OMaddData(54042, CStr(Val(arrsplit(30))))
+                    posMsg.OMaddData(54044, CStr(Val(arrsplit(30)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
                 Else
-                    OAuthMsg.OMaddData(54042, "0")
-                    OAuthMsg.OMaddData(54044, "0")
+                    posMsg.OMaddData(54042, "0")
+                    posMsg.OMaddData(54044, "0")
                 End If
-                OAuthMsg.OMaddData(64030, Trim(modGeneral.theFileUploadForm.cmbProductCode.Text))
-                OAuthMsg.OMaddData(54211, "NP")
-                OAuthMsg.OMaddData(64056, UserIdBroker)
-                OAuthMsg.OMaddData(54247, Trim(SourceUserId))
-                OAuthMsg.OMaddData(50100, getDateBOE(Now()))
-                OAuthMsg.OMaddData(63059, "1")
+                posMsg.OMaddData(64030, Trim(modGeneral.theFileUploadForm.cmbProductCode.Text))
+                posMsg.OMaddData(54211, "NP")
+                posMsg.OMaddData(64056, UserIdBroker)
+                posMsg.OMaddData(54247, Trim(SourceUserId))
+                posMsg.OMaddData(50100, getDateBOE(Now()))
+                posMsg.OMaddData(63059, "1")
                 ' This carries the row index and the total, so the fifth of ten rows sends "4,10".
-                OAuthMsg.OMaddData(32760, lLoopCount & "," & LoopCount)
-                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, oContext)
-                OAuthMsg = Nothing
+                posMsg.OMaddData(32760, lLoopCount & "," & LoopCount)
+                Dim rqCf As OMRequest = oNestNexusEngine.addRq(posMsg, lRqCb, oContext)
+                posMsg = Nothing
             Else
-                OAuthMsg = Nothing
+                posMsg = Nothing
                 ' Each unmatched row adds three lines to the failure list: the message, the raw
                 ' row, and a separator.
                 theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the Contract file uploaded")
@@ -164,7 +164,7 @@ Partial Module modRequest
         Dim arrsplit() As String
 
         Dim lLoopCount As Integer
-        Dim strMsgClOrdId As String
+        Dim strRow As String
         Dim Mcount As Int64
         Dim Exp As Object
         Dim percent As Double
@@ -180,11 +180,11 @@ Partial Module modRequest
         percent = modGeneral.theFileUploadForm.lstValidationFine.Items.Count
 
         For lLoopCount = 0 To LoopCount - 1
-            Dim OAuthMsg As New OMNM(OM.OMgetRqMsg())
+            Dim posMsg As New OMNM(OM.OMgetRqMsg())
 
             Progress_Bar(percent, lLoopCount + 1)
-            strMsgClOrdId = modGeneral.theFileUploadForm.lstValidationFine.Items.Item(lLoopCount)
-            arrsplit = Split(strMsgClOrdId, ",")
+            strRow = modGeneral.theFileUploadForm.lstValidationFine.Items.Item(lLoopCount)
+            arrsplit = Split(strRow, ",")
 
             If (Val(arrsplit(28)) = 0 And Val(arrsplit(30)) = 0) Then
                 Continue For
@@ -215,47 +215,47 @@ Partial Module modRequest
                 actMultiplier = Val(lRow(0).Item("Multiplier"))
                 tokenPrec = Integer.Parse(lRow(0).Item("Precision").ToString)
                 If Trim(arrsplit(6)) = "P" Then
-                    OAuthMsg.OMaddData(54001, Trim(modGeneral.UserFirmID))
-                    OAuthMsg.OMaddData(64050, "account" & "-" & Trim(modGeneral.UserFirmID))
+                    posMsg.OMaddData(54001, Trim(modGeneral.UserFirmID))
+                    posMsg.OMaddData(64050, "account" & "-" & Trim(modGeneral.UserFirmID))
                 Else
                     If modGeneral.theFileUploadForm.chkPostFixBroker.Checked Then
-                        OAuthMsg.OMaddData(54001, Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
-                        OAuthMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
+                        posMsg.OMaddData(54001, Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
+                        posMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))) & "-" & modGeneral.BrokerCode)
                     Else
-                        OAuthMsg.OMaddData(54001, Trim(UCase(arrsplit(7))))
-                        OAuthMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))))
+                        posMsg.OMaddData(54001, Trim(UCase(arrsplit(7))))
+                        posMsg.OMaddData(64050, "account" & "-" & Trim(UCase(arrsplit(7))))
                     End If
                 End If
-                OAuthMsg.OMaddData(63001, "nse_com")
-                OAuthMsg.OMaddData(10100, Trim(strtokenno))
+                posMsg.OMaddData(63001, "nse_com")
+                posMsg.OMaddData(10100, Trim(strtokenno))
                 If (Val(arrsplit(28)) <> 0) Then
                     ' Carried-forward quantities and values use tags 64770-64773 in place of
                     ' 54041-54044. The arithmetic is the same.
-                    OAuthMsg.OMaddData(64770, CStr(Val(arrsplit(28))))
-                    OAuthMsg.OMaddData(64772, CStr(Val(arrsplit(28)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
+                    posMsg.OMaddData(64770, CStr(Val(arrsplit(28))))
+                    posMsg.OMaddData(64772, CStr(Val(arrsplit(28)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
                 Else
-                    OAuthMsg.OMaddData(64770, "0")
-                    OAuthMsg.OMaddData(64772, "0")
+                    posMsg.OMaddData(64770, "0")
+                    posMsg.OMaddData(64772, "0")
                 End If
                 If (Val(arrsplit(30)) <> 0) Then
-                    OAuthMsg.OMaddData(64771, CStr(Val(arrsplit(30))))
-                    OAuthMsg.OMaddData(64773, CStr(Val(arrsplit(30)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
+                    posMsg.OMaddData(64771, CStr(Val(arrsplit(30))))
+                    posMsg.OMaddData(64773, CStr(Val(arrsplit(30)) * Val(arrsplit(32)) * Pow(10, tokenPrec)))
                 Else
-                    OAuthMsg.OMaddData(64771, "0")
-                    OAuthMsg.OMaddData(64773, "0")
+                    posMsg.OMaddData(64771, "0")
+                    posMsg.OMaddData(64773, "0")
                 End If
-                OAuthMsg.OMaddData(64030, Trim(modGeneral.theFileUploadForm.cmbProductCode.Text))
+                posMsg.OMaddData(64030, Trim(modGeneral.theFileUploadForm.cmbProductCode.Text))
                 ' This marks the request as carried forward, where the other two functions send
                 ' "NP".
-                OAuthMsg.OMaddData(54211, "cf pos")
-                OAuthMsg.OMaddData(64056, UserIdBroker)
-                OAuthMsg.OMaddData(50100, getDateBOE(Now()))
-                OAuthMsg.OMaddData(54247, Trim(SourceUserId))
-                OAuthMsg.OMaddData(63059, "1")
-                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, oContext)
-                OAuthMsg = Nothing
+                posMsg.OMaddData(54211, "cf pos")
+                posMsg.OMaddData(64056, UserIdBroker)
+                posMsg.OMaddData(50100, getDateBOE(Now()))
+                posMsg.OMaddData(54247, Trim(SourceUserId))
+                posMsg.OMaddData(63059, "1")
+                Dim rqCf As OMRequest = oNestNexusEngine.addRq(posMsg, lRqCb, oContext)
+                posMsg = Nothing
             Else
-                OAuthMsg = Nothing
+                posMsg = Nothing
             End If
         Next lLoopCount
     End Function
@@ -271,7 +271,7 @@ Partial Module modRequest
         Dim arrsplit() As String
 
         Dim lLoopCount As Integer
-        Dim strMsgClOrdId As String
+        Dim strRow As String
         Dim Mcount As Int64
         Dim Exp As Object
         Dim percent As Double
@@ -287,10 +287,10 @@ Partial Module modRequest
         percent = modGeneral.theFileUploadForm.lstValidationFine.Items.Count
 
         For lLoopCount = 0 To LoopCount - 1
-            Dim OAuthMsg As New OMNM(OM.OMgetRqMsg())
+            Dim posMsg As New OMNM(OM.OMgetRqMsg())
             Progress_Bar(percent, lLoopCount + 1)
-            strMsgClOrdId = modGeneral.theFileUploadForm.lstValidationFine.Items.Item(lLoopCount)
-            arrsplit = Split(strMsgClOrdId, ",")
+            strRow = modGeneral.theFileUploadForm.lstValidationFine.Items.Item(lLoopCount)
+            arrsplit = Split(strRow, ",")
 
             If (Val(arrsplit(28)) = 0 And Val(arrsplit(30)) = 0) Then
                 lTmp = lTmp + 1
@@ -330,53 +330,53 @@ Partial Module modRequest
                 ' with the broker code suffixed when the checkbox is set. Only the name sent under
                 ' 64050 is upper-cased.
                 If Trim(arrsplit(4)) = "M" Then
-                    OAuthMsg.OMaddData(64052, Trim(modGeneral.UserFirmID))
-                    OAuthMsg.OMaddData(64050, "group" & "-" & Trim(modGeneral.UserFirmID))
+                    posMsg.OMaddData(64052, Trim(modGeneral.UserFirmID))
+                    posMsg.OMaddData(64050, "group" & "-" & Trim(modGeneral.UserFirmID))
                 Else
                     If modGeneral.theFileUploadForm.chkPostFixBroker.Checked Then
-                        OAuthMsg.OMaddData(64052, Trim(arrsplit(5)) & "-" & modGeneral.BrokerCode)
+                        posMsg.OMaddData(64052, Trim(arrsplit(5)) & "-" & modGeneral.BrokerCode)
                     Else
-                        OAuthMsg.OMaddData(64052, Trim(arrsplit(5)))
+                        posMsg.OMaddData(64052, Trim(arrsplit(5)))
                     End If
                     If modGeneral.theFileUploadForm.chkPostFixBroker.Checked Then
-                        OAuthMsg.OMaddData(64050, "group" & "-" & Trim(UCase(arrsplit(5))) & "-" & modGeneral.BrokerCode)
+                        posMsg.OMaddData(64050, "group" & "-" & Trim(UCase(arrsplit(5))) & "-" & modGeneral.BrokerCode)
                     Else
-                        OAuthMsg.OMaddData(64050, "group" & "-" & Trim(UCase(arrsplit(5))))
+                        posMsg.OMaddData(64050, "group" & "-" & Trim(UCase(arrsplit(5))))
                     End If
                 End If
                 ' This function resolves tokens from ContractTable and sends them as nse_fo. The
                 ' other two functions use NSE_CO_ContractTable and nse_com.
-                OAuthMsg.OMaddData(63001, "nse_fo")
-                OAuthMsg.OMaddData(10100, Trim(strtokenno))
+                posMsg.OMaddData(63001, "nse_fo")
+                posMsg.OMaddData(10100, Trim(strtokenno))
                 If (Val(arrsplit(28)) <> 0) Then
-                    OAuthMsg.OMaddData(54041, CStr(Val(arrsplit(28))))
+                    posMsg.OMaddData(54041, CStr(Val(arrsplit(28))))
                     ' The scale here is fixed at 100 rather than taken from the contract
                     ' precision. For example, 10 at 125.5 gives 125500.
-                    OAuthMsg.OMaddData(54043, CStr(Val(arrsplit(28)) * Val(arrsplit(32)) * 100))
+                    posMsg.OMaddData(54043, CStr(Val(arrsplit(28)) * Val(arrsplit(32)) * 100))
                 Else
-                    OAuthMsg.OMaddData(54041, "0")
-                    OAuthMsg.OMaddData(54043, "0")
+                    posMsg.OMaddData(54041, "0")
+                    posMsg.OMaddData(54043, "0")
                 End If
                 If (Val(arrsplit(30)) <> 0) Then
-                    OAuthMsg.OMaddData(54042, CStr(Val(arrsplit(30))))
-                    OAuthMsg.OMaddData(54044, CStr(Val(arrsplit(30)) * Val(arrsplit(32)) * 100))
+                    posMsg.OMaddData(54042, CStr(Val(arrsplit(30))))
+                    posMsg.OMaddData(54044, CStr(Val(arrsplit(30)) * Val(arrsplit(32)) * 100))
                 Else
-                    OAuthMsg.OMaddData(54042, "0")
-                    OAuthMsg.OMaddData(54044, "0")
+                    posMsg.OMaddData(54042, "0")
+                    posMsg.OMaddData(54044, "0")
                 End If
                 ' The product code comes from column 37 of each row, so every row must have at
                 ' least 38 fields. The other functions take it from the product combo instead.
-                OAuthMsg.OMaddData(64030, Trim(arrsplit(37)))
-                OAuthMsg.OMaddData(54211, "NP")
-                OAuthMsg.OMaddData(64056, UserIdBroker)
-                OAuthMsg.OMaddData(54247, Trim(SourceUserId))
-                OAuthMsg.OMaddData(50100, getDateBOE(Now()))
-                OAuthMsg.OMaddData(63059, "1")
-                OAuthMsg.OMaddData(32760, lLoopCount & "," & LoopCount)
-                Dim rqCf As OMRequest = oNestNexusEngine.addRq(OAuthMsg, lRqCb, oContext)
-                OAuthMsg = Nothing
+                posMsg.OMaddData(64030, Trim(arrsplit(37)))
+                posMsg.OMaddData(54211, "NP")
+                posMsg.OMaddData(64056, UserIdBroker)
+                posMsg.OMaddData(54247, Trim(SourceUserId))
+                posMsg.OMaddData(50100, getDateBOE(Now()))
+                posMsg.OMaddData(63059, "1")
+                posMsg.OMaddData(32760, lLoopCount & "," & LoopCount)
+                Dim rqCf As OMRequest = oNestNexusEngine.addRq(posMsg, lRqCb, oContext)
+                posMsg = Nothing
             Else
-                OAuthMsg = Nothing
+                posMsg = Nothing
                 theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the Contract file uploaded")
                 theFileUploadForm.lstUpdationFailure.Items.Add(theFileUploadForm.lstValidationFine.Items.Item(lLoopCount))
                 theFileUploadForm.lstUpdationFailure.Items.Add("----------------------------------------------")

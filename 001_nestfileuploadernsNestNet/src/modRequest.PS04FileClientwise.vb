@@ -124,7 +124,7 @@ Partial Module modRequest
                     ' "4,120". The count includes skipped rows.
                     oNm.OMaddData(32760, CStr(loop_count) & "," & CStr(count_possition))
 
-                    Dim oNe As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, oContext)
+                    Dim oRq As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, oContext)
 
                     oNm = Nothing
                 Else
@@ -248,7 +248,7 @@ los:
                     oNm.OMaddData(32760, CStr(loop_count) & "," & CStr(count_possition))
                     ' Counts only the messages actually queued.
                     iposition_count = iposition_count + 1
-                    Dim oNe As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, oContext)
+                    Dim oRq As com.prideren.omne.om.OMRequest = oNestNexusEngine.addRq(oNm, thecallback_count_position, oContext)
 
                     oNm = Nothing
                 Else

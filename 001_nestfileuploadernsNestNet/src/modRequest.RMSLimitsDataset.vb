@@ -32,7 +32,7 @@ Partial Module modRequest
             Dim strtokenarray() As String
             Dim SegmentType As Long
             Dim ExpiryDate, ExpiryYear As String
-            Dim cdsAclArray As DataRow()
+            Dim drContracts As DataRow()
             nTotalRows = File_To_DataTable.Rows.Count
             ' nTotalRowsString starts as the row count and drops by one for each row that is not
             ' sent. nTotalRows stays the full count and goes into every request as "index,total".
@@ -238,9 +238,9 @@ Partial Module modRequest
                                     ' The first matching contract row supplies the token. With no
                                     ' match, strTokendetails stays empty and the mismatch handling
                                     ' below decides the row's fate.
-                                    cdsAclArray = CDContractTable.Select("InstrumentName='" & Trim(File_To_DataTable.Rows(iCount).Item(46)) & " ' AND Symbol='" & Trim(File_To_DataTable.Rows(iCount).Item(45)) & "' AND ExpiryDate='" & Trim(File_To_DataTable.Rows(iCount).Item(49)) & "' AND StrikePrice ='" & Val(SegmentType) & "' and OptionType='" & Trim(File_To_DataTable.Rows(iCount).Item(47)) & "'")
-                                    If cdsAclArray.Length > 0 Then
-                                        strTokendetails = cdsAclArray(0)("Token").ToString
+                                    drContracts = CDContractTable.Select("InstrumentName='" & Trim(File_To_DataTable.Rows(iCount).Item(46)) & " ' AND Symbol='" & Trim(File_To_DataTable.Rows(iCount).Item(45)) & "' AND ExpiryDate='" & Trim(File_To_DataTable.Rows(iCount).Item(49)) & "' AND StrikePrice ='" & Val(SegmentType) & "' and OptionType='" & Trim(File_To_DataTable.Rows(iCount).Item(47)) & "'")
+                                    If drContracts.Length > 0 Then
+                                        strTokendetails = drContracts(0)("Token").ToString
                                     End If
                                 End If
                             ElseIf File_To_DataTable.Rows(iCount).Item(1) = "MCXSX" And File_To_DataTable.Rows(iCount).Item(2) = "FO" Then
@@ -253,9 +253,9 @@ Partial Module modRequest
                                 Else
                                     SegmentType = Trim(File_To_DataTable.Rows(iCount).Item(48)) * 100
                                 End If
-                                cdsAclArray = ContractTableMCXFO.Select("InstrumentName='" & Trim(File_To_DataTable.Rows(iCount).Item(46)) & " ' AND Symbol='" & Trim(File_To_DataTable.Rows(iCount).Item(45)) & "' AND ExpiryDate='" & Trim(File_To_DataTable.Rows(iCount).Item(49)) & "' AND StrikePrice ='" & Val(SegmentType) & "' and OptionType='" & Trim(File_To_DataTable.Rows(iCount).Item(47)) & "'")
-                                If cdsAclArray.Length > 0 Then
-                                    strTokendetails = cdsAclArray(0)("Token").ToString
+                                drContracts = ContractTableMCXFO.Select("InstrumentName='" & Trim(File_To_DataTable.Rows(iCount).Item(46)) & " ' AND Symbol='" & Trim(File_To_DataTable.Rows(iCount).Item(45)) & "' AND ExpiryDate='" & Trim(File_To_DataTable.Rows(iCount).Item(49)) & "' AND StrikePrice ='" & Val(SegmentType) & "' and OptionType='" & Trim(File_To_DataTable.Rows(iCount).Item(47)) & "'")
+                                If drContracts.Length > 0 Then
+                                    strTokendetails = drContracts(0)("Token").ToString
                                 End If
 
                             ElseIf File_To_DataTable.Rows(iCount).Item(1) = "MCXSX" Then
@@ -269,9 +269,9 @@ Partial Module modRequest
                                     ElseIf Mid(Trim(File_To_DataTable.Rows(iCount).Item(46)), 1, 3) = "OPT" Then
                                         SegmentType = Trim(File_To_DataTable.Rows(iCount).Item(48)) * 10000
                                     End If
-                                    cdsAclArray = mcxsxContractTable.Select("InstrumentName='" & Trim(File_To_DataTable.Rows(iCount).Item(46)) & " ' AND Symbol='" & Trim(File_To_DataTable.Rows(iCount).Item(45)) & "' AND ExpiryDate='" & Trim(File_To_DataTable.Rows(iCount).Item(49)) & "' AND StrikePrice ='" & Val(SegmentType) & "' and OptionType='" & Trim(File_To_DataTable.Rows(iCount).Item(47)) & "'")
-                                    If cdsAclArray.Length > 0 Then
-                                        strTokendetails = cdsAclArray(0)("Token").ToString
+                                    drContracts = mcxsxContractTable.Select("InstrumentName='" & Trim(File_To_DataTable.Rows(iCount).Item(46)) & " ' AND Symbol='" & Trim(File_To_DataTable.Rows(iCount).Item(45)) & "' AND ExpiryDate='" & Trim(File_To_DataTable.Rows(iCount).Item(49)) & "' AND StrikePrice ='" & Val(SegmentType) & "' and OptionType='" & Trim(File_To_DataTable.Rows(iCount).Item(47)) & "'")
+                                    If drContracts.Length > 0 Then
+                                        strTokendetails = drContracts(0)("Token").ToString
                                     End If
                                 End If
                             ElseIf File_To_DataTable.Rows(iCount).Item(1) = "BSE" Then

@@ -72,7 +72,7 @@ Partial Module modRequest
     Public Function ReqOFSScripBasket()
         Dim Context As New Object
         Dim CRq_Cb_ofs As New modCallBack.CRqCb_Response_count_OnlyOne
-        Dim colonyarray() As String
+        Dim arrFields() As String
         Dim inti As Integer
         Dim inttotalrow As Integer
         Dim strRow As String
@@ -88,16 +88,16 @@ Partial Module modRequest
         For inti = 0 To inttotalrow - 1
             strRow = theFileUploadForm.lstValidationFine.Items.Item(inti)
             Progress_Bar(dblRowCount, inti + 1)
-            colonyarray = Split(strRow, "|")
-            oNM.OMaddData(10100, Trim(colonyarray(0)))
-            oNM.OMaddData(54103, Trim(colonyarray(1)))
+            arrFields = Split(strRow, "|")
+            oNM.OMaddData(10100, Trim(arrFields(0)))
+            oNM.OMaddData(54103, Trim(arrFields(1)))
         Next
 
-        ' colonyarray still holds the last list row here, so only that row's third column sets
+        ' arrFields still holds the last list row here, so only that row's third column sets
         ' field 63001 for the whole basket. When that row has just two columns, "nse_ipo" is sent
         ' instead.
-        If UBound(colonyarray) >= 2 Then
-            oNM.OMaddData(63001, Trim(colonyarray(2)))
+        If UBound(arrFields) >= 2 Then
+            oNM.OMaddData(63001, Trim(arrFields(2)))
         Else
             oNM.OMaddData(63001, "nse_ipo")
         End If

@@ -23,9 +23,9 @@ Partial Module modRequest
             Dim oState As Object = New Object
             Dim responceCounts As Double
 
-            Dim uid As String()
+            Dim arrFields As String()
 
-            Dim tradeQtys As String
+            Dim strRow As String
 
             Dim UPLOADCOUNTER As Integer, request_counter As Integer
             Dim BrokerIDS As String, tempSymbol As String
@@ -163,8 +163,8 @@ Partial Module modRequest
 
         ' Reset so remarks from an earlier run are not shown with this one.
         strRemarks = "" 'Refreshing the response message string.
-        Dim uid As String()
-        Dim tradeQtys As String
+        Dim arrFields As String()
+        Dim strRow As String
         Dim UPLOADCOUNTER As Integer, request_counter As Integer
         Dim BrokerIDS As String
 
@@ -183,8 +183,8 @@ Partial Module modRequest
     Public Function ReqBTST_NSDL_CDSL()
         Dim CRqCbObject As New CRqCb_Response_count_NSDLCDSL
         Dim oState As Object = New Object
-        Dim uid As String()
-        Dim tradeQtys As String
+        Dim arrFields As String()
+        Dim strRow As String
         Dim cntr, request_counter As Integer
         Dim BrokerIDS As String
         Dim tempSymbol As String
@@ -250,8 +250,8 @@ Partial Module modRequest
     Public Function ReqBTST()
         Dim CRqCbObject As New CRqCb
         Dim oState As Object = New Object
-        Dim uid As String()
-        Dim tradeQtys As String
+        Dim arrFields As String()
+        Dim strRow As String
         Dim UPLOADCOUNTER, request_counter As Integer
         Dim BrokerIDS As String
         Dim tempSymbol As String
@@ -279,66 +279,66 @@ Partial Module modRequest
         For request_counter = 0 To UPLOADCOUNTER - 1
             ' Each validated line holds pipe-separated fields: client, BSE code, NSE symbol and
             ' series, quantity, then optional haircut and product fields.
-            tradeQtys = theFileUploadForm.lstValidationFine.Items(request_counter)
+            strRow = theFileUploadForm.lstValidationFine.Items(request_counter)
             Progress_Bar(responceCounts, request_counter + 1)
-            uid = Split(tradeQtys, "|")
+            arrFields = Split(strRow, "|")
 
             ' Val returns 0 for blank or non-numeric text, so lines without a usable quantity in
             ' field 4 send nothing. They still count in the total sent with each request.
-            If Val(uid(4)) = 0 Then Continue For
+            If Val(arrFields(4)) = 0 Then Continue For
             Dim oMsg As OMNM = New OMNM(request.OMgetRqMsg)
             If theFileUploadForm.chkPostFixBroker.Checked Then
-                oMsg.OMaddData(54001, Trim(UCase(uid(0))) & "-" & BrokerCode)
+                oMsg.OMaddData(54001, Trim(UCase(arrFields(0))) & "-" & BrokerCode)
             Else
-                oMsg.OMaddData(54001, Trim(UCase(uid(0))))
+                oMsg.OMaddData(54001, Trim(UCase(arrFields(0))))
             End If
-            If Val(uid(1)) > 0 Then
+            If Val(arrFields(1)) > 0 Then
                 oMsg.OMaddData(63001, "bse_cm")
-                oMsg.OMaddData(10100, Val(uid(1)))
+                oMsg.OMaddData(10100, Val(arrFields(1)))
             End If
             strscripcode = ""
             token = ""
-            If Not (Trim(uid(2)) = "") And Not (Trim(uid(3)) = "") Then
+            If Not (Trim(arrFields(2)) = "") And Not (Trim(arrFields(3)) = "") Then
                 ' The NSE symbol and series are resolved to a token. Both must be non-blank before
                 ' the lookup is tried.
-                strscripcode = GetToken("NSE", Trim(uid(2)), Trim(uid(3)), "", "", 0, "", "", "", "", "", "")
+                strscripcode = GetToken("NSE", Trim(arrFields(2)), Trim(arrFields(3)), "", "", 0, "", "", "", "", "", "")
                 If Not (strscripcode = "") Then
                     oMsg.OMaddData(63001, "nse_cm")
                     oMsg.OMaddData(10100, strscripcode)
                 Else
                     ' The failure is logged but the row is still sent, just without an NSE code.
-                    theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the nnfsecurity file uploaded " & uid(2) & "," & uid(3))
+                    theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the nnfsecurity file uploaded " & arrFields(2) & "," & arrFields(3))
                 End If
 
             End If
             ' MCX codes are read only when the line has at least twelve fields.
-            If Not UBound(uid) < 11 Then
-                If Not (Trim(uid(10)) = "") And Not (Trim(uid(11)) = "") Then
+            If Not UBound(arrFields) < 11 Then
+                If Not (Trim(arrFields(10)) = "") And Not (Trim(arrFields(11)) = "") Then
                     token = ""
-                    token = GetToken("MCXSX-EQ", Trim(uid(10)), Trim(uid(11)), "", "", 0, "", "", "", "", "", "")
+                    token = GetToken("MCXSX-EQ", Trim(arrFields(10)), Trim(arrFields(11)), "", "", 0, "", "", "", "", "", "")
                     If Not (token = "") Then
                         oMsg.OMaddData(63001, "mcx_cm")
                         oMsg.OMaddData(10100, token)
                     Else
-                        theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the MCX-SX-EQ_SCRIP file uploaded " & uid(10) & "," & uid(11))
+                        theFileUploadForm.lstUpdationFailure.Items.Add("Mismatch with the MCX-SX-EQ_SCRIP file uploaded " & arrFields(10) & "," & arrFields(11))
                     End If
                 End If
             End If
 
-            oMsg.OMaddData(64204, Val(uid(4)))
-            If UBound(uid) >= 5 Then
-                If Not (uid(5) = "") Then
+            oMsg.OMaddData(64204, Val(arrFields(4)))
+            If UBound(arrFields) >= 5 Then
+                If Not (arrFields(5) = "") Then
 
-                    If Val(uid(5)) = 1 Then
+                    If Val(arrFields(5)) = 1 Then
                         ' An explicit haircut in field 8 wins over the table lookup. It applies
                         ' only when field 5 is exactly 1.
-                        If UBound(uid) >= 8 AndAlso Val(uid(8)) > 0 Then
-                            oMsg.OMaddData(64436, Val(uid(8)))
+                        If UBound(arrFields) >= 8 AndAlso Val(arrFields(8)) > 0 Then
+                            oMsg.OMaddData(64436, Val(arrFields(8)))
                         ElseIf Not HaircutDS Is Nothing Then
                             If (strscripcode Is Nothing Or strscripcode = "") And (token = "") Then
                                 ' Lookup priority is the NSE token, then the MCX token. The BSE
                                 ' scrip code is used only when neither resolved.
-                                foundRows = HaircutTable.Select("Scripcode='" & Val(uid(1)) & "'")
+                                foundRows = HaircutTable.Select("Scripcode='" & Val(arrFields(1)) & "'")
 
                             ElseIf Not (strscripcode = "") Then
                                 foundRows = HaircutTable.Select("Token='" & strscripcode & "'")
@@ -363,39 +363,39 @@ Partial Module modRequest
                 End If
             End If
 
-            If UBound(uid) >= 5 Then
-                If Not (Trim(uid(5)) = "") Then
-                    oMsg.OMaddData(64437, Val(uid(5)))
+            If UBound(arrFields) >= 5 Then
+                If Not (Trim(arrFields(5)) = "") Then
+                    oMsg.OMaddData(64437, Val(arrFields(5)))
                 End If
             End If
-            If UBound(uid) >= 6 Then
-                If Not (Trim(uid(6)) = "") Then
-                    oMsg.OMaddData(64438, Val(uid(6)))
+            If UBound(arrFields) >= 6 Then
+                If Not (Trim(arrFields(6)) = "") Then
+                    oMsg.OMaddData(64438, Val(arrFields(6)))
                 End If
             End If
-            If UBound(uid) >= 7 Then
-                If Not (Trim(uid(7)) = "") Then
-                    oMsg.OMaddData(64435, Val(uid(7)))
+            If UBound(arrFields) >= 7 Then
+                If Not (Trim(arrFields(7)) = "") Then
+                    oMsg.OMaddData(64435, Val(arrFields(7)))
                 End If
             End If
 
 
-            If UBound(uid) >= 9 Then
-                If Not (Trim(uid(9)) = "") Then
+            If UBound(arrFields) >= 9 Then
+                If Not (Trim(arrFields(9)) = "") Then
                     ' Field 9 is scaled by 100 before sending, e.g. "12.5" becomes 1250.
-                    oMsg.OMaddData(64439, Val(uid(9)) * 100)
+                    oMsg.OMaddData(64439, Val(arrFields(9)) * 100)
                 End If
             End If
 
             ' Fields 12 and 13 override the product types. Absent or blank fields fall back to CNC
             ' and MIS.
-            If UBound(uid) >= 12 AndAlso Not (Trim(uid(12)) = "") Then
-                oMsg.OMaddData(64030, Trim(uid(12)))
+            If UBound(arrFields) >= 12 AndAlso Not (Trim(arrFields(12)) = "") Then
+                oMsg.OMaddData(64030, Trim(arrFields(12)))
             Else
                 oMsg.OMaddData(64030, "CNC")
             End If
-            If UBound(uid) >= 13 AndAlso Not (Trim(uid(13)) = "") Then
-                oMsg.OMaddData(64182, Trim(uid(13)))
+            If UBound(arrFields) >= 13 AndAlso Not (Trim(arrFields(13)) = "") Then
+                oMsg.OMaddData(64182, Trim(arrFields(13)))
             Else
                 oMsg.OMaddData(64182, "MIS")
             End If
@@ -419,8 +419,8 @@ Partial Module modRequest
         Dim oState As Object = New Object
         Dim responceCounts As Double = theFileUploadForm.lstValidationFine.Items.Count
         strRemarks = "" 'Refreshing the response message string.
-        Dim uid As String()
-        Dim tradeQtys As String
+        Dim arrFields As String()
+        Dim strRow As String
         Dim UPLOADCOUNTER As Integer, request_counter As Integer
         Dim BrokerIDS As String
 
