@@ -655,11 +655,9 @@ Public Class MDIForm
             Dim objStreamReader As IO.StreamReader
             objStreamReader = New IO.StreamReader(str_filepath)
             Dim l_length As Integer
-            Dim addtions As Long
             Dim strName As String
             Dim filenumber As Integer
             l_length = 0
-            addtions = 0
 
             Do While objStreamReader.Peek <> -1
 
@@ -735,11 +733,9 @@ Public Class MDIForm
             Dim objStreamReader As IO.StreamReader
             objStreamReader = New IO.StreamReader(str_filepath)
             Dim l_length As Integer
-            Dim addtions As Long
             Dim strName As String
             Dim filenumber As Integer
             l_length = 0
-            addtions = 0
 
             Do While objStreamReader.Peek <> -1
 
@@ -798,11 +794,9 @@ Public Class MDIForm
             Dim objStreamReader As IO.StreamReader
             objStreamReader = New IO.StreamReader(str_filepath)
             Dim l_length As Integer
-            Dim addtions As Long
             Dim strName As String
             Dim filenumber As Integer
             l_length = 0
-            addtions = 0
 
             Do While objStreamReader.Peek <> -1
 
@@ -863,11 +857,9 @@ Public Class MDIForm
             Dim objStreamReader As IO.StreamReader
             objStreamReader = New IO.StreamReader(str_filepath)
             Dim l_length As Integer
-            Dim addtions As Long
             Dim strName As String
             Dim filenumber As Integer
             l_length = 0
-            addtions = 0
 
             Do While objStreamReader.Peek <> -1
 
@@ -952,11 +944,9 @@ Public Class MDIForm
             Dim objStreamReader As IO.StreamReader
             objStreamReader = New IO.StreamReader(str_filepath)
             Dim l_length As Integer
-            Dim addtions As Long
             Dim strName As String
             Dim filenumber As Integer
             l_length = 0
-            addtions = 0
 
             Do While objStreamReader.Peek <> -1
 
@@ -1033,11 +1023,9 @@ Public Class MDIForm
             Dim objStreamReader As IO.StreamReader
             objStreamReader = New IO.StreamReader(str_filepath)
             Dim l_length As Integer
-            Dim addtions As Long
             Dim strName As String
             Dim filenumber As Integer
             l_length = 0
-            addtions = 0
 
             Do While objStreamReader.Peek <> -1
 

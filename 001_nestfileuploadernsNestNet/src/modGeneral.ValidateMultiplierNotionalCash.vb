@@ -17,7 +17,6 @@ Partial Module modGeneral
 
 		Dim iCount As Integer
 		Dim i As Integer
-		Dim ua As Integer
 		Dim iline As Integer
 
 		Try

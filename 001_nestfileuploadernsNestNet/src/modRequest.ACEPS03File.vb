@@ -22,7 +22,6 @@ Partial Module modRequest
             Dim oContextData As Object
             Dim strTemp() As String
             Dim dblTotal As Double
-            Dim ClOrdId As Object
             Dim lngqty As Long
             Dim intValCount, intNO As Integer
             Dim strRecord As String
@@ -30,7 +29,7 @@ Partial Module modRequest
             Dim intFamNoLoop As Integer
             Dim intCorrUser As Integer
             Dim strLotsize As String
-            Dim intQtyFactor, oCreditHit, oOneSide As String
+            Dim intQtyFactor As String
             Dim strExp As String
 
             oContextData = New Object
@@ -151,7 +150,6 @@ skipLine:
             Dim oContextData As Object
             Dim strTemp() As String
             Dim dblTotal As Double
-            Dim ClOrdId As Object
             Dim lngqty As Long
             Dim intValCount, intNO As Integer
             Dim strRecord As String
@@ -159,7 +157,7 @@ skipLine:
             Dim intFamNoLoop As Integer
             Dim intCorrUser As Integer
             Dim strLotsize As String
-            Dim intQtyFactor, oCreditHit, oOneSide As String
+            Dim intQtyFactor As String
             Dim strMaturity As String
             Dim strFutOptType As String
             Dim intTotalCount As Integer
@@ -302,7 +300,6 @@ endingLoop:
         Dim oContextData As New Object
         Dim strTemp() As String
         Dim dblTotal As Double
-        Dim ClOrdId As Object
         Dim lngqty As Long
         Dim intValCount, intNO As Integer
         Dim strRecord As String
@@ -310,7 +307,7 @@ endingLoop:
         Dim intFamNoLoop As Integer
         Dim intCorrUser As Integer
         Dim strLotsize As String
-        Dim intQtyFactor, oCreditHit, oOneSide As String
+        Dim intQtyFactor As String
         Dim strMaturity As String
         Dim strFutOptType As String
         Dim intSentRows, intSkippedRows As Integer

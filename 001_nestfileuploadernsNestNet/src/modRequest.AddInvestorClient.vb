@@ -32,7 +32,6 @@ Partial Module modRequest
         Dim i As Integer
         Dim intIndex As Integer
         Dim FieldDetail As String
-        Dim ui As Object
 
         If strAdd = "Add" Then
             Str_Request = "om_add_account_fu"
@@ -120,7 +119,6 @@ Partial Module modRequest
         Dim i As Integer
         Dim intIndex As Integer
         Dim FieldDetail As String
-        Dim ui As Object
         If strAdd = "Add" Then
             Str_Request = "om_add_account_fu"
         ElseIf strAdd = "Modify" Then

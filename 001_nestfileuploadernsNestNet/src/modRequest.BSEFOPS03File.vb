@@ -13,7 +13,6 @@ Partial Module modRequest
     Public Function ReqBSEFOPS03File_cf_Interoperability(ByVal strExch As String, ByVal strProduct As String, ByVal strpostfix As Boolean)
         Dim CrqcbEnablePreOperPosition As New modCallBack.CRqCbNoResponseNeeded
         Dim oContext As Object = New Object
-        Dim dyndataArr As Object
         Dim mlngArrIdx As Long
         Dim mlngArrTo As Long
         Dim Token As String
@@ -141,7 +140,6 @@ Partial Module modRequest
 
         Dim Crqcb As New modCallBack.CRqCb
         Dim oContext As Object = New Object
-        Dim dyndataArr As Object
         Dim mlngArrIdx As Long
         Dim mlngArrTo As Long
         Dim Token As String
@@ -265,7 +263,6 @@ Partial Module modRequest
 
         Dim CrqcbEnablePreOperPosition As New modCallBack.CRqCbNoResponseNeeded
         Dim oContext As Object = New Object
-        Dim dyndataArr As Object
         Dim mlngArrIdx As Long
         Dim mlngArrTo As Long
         Dim Token As String

@@ -18,7 +18,6 @@ Partial Module modRequest
             Dim iCount As Double
             Dim tempToken As String
             Dim i, j As Integer
-            Dim useridconc As String
             Dim strvalues, temp1 As String
             Dim strvalues1() As String
             Dim dr() As DataRow
@@ -124,7 +123,7 @@ Partial Module modRequest
             Dim Exchange As String
             Dim strvalues As String
             Dim strvalues1() As String
-            Dim tempstrike, tempfinstrname, tempsymbol, Finstrname, useridconc As String
+            Dim tempstrike, tempfinstrname, tempsymbol, Finstrname As String
             Dim temp1 As String
             Dim strikeprice As Long
             Dim lotsize As Long

@@ -15,8 +15,6 @@ Partial Module modRequest
         Dim str_msg_rsp_buf As String
         Dim temp_seg_count As Integer
 
-        Dim i_ExeQty As Integer
-        Dim i_LeavesQty As Integer
         Dim i_TotalQty As Integer
 
         Dim Segment_Account_Index As String

@@ -22,7 +22,6 @@ Partial Module modRequest
         Dim totalRows As Int32
         Dim RowCount As Double
 
-        Dim Margin_Realase As String
         Dim Quantity As Double
         Dim Margin_status() As System.Data.DataRow
         Dim runningCount As Integer
@@ -224,7 +223,6 @@ Partial Module modRequest
         Dim oContext As Object
         Dim totalRows As Integer
         Dim RowCount As Double
-        Dim Margin_Realase As String
         Dim Haircut_status() As System.Data.DataRow
         Dim i As Integer
         Dim SC_Count As Integer

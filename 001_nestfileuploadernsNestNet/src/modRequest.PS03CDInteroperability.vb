@@ -44,7 +44,6 @@ Partial Module modRequest
             Dim local_request As New com.prideren.omne.om.OMRequest("om_publish_cf_positions_fu")
             Dim short_cnt As Integer
             Dim nse_token As String
-            Dim ob_des As Double
             Dim rate As Double
             Dim int_qty As Integer
             Dim str_cf As String
@@ -232,7 +231,6 @@ Partial Module modRequest
             Dim local_request As New com.prideren.omne.om.OMRequest("om_publish_cf_positions_fu")
             Dim short_cnt As Integer
             Dim nse_token As String
-            Dim ob_des As Double
             Dim rate As Double
             Dim int_qty As Integer
             Dim str_cf As String

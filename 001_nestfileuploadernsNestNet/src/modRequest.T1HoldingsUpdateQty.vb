@@ -38,7 +38,7 @@ Partial Module modRequest
             Dim I As Integer
             Dim foundRows() As DataRow
             Dim foundRows1() As DataRow
-            Dim tokens() As String, ChngLogic As Boolean, HolCngLogic As Boolean, Qntycngl As Boolean
+            Dim tokens() As String
 
 
             Dim strHairouts As String
@@ -202,9 +202,6 @@ Partial Module modRequest
         Dim foundRows() As DataRow
         Dim foundRows1() As DataRow
         Dim tokens() As String
-        Dim HolCngLogic As Boolean
-        Dim Qntycngl As Boolean
-        Dim ChngLogic As Boolean
         Dim strHairouts As String
         cntr = thefrmNSDLCDSL.ListView1.Items.Count
         ' om_count is set to the full row count before sending. This function never lowers it.
@@ -269,9 +266,6 @@ Partial Module modRequest
         Dim foundRows() As DataRow
         Dim foundRows1() As DataRow
         Dim tokens() As String
-        Dim HolCngLogic As Boolean
-        Dim Qntycngl As Boolean
-        Dim ChngLogic As Boolean
         Dim strHairouts As String
         UPLOADCOUNTER = theFileUploadForm.lstValidationFine.Items.Count
         responceCounts = theFileUploadForm.lstValidationFine.Items.Count
