@@ -8,7 +8,7 @@ if [ -z "${IN_NETNS:-}" ]; then
   dotnet build omne.slnx -v q -nologo >/dev/null
   IN_NETNS=1 exec unshare -n bash -c 'ip link set lo up && bash start.sh'
 fi
-app=001_nestfileuploadernsNestNet/src/bin/Debug/net48
+app=nest_file_uploader.nsNest_Net/src/bin/Debug/net48
 out=stubs/StandIns/out; mkdir -p $out
 mono stubs/StandIns/bin/Debug/net48/StandIns.exe $app/nestfileuploadernsNestNet.exe.config $out > $out/standins.txt &
 trap "kill $!" EXIT INT TERM

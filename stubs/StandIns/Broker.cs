@@ -9,7 +9,7 @@ namespace StandIns
     static class Broker
     {
         // Field ids of the broker dialogue: the values of OMNM.OM_NM_TYPE, OM_NM_VALUE,
-        // OM_NM_OMSERVER_NAME, OM_NM_DESTINATION and OM_NM_DOMAIN in 004_compriderenomne/src/om/OMNM.cs.
+        // OM_NM_OMSERVER_NAME, OM_NM_DESTINATION and OM_NM_DOMAIN in com.prideren.omne/src/om/OMNM.cs.
         const int TYPE = 32001, VALUE = 32002, NAME = 32003, DEST = 32004, DOMAIN = 32005;
 
         /// <summary>The local broker's own address, the one broker mrv_show_tree names for any domain.</summary>
