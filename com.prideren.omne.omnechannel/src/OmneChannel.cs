@@ -111,7 +111,7 @@ namespace com.prideren.omne.omnechannel
                 lock (this)
                 {
                     if (PRO_sCurTransport == null)
-                        throw OMErrors.OMcreate(11, this, "getDeviceMeters");
+                        throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getDeviceMeters");
 
                     oDv = PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
                                                         8,
@@ -133,7 +133,7 @@ namespace com.prideren.omne.omnechannel
                 lock (this)
                 {
                     if (PRO_sCurTransport == null)
-                        throw OMErrors.OMcreate(11, this, "getStreamMeters");
+                        throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getStreamMeters");
     
                     oInDv = (OMIODeviceInfo) PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
                                                                            8,
@@ -153,7 +153,7 @@ namespace com.prideren.omne.omnechannel
             lock (this)
             {
                 if (PRO_sCurTransport == null)
-                    throw OMErrors.OMcreate(11, this, "getPendingOutput");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getPendingOutput");
     
                 oInDv = (OMIODeviceInfo) PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
                                                                        8,
@@ -173,7 +173,7 @@ namespace com.prideren.omne.omnechannel
             lock (this)
             {
                 if (PRO_sCurTransport == null)
-                    throw OMErrors.OMcreate(11, this, "getPendingInput");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getPendingInput");
     
                 oInDv = (OMIODeviceInfo) PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
                                                                        8,
@@ -190,10 +190,10 @@ namespace com.prideren.omne.omnechannel
             lock (this)
             {
                 if (PRO_bSuspended)
-                    throw OMErrors.OMcreate(8, this, "suspendInput");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "suspendInput");
     
                 if (PRO_sCurTransport == null)
-                    throw OMErrors.OMcreate(11, this, "suspendInput");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "suspendInput");
     
                 disableInput();
                 PRO_bSuspended = true;
@@ -205,10 +205,10 @@ namespace com.prideren.omne.omnechannel
             lock (this)
             {
                 if (!PRO_bSuspended)
-                    throw OMErrors.OMcreate(8, this, "resumeInput");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "resumeInput");
    
                 if (PRO_sCurTransport == null)
-                    throw OMErrors.OMcreate(11, this, "resumeInput");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "resumeInput");
     
                 enableInput();
                 PRO_bSuspended = false;
@@ -220,10 +220,10 @@ namespace com.prideren.omne.omnechannel
             lock (this)
             {
                 if (!PRO_bQueued)
-                    throw OMErrors.OMcreate(11, this, "enableThrottling");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "enableThrottling");
     
                 if (lLim <= 0L)
-                    throw OMErrors.OMcreate(6, this, "enableThrottling");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "enableThrottling");
     
                 PRO_iFlowControl = THROTTLED_FLOW_CONTROL;
                 PRO_lMemThreshold = lLim;
@@ -235,7 +235,7 @@ namespace com.prideren.omne.omnechannel
             lock (this)
             {
                 if (PRO_iFlowControl == NO_FLOW_CONTROL)
-                    throw OMErrors.OMcreate(8, this, "disableThrottling");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "disableThrottling");
     
                 PRO_iFlowControl = NO_FLOW_CONTROL;
                 PRO_lMemThreshold = 0L;
@@ -293,7 +293,7 @@ namespace com.prideren.omne.omnechannel
         public void setHeartbeatRq(string sRq)
         {
             if (sRq == null || sRq.Length == 0)
-                throw OMErrors.OMcreate(11, this, "setHeartbeatRq");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setHeartbeatRq");
 
             PRO_sHeartBeatRq = sRq;
         }
@@ -301,7 +301,7 @@ namespace com.prideren.omne.omnechannel
         public virtual void setRecoverFreq(long lFreq)
         {
             if (lFreq <= 0L)
-                throw OMErrors.OMcreate(6, this, "setRecoverFreq");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "setRecoverFreq");
     
             PRO_lRecoverFreq = lFreq;
         }
@@ -315,15 +315,15 @@ namespace com.prideren.omne.omnechannel
 
         public virtual void openChannel() {
             if (PRO_iWhere == EV_IN_START_CLOSE)
-                throw OMErrors.OMcreate(9,
+                throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR,
                                         this, "openChannel");
 
             if (PRO_iWhere == EV_IN_FINISH_OPEN)
-                throw OMErrors.OMcreate(10,
+                throw OMErrors.OMcreate(OMErrors.IN_PROGRESS_ERROR,
                                         this, "openChannel");
 
             if (PRO_iWhere == EV_IN_RECOVERY)
-                throw OMErrors.OMcreate(10,
+                throw OMErrors.OMcreate(OMErrors.IN_PROGRESS_ERROR,
                                         this, "openChannel");
 
             PRO_oRcvryTimerSem.OMsignal(1, -1, false);
@@ -332,11 +332,11 @@ namespace com.prideren.omne.omnechannel
                lock (this)
                {
                     if (PRO_sCurTransport != null)
-                        throw OMErrors.OMcreate(8,
+                        throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,
                                                  this, "openChannel");
 
                     if (PRO_bInRecovery)
-                        throw OMErrors.OMcreate(10,
+                        throw OMErrors.OMcreate(OMErrors.IN_PROGRESS_ERROR,
                                                 this, "openChannel");
 
                     if (PRO_bQueued) {
@@ -361,7 +361,7 @@ namespace com.prideren.omne.omnechannel
                     PRO_lChOpenCount++;
                 }
             } catch (OMException x) {
-                throw OMErrors.OMappend(x, 1009, this, "openChannel");
+                throw OMErrors.OMappend(x, OMErrors.RUNTIME_ERROR, this, "openChannel");
             } finally {
                 PRO_oRcvryTimerSem.OMsignal(0, 1, true);
             }
@@ -369,11 +369,11 @@ namespace com.prideren.omne.omnechannel
 
         public virtual void closeChannel() {
             if (PRO_iWhere == EV_IN_START_CLOSE)
-                throw OMErrors.OMcreate(10,
+                throw OMErrors.OMcreate(OMErrors.IN_PROGRESS_ERROR,
                                         this, "closeChannel");
 
             if (PRO_iWhere == EV_IN_FINISH_OPEN)
-                throw OMErrors.OMcreate(9,
+                throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR,
                                         this, "closeChannel");
 
             if (PRO_iWhere != EV_IN_RECOVERY)
@@ -393,13 +393,13 @@ namespace com.prideren.omne.omnechannel
                         return;
                     }
                     else if (PRO_sCurTransport == null)
-                        throw OMErrors.OMcreate(8,
+                        throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,
                                                 this, "closeChannel");
 
                     disableAndStopClient();
                 }
             } catch (OMException x) {
-                throw OMErrors.OMappend(x, 1009,
+                throw OMErrors.OMappend(x, OMErrors.RUNTIME_ERROR,
                                         this, "closeChannel");
             } finally {
                 if (PRO_iWhere != EV_IN_RECOVERY)
@@ -414,7 +414,7 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (oNm == null || PRO_sCurTransport == null)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "sendMsg");
     
                 for (bResult = oNm.OMfirst(); bResult; bResult = oNm.OMnext()) {
@@ -466,7 +466,7 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (oMsg == null || PRO_sCurTransport == null)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "sendRawMsg");
     
                 PRO_oVerse.OMsendMessage(PRO_sCurTransport, oMsg);
@@ -495,13 +495,13 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (sDevice == null)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "addDevice");
     
                
                 for (iDv = 0; iDv < PRO_oPhysDvList.Count; iDv++) {
                     if (((string) PRO_oPhysDvList[iDv]).CompareTo(sDevice) == 0)
-                         throw OMErrors.OMcreate(8,
+                         throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,
                                             this, "addDevice");
                 }
                 PRO_oPhysDvList.Add(sDevice);
@@ -533,7 +533,7 @@ namespace com.prideren.omne.omnechannel
                 } catch (OMException e) {
                     PRO_oPhysDvList.RemoveAt(iNewDv);
                     throw OMErrors.OMappend(e,
-                             1009, this, "addDevice");
+                             OMErrors.RUNTIME_ERROR, this, "addDevice");
                 }
             }
         }
@@ -545,12 +545,12 @@ namespace com.prideren.omne.omnechannel
             lock (this) {
                 bFound = false;
                 if (sDevice == null)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "removeDevice");
     
                 if (PRO_sCurPhysDv != null &&
                     PRO_sCurPhysDv.CompareTo(sDevice) == 0)
-                        throw OMErrors.OMcreate(9,
+                        throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR,
                                                 this, "removeDevice");
     
                 for (iDv = 0; iDv < PRO_oPhysDvList.Count; iDv++) {
@@ -561,14 +561,14 @@ namespace com.prideren.omne.omnechannel
                 }
 
                 if (!bFound)
-                    throw OMErrors.OMcreate(7,
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR,
                                             this, "removeDevice");
     
                        try {
                      PRO_oVerse.OMremoveClient(getTransport(iDv));
                  } catch (OMException e) {
                      throw OMErrors.OMappend(e,
-                             1009, this, "open");
+                             OMErrors.RUNTIME_ERROR, this, "open");
                  } finally {
                      PRO_oPhysDvList.RemoveAt(iDv);
                      if (PRO_iCurDv > iDv)
@@ -583,10 +583,10 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (oCallback == null)
-                    throw OMErrors.OMcreate(11, this, "addTimer");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "addTimer");
     
                 if (lFreq <= 0L)
-                    throw OMErrors.OMcreate(6, this, "addTimer");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "addTimer");
     
                 sTimer = PRO_sChannel + ":timer_" + PRO_lTimersAdded;
                 PRO_lTimersAdded++;
@@ -600,7 +600,7 @@ namespace com.prideren.omne.omnechannel
                     PRO_oVerse.OMopenTimer(sTimer);
                 } catch (OMException e) {
                     PRO_oTimerMap.Remove(sTimer);
-                    throw OMErrors.OMappend(e, 1009, this, "addTimer");
+                    throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR, this, "addTimer");
                 }
                 sRes = sTimer;
             }
@@ -611,18 +611,18 @@ namespace com.prideren.omne.omnechannel
         public virtual void startTimer(string sTimer) {
             lock (this) {
                 if (sTimer == null)
-                    throw OMErrors.OMcreate(11, this, "startTimer");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "startTimer");
     
                 if (!PRO_oTimerMap.Contains(sTimer))
-                    throw OMErrors.OMcreate(7, this, "startTimer");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "startTimer");
     
                 try {
                     PRO_oVerse.OMenableTimer(sTimer);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() == 8)
-                        throw OMErrors.OMcreate(8, this, "startTimer");
+                    if (e.OMgetLastError() == OMErrors.ALREADY_EXISTS_ERROR)
+                        throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "startTimer");
                     else
-                        throw OMErrors.OMappend(e, 1009,
+                        throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                                 this, "startTimer");
                 }
             }
@@ -631,18 +631,18 @@ namespace com.prideren.omne.omnechannel
         public virtual void stopTimer(string sTimer) {
             lock (this) {
                 if (sTimer == null)
-                    throw OMErrors.OMcreate(11, this, "stopTimer");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "stopTimer");
     
                 if (!PRO_oTimerMap.Contains(sTimer))
-                    throw OMErrors.OMcreate(7, this, "stopTimer");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "stopTimer");
     
                 try {
                     PRO_oVerse.OMdisableTimer(sTimer);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() == 8)
-                        throw OMErrors.OMcreate(8, this, "stopTimer");
+                    if (e.OMgetLastError() == OMErrors.ALREADY_EXISTS_ERROR)
+                        throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "stopTimer");
                     else
-                        throw OMErrors.OMappend(e, 1009,
+                        throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                                 this, "stopTimer");
                 }
             }
@@ -651,7 +651,7 @@ namespace com.prideren.omne.omnechannel
         public virtual void removeTimer(string sTimer) {
             lock (this) {
                 if (!PRO_oTimerMap.Contains(sTimer))
-                    throw OMErrors.OMcreate(7, this, "removeTimer");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "removeTimer");
     
                 extinguishTimer(sTimer);
                 PRO_oTimerMap.Remove(sTimer);
@@ -666,10 +666,10 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (oCallback == null)
-                    throw OMErrors.OMcreate(11, this, "postEvent");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "postEvent");
     
                 if (lDelay < 0L)
-                    throw OMErrors.OMcreate(6, this, "postEvent");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "postEvent");
     
                 sEvent = PRO_sChannel + ":event_" + PRO_lEventsPosted;
                 PRO_lEventsPosted++;
@@ -682,7 +682,7 @@ namespace com.prideren.omne.omnechannel
                     PRO_oVerse.OMinsertEvent(oEv, oContext, false, lDelay);
                 } catch (OMException e) {
                     PRO_oEventMap.Remove(sEvent);
-                    throw OMErrors.OMappend(e, 1009, this, "postEvent");
+                    throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR, this, "postEvent");
                 }
                 sRes = sEvent;
             }
@@ -695,7 +695,7 @@ namespace com.prideren.omne.omnechannel
             lock (this) {
                 oEv = (UserEvent) (PRO_oEventMap[sEvent]);
                 if (oEv == null)
-                    throw OMErrors.OMcreate(7, this, "cancelEvent");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "cancelEvent");
     
                 PRO_oVerse.OMdeleteEvent(oEv);
                 PRO_oEventMap.Remove(sEvent);
@@ -706,7 +706,7 @@ namespace com.prideren.omne.omnechannel
         public virtual void enableBroadcast() {
             
             if (PRO_bBroadcast)
-                throw OMErrors.OMcreate(8,
+                throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,
                                         this, "enableBroadcast");
     
             PRO_bBroadcast = true;
@@ -714,7 +714,7 @@ namespace com.prideren.omne.omnechannel
 
         public virtual void disableBroadcast() {
             if (!PRO_bBroadcast)
-                throw OMErrors.OMcreate(8,
+                throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,
                                         this, "disableBroadcast");
 
             PRO_bBroadcast = false;
@@ -733,7 +733,7 @@ namespace com.prideren.omne.omnechannel
 
             lock (this) {
                 if (oNm == null)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "addOpenMsg");
     
                 addInitMsg(oNm, EV_OPEN);
@@ -744,7 +744,7 @@ namespace com.prideren.omne.omnechannel
         public virtual void addCloseMsg(OMNM oNm) {
             lock (this) {
                 if (oNm == null)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "addCloseMsg");
     
                 addInitMsg(oNm, EV_CLOSE);
@@ -760,7 +760,7 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (sFile == null || sFile.Length == 0)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "addOpenMsgFile");
     
                    oIn = new OMFileStream(OMFileStream.INPUT, sFile, "input_file");
@@ -772,7 +772,7 @@ namespace com.prideren.omne.omnechannel
                             addOpenMsg(oNm);
                     }
                 } catch (OMException e) {
-                    throw OMErrors.OMappend(e, 1009,
+                    throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                                 this, "addOpenMsgFile");
                 } finally {
                     oIn.OMcloseStream();
@@ -788,7 +788,7 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (sFile == null || sFile.Length == 0)
-                    throw OMErrors.OMcreate(11,
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,
                                             this, "addCloseMsgFile");
 
                 oIn = new OMFileStream(OMFileStream.INPUT, sFile, 
@@ -801,7 +801,7 @@ namespace com.prideren.omne.omnechannel
                             addCloseMsg(oNm);
                     }
                 } catch (OMException e) {
-                    throw OMErrors.OMappend(e, 1009,
+                    throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                                 this, "addCloseMsgFile");
                 } finally {
                     oIn.OMcloseStream();
@@ -846,7 +846,7 @@ namespace com.prideren.omne.omnechannel
         public virtual void setInputClone(string sClone) {
             lock (this) {
                 if (sClone == null || sClone.Length == 0)
-                    throw OMErrors.OMcreate(6, this, "setInputClone");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "setInputClone");
     
                 PRO_sInputClone = sClone;
             }
@@ -855,7 +855,7 @@ namespace com.prideren.omne.omnechannel
         public virtual void setOutputClone(string sClone) {
             lock (this) {
                 if (sClone == null || sClone.Length == 0)
-                    throw OMErrors.OMcreate(6, this, "setOutputClone");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "setOutputClone");
     
                 PRO_sOutputClone = sClone;
             }
@@ -883,11 +883,11 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (lInterval <= 0)
-                    throw OMErrors.OMcreate(6,
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR,
                                             this, "enableHeartbeat");
     
                 if (PRO_bHeartBeat)
-                    throw OMErrors.OMcreate(8,
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,
                                             this, "enableHeartbeat");
     
                 lTimeout = lInterval / HEARTBEAT_INTERVAL_SEGMENTS;
@@ -901,7 +901,7 @@ namespace com.prideren.omne.omnechannel
                     PRO_oVerse.OMopenTimer(PRO_sHeartBeatTimer);
                     PRO_oVerse.OMenableTimer(PRO_sHeartBeatTimer);
                 } catch (OMException e) {
-                    throw OMErrors.OMappend(e, 1009,
+                    throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                             this, "enableHeartbeat");
                 }
     
@@ -914,33 +914,33 @@ namespace com.prideren.omne.omnechannel
         public virtual void disableHeartbeat() {
             lock (this) {
                 if (!PRO_bHeartBeat)
-                    throw OMErrors.OMcreate(8,
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,
                                             this, "enableHeartbeat");
     
                 try {
                     PRO_oVerse.OMdisableTimer(PRO_sHeartBeatTimer);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 8 &&
-                        e.OMgetLastError() != 7 &&
-                        e.OMgetLastError() != 11)
-                        throw OMErrors.OMappend(e, 1009,
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                        e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                        e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
+                        throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                             this, "disableHeartbeat");
                 }
     
                 try {
                     PRO_oVerse.OMcloseTimer(PRO_sHeartBeatTimer);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 8 &&
-                        e.OMgetLastError() != 7)
-                        throw OMErrors.OMappend(e, 1009,
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                        e.OMgetLastError() != OMErrors.NO_DATA_ERROR)
+                        throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                             this, "disableHeartbeat");
                 }
     
                 try {
                     PRO_oVerse.OMremoveTimer(PRO_sHeartBeatTimer);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 7)
-                        throw OMErrors.OMappend(e, 1009,
+                    if (e.OMgetLastError() != OMErrors.NO_DATA_ERROR)
+                        throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR,
                                             this, "disableHeartbeat");
                 }
     
@@ -986,15 +986,15 @@ namespace com.prideren.omne.omnechannel
         public virtual void setEnc(string sEnc) {
             lock (this) {
                 if (PRO_sEnc != null)
-                    throw OMErrors.OMcreate(8, this, "setEnc");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "setEnc");
 
                 if (sEnc == null || sEnc.Length == 0)
-                    throw OMErrors.OMcreate(11, this, "setEnc");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setEnc");
     
                 try {
                     PRO_oNmCB.OMsetPageEnc(PRO_oVerse.OMgetPageEncRef(sEnc));
                 } catch (OMException e) {
-                    throw OMErrors.OMappend(e, 1009, this, "setEnc");
+                    throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR, this, "setEnc");
                 }
                 PRO_sEnc = sEnc;
             }
@@ -1003,7 +1003,7 @@ namespace com.prideren.omne.omnechannel
         public virtual void unsetEnc() {
             lock (this) {
                 if (PRO_sEnc == null)
-                    throw OMErrors.OMcreate(8, this, "unsetEnc");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "unsetEnc");
 
                 PRO_oVerse.OMputEncRef(PRO_oNmCB.OMgetPageEnc());
                 PRO_oNmCB.OMsetPageEnc(null);
@@ -1189,7 +1189,7 @@ namespace com.prideren.omne.omnechannel
             try {
                 Finalizer() ;
             } catch (Exception) {
-                throw OMErrors.OMcreate(1, this, "clean");
+                throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "clean");
             }
         }
 
@@ -1229,9 +1229,9 @@ namespace com.prideren.omne.omnechannel
     
             lock (this) {
                 if (sChannel == null || oVerse == null || (sNmCB == null && oNmCB == null))
-                    throw OMErrors.OMcreate(11, this, "initOmneChannel");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "initOmneChannel");
                 if (iFlowControl == THROTTLED_FLOW_CONTROL && lThreshold <= 0) 
-                    throw OMErrors.OMcreate(6, this, "initOmneChannel");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "initOmneChannel");
 
                 PRO_sChannel = sChannel;
                 PRO_oPhysDvList = new ArrayList();
@@ -1274,7 +1274,7 @@ namespace com.prideren.omne.omnechannel
                     oTempPage.OMaddPackage(PACKAGE_PREFIX + ".omnechannel");
 
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 8) {
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                         throw  e;
                     }
                 }
@@ -1283,7 +1283,7 @@ namespace com.prideren.omne.omnechannel
                     oTempEnc = PRO_oVerse.OMgetCallbackEnc("callbacks_encyclopaedia");
                     oTempEnc.OMaddPackage(PACKAGE_PREFIX + ".omnechannel");
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 8) {
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                         throw  e;
                     }
                 }
@@ -1297,7 +1297,7 @@ namespace com.prideren.omne.omnechannel
                         PRO_oNmCB = (OMStdNmCB)createCB("callbacks_encyclopaedia",
                                                         sNmCB, OMTags.NM_CALLBACK);
                     } catch (OMException e) {
-                        throw OMErrors.OMappend(e, 1004, this,
+                        throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this,
                                                 "OmneChannel");
                     }
                 }
@@ -1312,7 +1312,7 @@ namespace com.prideren.omne.omnechannel
                     try {
                         PRO_oFnshOpnCB = (OMStdOpenCloseCB)createCB("callbacks_encyclopaedia", sFnshOpnCB, OMTags.OPENCLOSE_CALLBACK);
                     } catch (OMException e) {
-                        throw OMErrors.OMappend(e, 1004, this, "OmneChannel");
+                        throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this, "OmneChannel");
                     }
                 }
         
@@ -1320,7 +1320,7 @@ namespace com.prideren.omne.omnechannel
                     try {
                         PRO_oStrtClsCB = (OMStdOpenCloseCB)createCB("callbacks_encyclopaedia",sStrtClsCB,OMTags.OPENCLOSE_CALLBACK);
                     } catch (OMException e) {
-                        throw OMErrors.OMappend(e, 1004, this, "OmneChannel");
+                        throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this, "OmneChannel");
                     }
                 }
 
@@ -1356,7 +1356,7 @@ namespace com.prideren.omne.omnechannel
                     PRO_oVerse.OMstoreObject(sChannel + ":OmneChannel", this);
         
                 } catch (OMException e) {
-                    throw OMErrors.OMappend(e, 1004,
+                    throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR,
                                             this, "OmneChannel");
                 }
 
@@ -1385,7 +1385,7 @@ namespace com.prideren.omne.omnechannel
                     else
                         PRO_oVerse.OMopenClient(sTp);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 8) {
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                         PRO_sCurTransport = null;
                         PRO_sCurPhysDv = null;
             
@@ -1394,7 +1394,7 @@ namespace com.prideren.omne.omnechannel
                                                        2,
                                                         false);
                             if (oDev == null)
-                                throw OMErrors.OMcreate(11, this,
+                                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this,
                                                     "open");
                 
                             if (oDev.OMgetState() == 2) {
@@ -1404,27 +1404,27 @@ namespace com.prideren.omne.omnechannel
                             }
                             return;
                         } else
-                            throw OMErrors.OMappend(e, 1009, this, "open");
+                            throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR, this, "open");
                     }
                 }
     
                 try {
                     PRO_oVerse.OMenableInput(sTp);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 8) {
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                         PRO_sCurTransport = null;
                         PRO_sCurPhysDv = null;
-                        throw OMErrors.OMappend(e, 1009, this, "open");
+                        throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR, this, "open");
                     }
                 }
     
                 try {
                     PRO_oVerse.OMenableOutput(sTp);
                 } catch (OMException e) {
-                    if (e.OMgetLastError() != 8) {
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                         PRO_sCurTransport = null;
                         PRO_sCurPhysDv = null;
-                        throw OMErrors.OMappend(e, 1009, this, "open");
+                        throw OMErrors.OMappend(e, OMErrors.RUNTIME_ERROR, this, "open");
                     }
                 }
     
@@ -1438,10 +1438,10 @@ namespace com.prideren.omne.omnechannel
             try {
                 return  PRO_sChannel + "=>" + (string) PRO_oPhysDvList[iIndex];
             } catch (IndexOutOfRangeException) {
-                throw OMErrors.OMcreate(11, this, "getTransport");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getTransport");
             }
               catch (ArgumentOutOfRangeException) {
-                throw OMErrors.OMcreate(11, this, "getTransport");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getTransport");
             }
         }
 
@@ -1450,10 +1450,10 @@ namespace com.prideren.omne.omnechannel
                 return (string) PRO_oPhysDvList[iIndex];
             } 
             catch (IndexOutOfRangeException) {
-                throw OMErrors.OMcreate(11, this, "getPhysicalDevice");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getPhysicalDevice");
             } 
             catch (ArgumentOutOfRangeException) {
-                throw OMErrors.OMcreate(11, this, "getPhysicalDevice");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getPhysicalDevice");
             }
         }
 
@@ -1464,7 +1464,7 @@ namespace com.prideren.omne.omnechannel
                     oTemp = (OMStdCB) oTempEnc.OMgetObject(sCallback);
 
             if (oTemp.OMgetType() != iType)
-                throw OMErrors.OMcreate(6, this, "createCallback");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "createCallback");
 
             oTemp.OMsetController(PRO_oVerse);
             return oTemp;
@@ -1487,9 +1487,9 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMdisableTimer(sTimer);
             } catch (OMException e) {
-               if (e.OMgetLastError() != 8 &&
-                   e.OMgetLastError() != 7 &&
-                   e.OMgetLastError() != 11) {
+               if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                   e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                   e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR) {
             
                 throw  e;
                }
@@ -1498,19 +1498,19 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMcloseTimer(sTimer);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 9 &&
-                    e.OMgetLastError() != 11)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.IN_USE_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                     throw  e;
             }
     
             try {
                 PRO_oVerse.OMremoveTimer(sTimer);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11 &&
-                    e.OMgetLastError() != 9)
+                if (e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR &&
+                    e.OMgetLastError() != OMErrors.IN_USE_ERROR)
                     throw  e;
             }
         }
@@ -1521,9 +1521,9 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMdisableQueue(PRO_sQueue);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR) {
                     throw  e;
                 }
             }
@@ -1531,9 +1531,9 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMcloseQueue(PRO_sQueue);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR) {
                     throw  e;
                 }
             }
@@ -1543,9 +1543,9 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMdisableOutput(PRO_sCurTransport);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR) {
                     throw  e;
                 }
             }
@@ -1553,18 +1553,18 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMdisableInput(PRO_sCurTransport);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                     throw  e;
             }
     
             try {
                 PRO_oVerse.OMcloseClient(PRO_sCurTransport);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                     throw  e;
             } finally {
                 PRO_sCurTransport = null;
@@ -1583,9 +1583,9 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMdisableInput(PRO_sCurTransport);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR) {
                     throw  e;
                 }
             }
@@ -1595,9 +1595,9 @@ namespace com.prideren.omne.omnechannel
             try {
                 PRO_oVerse.OMenableInput(PRO_sCurTransport);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8 &&
-                    e.OMgetLastError() != 7 &&
-                    e.OMgetLastError() != 11) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_DATA_ERROR &&
+                    e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR) {
                     throw  e;
                 }
             }
@@ -1614,61 +1614,61 @@ namespace com.prideren.omne.omnechannel
             try {
                 oCallbackEnc.OMaddPageRef("omnechannel_finish_open_callback");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                     throw  e;
             }
             try {
                 oCallbackEnc.OMaddPageRef("omnechannel_queue_callback");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                     throw  e;
             }
             try {
                 oCallbackEnc.OMaddPageRef("omnechannel_salvager_callback");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oCallbackEnc.OMaddPageRef("omnechannel_start_close_callback");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oCallbackEnc.OMaddPageRef("omnechannel_stream_callback");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oCallbackEnc.OMaddPageRef(METRICS_TIMER_CB);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oCallbackEnc.OMaddPageRef(HEARTBEAT_TIMER_CB);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oCallbackEnc.OMaddPageRef(USER_TIMER_CB);
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oCallbackEnc.OMaddPageRef("OmneChannelRqRpCB"); 
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
@@ -1678,203 +1678,203 @@ namespace com.prideren.omne.omnechannel
             try {
                 oPageEnc.OMaddPageRef("display_channel_info");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("display_channel_meters");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("display_channel_rates");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("reset_channel_meters");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("display_open_messages");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("display_close_messages");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("open_channel");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("close_channel");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("add_channel_transport");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("remove_channel_transport");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("change_channel_recover_frequency");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("enable_channel_throttling");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("disable_channel_throttling");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("suspend_channel_input");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("resume_channel_input");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("clear_open_messages");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("clear_close_messages");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("enable_channel_broadcast");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("disable_channel_broadcast");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("set_input_clone");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("set_output_clone");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("unset_input_clone");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("unset_output_clone");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("send_channel_data");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("enable_channel_heartbeat");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("disable_channel_heartbeat");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("set_heartbeat_request");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("set_channel_enc");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
             try {
                 oPageEnc.OMaddPageRef("unset_channel_enc");
             } catch (OMException e) {
-                if (e.OMgetLastError() != 8) {
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR) {
                     throw  e;
                 }
             }
@@ -1958,7 +1958,7 @@ namespace com.prideren.omne.omnechannel
         protected internal OMQueueMeters getQueueMeters() {
     
             if (PRO_sQueue == null)
-                throw OMErrors.OMcreate(11, this, "getQueueMeters");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getQueueMeters");
     
             OMDeviceInfo temp = PRO_oVerse.OMgetDeviceInState(PRO_sQueue,
                                                               8,

@@ -24,7 +24,7 @@ public class omnechannel_queue_callback: OMStdStreamCB{
 			this.PRO_oVerse.OMaddToQueue(oChannel.PRO_sQueue, oReadMsg);
 		}
 		catch (OMException e) {
-			if(e.OMgetLastError() == 11 ) {
+			if(e.OMgetLastError() == OMErrors.NO_HANDLE_ERROR ) {
 				if(oChannel.PRO_sCurTransport  !=  null ) {
 					throw e;
 				}

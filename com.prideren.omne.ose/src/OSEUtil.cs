@@ -150,12 +150,12 @@ namespace com.prideren.omne.ose
 			//getting the StreamEngine
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "disable_all_watches"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "disable_all_watches"));
 
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "disable_all_watches");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "disable_all_watches");
 			}
 
 			//disabling all watches
@@ -238,12 +238,12 @@ namespace com.prideren.omne.ose
 			// Try to get OmneStreamEngine
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "disable_watch"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "disable_watch"));
 			
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "disable_watch");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "disable_watch");
 			}
 
 			//convert the index string to type int
@@ -252,13 +252,13 @@ namespace com.prideren.omne.ose
 				iIndex = Convert.ToInt32(sIndex);
 			}
 			catch (FormatException oFe) {
-				throw OMErrors.OMcreate(6, this, "disable_watch");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "disable_watch");
 			}
 
 			//get list of watches, check to see if index is valid
 			lWatchList = oEngine.getWatchList();
 			if (iIndex < 0 || iIndex >= lWatchList.Count)
-				throw OMErrors.OMcreate(6, this, "disable_watch");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "disable_watch");
 			
 			//Now disable the watch
 			oEngine.disableWatch((WatchInfo)lWatchList[iIndex]);
@@ -298,13 +298,13 @@ namespace com.prideren.omne.ose
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "display_callout_info"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_callout_info"));
 
 
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "display_callout_info");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "display_callout_info");
 			}
 
 			//making new messages to write callout info
@@ -355,18 +355,18 @@ namespace com.prideren.omne.ose
 			// Try to get OmneStreamEngine
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "display_request_info"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_request_info"));
 
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "display_request_info");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "display_request_info");
 			}
 
 			sAll=getOptParam(oReadNM, 20001);
 			if (sAll != "") {
 				if (sAll.CompareTo("all") != 0)
-					throw OMErrors.OMcreate(6, this, "display_request_info");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "display_request_info");
 				bAll = true;
 			}
 			lRqList = oEngine.getRqList();
@@ -417,12 +417,12 @@ namespace com.prideren.omne.ose
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "display_request_key_info"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_request_key_info"));
 
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "display_request_key_info");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "display_request_key_info");
 			}
 			lRqInfoList = oEngine.getRqInfoList();
 
@@ -474,12 +474,12 @@ namespace com.prideren.omne.ose
 			// Try to get OmneStreamEngine
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "display_streamengine_info"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_streamengine_info"));
 			
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "display_streamengine_info");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "display_streamengine_info");
 			}
 
 			//making new messages to write engine info
@@ -599,18 +599,18 @@ namespace com.prideren.omne.ose
 			// Try to get OmneStreamEngine
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "display_watch_info"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_watch_info"));
 			
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "display_watch_info");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "display_watch_info");
 			}
 
 			sAll=getOptParam(oReadNM, 20001);
 			if (sAll != "") {
 				if (sAll.CompareTo("all") != 0)
-					throw OMErrors.OMcreate(6, this, "display_watch_info");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "display_watch_info");
 				bAll = true;
 			}
 
@@ -657,12 +657,12 @@ namespace com.prideren.omne.ose
 			// Try to get OmneStreamEngine
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "enable_all_watches"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "enable_all_watches"));
 			
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "enable_all_watches");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "enable_all_watches");
 			}
 			lWatchList=oEngine.getWatchList();
 
@@ -737,12 +737,12 @@ namespace com.prideren.omne.ose
 			// Try to get OmneStreamEngine
 			Object oObj = oVerse.OMfetchObject(sEngineName + ":OmneStreamEngine");
 			if (oObj == null)
-				throw (OMErrors.OMcreate(7, this, "enable_watch"));
+				throw (OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "enable_watch"));
 
 			try {
 				oEngine = (OmneStreamEngine) oObj;
 			} catch (InvalidCastException oE) {
-				throw OMErrors.OMcreate(6, this, "enable_watch");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "enable_watch");
 			}
 
 			//convert the index string to type int
@@ -751,12 +751,12 @@ namespace com.prideren.omne.ose
 				iIndex = Convert.ToInt32(sIndex);
 			}
 			catch (FormatException oFe) {
-				throw OMErrors.OMcreate(6, this, "enable_watch");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "enable_watch");
 			}
 
 			lWatchList = oEngine.getWatchList();
 			if (iIndex < 0 || iIndex >= lWatchList.Count)
-				throw OMErrors.OMcreate(6, this, "enable_watch");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "enable_watch");
 
 			//Now enable the watch
 			oEngine.enableWatch((WatchInfo)lWatchList[iIndex]);

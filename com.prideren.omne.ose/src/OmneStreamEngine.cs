@@ -274,9 +274,9 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if (PRO_bStopped)
-                    throw OMErrors.OMcreate(11, this, "start");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "start");
                 if (PRO_bStarted)
-                    throw OMErrors.OMcreate(8, this, "start");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "start");
 
                 PRO_bStarted = true;
                 PRO_oChannel.openChannel();
@@ -291,7 +291,7 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if ((PRO_bStopped) || !PRO_bStarted)
-                    throw OMErrors.OMcreate(8, this, "stop");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "stop");
 
                 PRO_bStopped = true;
                 PRO_bCleaned = true;
@@ -304,7 +304,7 @@ namespace com.prideren.omne.ose
                 }
                 catch (OMException e)
                 {
-                    if (e.OMgetLastError() != 8 && e.OMgetLastError() != 11)
+                    if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR && e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                         throw e;
                 }
 
@@ -332,7 +332,7 @@ namespace com.prideren.omne.ose
                 }
                 catch (Exception)
                 {
-                    throw OMErrors.OMcreate(1, this, "clean");
+                    throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "clean");
                 }
             }
         }
@@ -424,7 +424,7 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if (oRq == null)
-                    throw OMErrors.OMcreate(11, this, "removeRq");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "removeRq");
 
                 oRq.OMsetTimeOut(0);
 
@@ -437,7 +437,7 @@ namespace com.prideren.omne.ose
                 }
                 catch (OMException e)
                 {
-                    if (e.OMgetLastError() != 7)
+                    if (e.OMgetLastError() != OMErrors.NO_DATA_ERROR)
                         throw e;
                 }
 
@@ -490,7 +490,7 @@ namespace com.prideren.omne.ose
                 }
                 catch (OMException e)
                 {
-                    throw OMErrors.OMappend(e, 6, this, "registerSrvc");
+                    throw OMErrors.OMappend(e, OMErrors.BAD_INPUT_ERROR, this, "registerSrvc");
                 }
 
                 try
@@ -499,7 +499,7 @@ namespace com.prideren.omne.ose
                 }
                 catch (OMException e)
                 {
-                    throw OMErrors.OMappend(e, 1011, this, "registerSrvc");
+                    throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "registerSrvc");
                 }
 
                 PRO_oRegistrations[sSrvc] = oRegInfo;
@@ -512,7 +512,7 @@ namespace com.prideren.omne.ose
                     }
                     catch (OMException e)
                     {
-                        if (e.OMgetLastError() != 11)
+                        if (e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                         {
                             PRO_oRegistrations.Remove(sSrvc);
                             PRO_oEnc.OMremovePageRef(sSrvc);
@@ -534,11 +534,11 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if (sSrvc == null)
-                    throw OMErrors.OMcreate(6, this, "unregisterSrvc");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "unregisterSrvc");
 
                 RegInfo oRegInfo = (RegInfo)PRO_oRegistrations[sSrvc];
                 if (oRegInfo == null)
-                    throw OMErrors.OMcreate(7, this, "unregisterSrvc");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "unregisterSrvc");
 
                 PRO_oRegistrations.Remove(sSrvc);
 
@@ -548,7 +548,7 @@ namespace com.prideren.omne.ose
                 }
                 catch (OMException e)
                 {
-                    throw OMErrors.OMappend(e, 1011, this, "unregisterSrvc");
+                    throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "unregisterSrvc");
                 }
 
                 if (getConnectionStatus() == OmneChannel.OPEN)
@@ -559,7 +559,7 @@ namespace com.prideren.omne.ose
                     }
                     catch (OMException e)
                     {
-                        if (e.OMgetLastError() != 11)
+                        if (e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                             throw e;
                     }
                 }
@@ -580,7 +580,7 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if (PRO_sHotSpareGrp != null)
-                    throw OMErrors.OMcreate(9, this, "registerHotSpare");
+                    throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR, this, "registerHotSpare");
 
                 if (getConnectionStatus() == OmneChannel.OPEN)
                 {
@@ -590,7 +590,7 @@ namespace com.prideren.omne.ose
                     }
                     catch (OMException e)
                     {
-                        if (e.OMgetLastError() != 11)
+                        if (e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                             throw e;
                     }
                 }
@@ -606,7 +606,7 @@ namespace com.prideren.omne.ose
         public virtual void unregisterHotSpare()
         {
             if (PRO_sHotSpareGrp == null)
-                throw OMErrors.OMcreate(8, this, "unregisterHotSpare");
+                throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "unregisterHotSpare");
 
             if (getConnectionStatus() == OmneChannel.OPEN)
             {
@@ -616,7 +616,7 @@ namespace com.prideren.omne.ose
                 }
                 catch (OMException e)
                 {
-                    if (e.OMgetLastError() != 11)
+                    if (e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                         throw e;
                 }
             }
@@ -725,7 +725,7 @@ namespace com.prideren.omne.ose
                 IList listeners = null;
 
                 if (bFlash && (lFlashInterval <= 0))
-                    throw OMErrors.OMcreate(6, this, "addWatch");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "addWatch");
 
                 oWatch = new WatchInfo(aiFlds, asData, oNotify, oContext, bFlash, lFlashInterval, bEnabled);
 
@@ -761,7 +761,7 @@ namespace com.prideren.omne.ose
                     }
                     catch (OMException e)
                     {
-                        if (e.OMgetLastError() != 11)
+                        if (e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                         {
                             listeners.RemoveAt(iIndex);
                             if (iIndex == 0)
@@ -853,7 +853,7 @@ namespace com.prideren.omne.ose
                 bool bSuccess;
 
                 if (aiFlds.Length != asData.Length)
-                    throw OMErrors.OMcreate(6, this, "findWatch");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "findWatch");
 
                 for (int i = 0; i < PRO_oWatches.Count; i++)
                 {
@@ -910,10 +910,10 @@ namespace com.prideren.omne.ose
                 WatchInfo oCurr;
 
                 if (oWatch == null)
-                    throw OMErrors.OMcreate(11, this, "removeWatch");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "removeWatch");
 
                 if (!PRO_oWatches.Contains(oWatch))
-                    throw OMErrors.OMcreate(7, this, "removeWatch");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "removeWatch");
 
                 PRO_oWatches.Remove(oWatch);
 
@@ -931,7 +931,7 @@ namespace com.prideren.omne.ose
                         }
                         catch (OMException e)
                         {
-                            if (e.OMgetLastError() != 7)
+                            if (e.OMgetLastError() != OMErrors.NO_DATA_ERROR)
                                 throw e;
                         }
                     }
@@ -1014,7 +1014,7 @@ namespace com.prideren.omne.ose
                         }
                         catch (OMException e)
                         {
-                            if (e.OMgetLastError() != 11)
+                            if (e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                                 throw e;
                         }
                     }
@@ -1033,13 +1033,13 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if (oWatch == null)
-                    throw OMErrors.OMcreate(11, this, "enableWatch");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "enableWatch");
 
                 if (!PRO_oWatches.Contains(oWatch))
-                    throw OMErrors.OMcreate(7, this, "enableWatch");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "enableWatch");
 
                 if (oWatch.isEnabled())
-                    throw OMErrors.OMcreate(8, this, "enableWatch");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "enableWatch");
 
                 oWatch.enable();
             }
@@ -1056,13 +1056,13 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if (oWatch == null)
-                    throw OMErrors.OMcreate(11, this, "disableWatch");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "disableWatch");
 
                 if (!PRO_oWatches.Contains(oWatch))
-                    throw OMErrors.OMcreate(7, this, "disableWatch");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "disableWatch");
 
                 if (!oWatch.isEnabled())
-                    throw OMErrors.OMcreate(8, this, "disableWatch");
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "disableWatch");
 
                 oWatch.disable();
             }
@@ -1112,17 +1112,17 @@ namespace com.prideren.omne.ose
                 long lTimeOut;
 
                 if (oWatch == null)
-                    throw OMErrors.OMcreate(11, this, "refreshImage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "refreshImage");
 
                 if (!PRO_oWatches.Contains(oWatch))
-                    throw OMErrors.OMcreate(7, this, "refreshImage");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "refreshImage");
 
                 if (getConnectionStatus() != OmneChannel.OPEN)
-                    throw OMErrors.OMcreate(11, this, "refreshImage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "refreshImage");
 
                 if ((oWatch.getType() != WatchInfo.WATCH_IMAGE) &&
                     (oWatch.getType() != WatchInfo.WATCH_IMAGE_AND_UPDATES))
-                    throw OMErrors.OMcreate(6, this, "refreshImage");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "refreshImage");
 
 
                 oWatch.PRO_oFlasher.deleteObserver(PRO_oFlashHandler);
@@ -1152,7 +1152,7 @@ namespace com.prideren.omne.ose
                     }
                     catch (OMException e)
                     {
-                        if (e.OMgetLastError() != 8)
+                        if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                             throw e;
 
                         // The old request is still held by the callout;
@@ -1178,14 +1178,14 @@ namespace com.prideren.omne.ose
                 long lTimeOut;
 
                 if (oRq == null)
-                    throw OMErrors.OMcreate(11, this, "resendRq");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "resendRq");
 
                 oNotify = (RqCb)PRO_oOtherCbs[oRq.OMgetId()];
                 if (oNotify == null)
-                    throw OMErrors.OMcreate(7, this, "resendRq");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "resendRq");
 
                 if (getConnectionStatus() != OmneChannel.OPEN)
-                    throw OMErrors.OMcreate(11, this, "resendRq");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "resendRq");
 
                 lTimeOut = oRq.OMgetTimeOut();
                 oRq.OMreset();
@@ -1201,7 +1201,7 @@ namespace com.prideren.omne.ose
                     }
                     catch (OMException e)
                     {
-                        if (e.OMgetLastError() != 8)
+                        if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                             throw e;
 
                         // The old request is still held by the callout;
@@ -1224,7 +1224,7 @@ namespace com.prideren.omne.ose
             if (getConnectionStatus() == OmneChannel.OPEN)
                 PRO_oChannel.sendMsg(oMsg);
             else
-                throw OMErrors.OMcreate(11, this, "sendMsg");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "sendMsg");
         }
 
         /// <summary>
@@ -1236,7 +1236,7 @@ namespace com.prideren.omne.ose
             if (getConnectionStatus() == OmneChannel.OPEN)
                 PRO_oChannel.sendRawMsg(oMsg);
             else
-                throw OMErrors.OMcreate(11, this, "sendRawMsg");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "sendRawMsg");
         }
 
         /// <summary>
@@ -1352,7 +1352,7 @@ namespace com.prideren.omne.ose
         public virtual bool containsWatch(WatchInfo oWatch)
         {
             if (oWatch == null)
-                throw OMErrors.OMcreate(11, this, "containsWatch");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "containsWatch");
 
             return PRO_oWatches.Contains(oWatch);
         }
@@ -1364,7 +1364,7 @@ namespace com.prideren.omne.ose
         public virtual bool containsRq(OMRequest oRq)
         {
             if (oRq == null)
-                throw OMErrors.OMcreate(11, this, "containsRq");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "containsRq");
 
             return PRO_oOtherRqs.Contains(oRq.OMgetId());
         }
@@ -1453,7 +1453,7 @@ namespace com.prideren.omne.ose
         public virtual void setTimeOut(long lTimeOut)
         {
             if (lTimeOut <= 0)
-                throw OMErrors.OMcreate(6, this, "setTimeOut");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "setTimeOut");
 
             PRO_lTimeOut = lTimeOut;
         }
@@ -1464,7 +1464,7 @@ namespace com.prideren.omne.ose
         public virtual void setFlashInterval(long lFlashInterval)
         {
             if (lFlashInterval <= 0)
-                throw OMErrors.OMcreate(6, this, "setFlashInterval");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "setFlashInterval");
 
             PRO_lFlashInterval = lFlashInterval;
         }
@@ -1560,7 +1560,7 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if ((PRO_bStopped) || !PRO_bStarted)
-                    throw OMErrors.OMcreate(11, this, "addDevice");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "addDevice");
 
 
                 PRO_oChannel.addDevice(sDevice);
@@ -1578,7 +1578,7 @@ namespace com.prideren.omne.ose
             lock (this)
             {
                 if ((PRO_bStopped) || !PRO_bStarted)
-                    throw OMErrors.OMcreate(11, this, "removeDevice");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "removeDevice");
 
 
                 PRO_oChannel.removeDevice(sDevice);
@@ -1751,31 +1751,31 @@ namespace com.prideren.omne.ose
             if (oVerse == null)
             {
                 if ((sAdmin == null) || (sAdmin.Length == 0))
-                    throw OMErrors.OMcreate(11, this, "initOmneStreamEngine");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "initOmneStreamEngine");
             }
 
             if (oVerse != null)
             {
                 if ((sAdmin != null) && (sAdmin.Length > 0))
-                    throw OMErrors.OMcreate(6, this, "initOmneStreamEngine");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "initOmneStreamEngine");
             }
 
             if ((sDevice == null) || (sDevice.Length == 0))
-                throw OMErrors.OMcreate(11, this, "initOmneStreamEngine");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "initOmneStreamEngine");
 
             if ((sName == null) || (sName.Length == 0))
-                throw OMErrors.OMcreate(11, this, "initOmneStreamEngine");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "initOmneStreamEngine");
 
             switch (iFlowControlType)
             {
                 case OmneChannel.THROTTLED_FLOW_CONTROL:
                     if (lMemThreshold <= 0)
-                        throw OMErrors.OMcreate(6, this, "initOmneStreamEngine");
+                        throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "initOmneStreamEngine");
                     break;
                 case OmneChannel.NO_FLOW_CONTROL:
                     break;
                 default:
-                    throw OMErrors.OMcreate(6, this, "initOmneStreamEngine");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "initOmneStreamEngine");
             }
             //end error checking section
 
@@ -1831,7 +1831,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                     throw e;
             }
 
@@ -1842,7 +1842,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                     throw e;
             }
 
@@ -1881,8 +1881,8 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() == 8)
-                    throw OMErrors.OMcreate(8, this, "initOmneStreamEngine");
+                if (e.OMgetLastError() == OMErrors.ALREADY_EXISTS_ERROR)
+                    throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "initOmneStreamEngine");
                 else
                     throw e;
             }
@@ -1937,10 +1937,10 @@ namespace com.prideren.omne.ose
 
                 // Assert watch criteria
                 if (bFlash && (lFlashInterval <= 0))
-                    throw OMErrors.OMcreate(6, this, "addWatch");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "addWatch");
 
                 if (bTimeOut && (lTimeOut <= 0))
-                    throw OMErrors.OMcreate(6, this, "addWatch");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "addWatch");
 
                 oWatch = new WatchInfo(oRqInfo, asKeysIn, iType, oNotify, oContext, bTimeOut, bFlash, lFlashInterval, bEnabled);
 
@@ -2009,7 +2009,7 @@ namespace com.prideren.omne.ose
                     }
                     catch (OMException e)
                     {
-                        if (e.OMgetLastError() != 11)
+                        if (e.OMgetLastError() != OMErrors.NO_HANDLE_ERROR)
                         {
                             PRO_oWatches.Remove(oWatch);
 
@@ -2061,13 +2061,13 @@ namespace com.prideren.omne.ose
         protected internal virtual OMRequest configureRq(OMNM oRqMsg, RqCb oNotify, long lTimeOut, bool bStoreMsgs, object oContext)
         {
             if ((oRqMsg == null) || (oNotify == null))
-                throw OMErrors.OMcreate(11, this, "configureRq");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "configureRq");
 
             if (lTimeOut < 0)
-                throw OMErrors.OMcreate(6, this, "configureRq");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "configureRq");
 
             if (getConnectionStatus() != OmneChannel.OPEN)
-                throw OMErrors.OMcreate(11, this, "configureRq");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "configureRq");
 
             OMRequest oRq = null;
 
@@ -2123,7 +2123,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2135,7 +2135,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2147,7 +2147,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2165,7 +2165,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                throw OMErrors.OMappend(e, 1011, this, "initOmneStreamEngine");
+                throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "initOmneStreamEngine");
             }
 
             try
@@ -2174,7 +2174,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                throw OMErrors.OMappend(e, 1011, this, "initOmneStreamEngine");
+                throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "initOmneStreamEngine");
             }
         }
 
@@ -2189,7 +2189,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2201,7 +2201,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2213,7 +2213,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2225,7 +2225,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2237,7 +2237,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2249,7 +2249,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2261,7 +2261,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2273,7 +2273,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }
@@ -2285,7 +2285,7 @@ namespace com.prideren.omne.ose
             }
             catch (OMException e)
             {
-                if (e.OMgetLastError() != 8)
+                if (e.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
                 {
                     throw e;
                 }

@@ -67,7 +67,7 @@ namespace com.prideren.omne.ose
 			}
 			catch (System.InvalidCastException e)
 			{
-				throw om.OMErrors.OMcreate(6,this,
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 					                                       "getCachedObj");
 			}
 
@@ -98,7 +98,7 @@ namespace com.prideren.omne.ose
 			}
 			catch (System.InvalidCastException e)
 			{
-				throw om.OMErrors.OMcreate(6,this,
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 					"createInstance");
 			}
 

@@ -13,14 +13,14 @@ namespace com.prideren.omne.ose
 			
 			if ((sSrvc == null) || (sPage == null)) 
 			{
-				throw om.OMErrors.OMcreate(6,this,"RegInfo");
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,"RegInfo");
 			}
 
 			if ((iRule != 1) && 
 				(iRule != 2) &&
 				(iRule != 3))
 			{
-				throw om.OMErrors.OMcreate(6,this,"RegInfo");
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,"RegInfo");
 			}
 
 			PRI_sSrvc = sSrvc;

@@ -39,7 +39,7 @@ namespace com.prideren.omne.ose
 		{
 			if ((aiKeys == null) || (sRqName == null))
 			{
-				throw om.OMErrors.OMcreate(11,this,
+				throw om.OMErrors.OMcreate(om.OMErrors.NO_HANDLE_ERROR,this,
 					                                           "RqInfo");
 			}
 			
@@ -48,7 +48,7 @@ namespace com.prideren.omne.ose
 			{
 				if ( (aiKeys[i] < 0) || (aiKeys[i] > (MAX_FIELDS))) 
 				{
-					throw om.OMErrors.OMcreate(6,this,
+					throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 						"RqInfo");				
 				}
 				
@@ -57,7 +57,7 @@ namespace com.prideren.omne.ose
 				if ((aiKeys[i] >= MNM_RSVD_MIN ) && 
 					(aiKeys[i] <= MNM_RSVD_MAX ))
 				{
-					throw om.OMErrors.OMcreate(6,this,
+					throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 						"RqInfo");				
 				}
 				
@@ -65,7 +65,7 @@ namespace com.prideren.omne.ose
 				{
 					if (aiKeys[i] == PRO_aiRsvd[j])
 					{
-						throw om.OMErrors.OMcreate(6,this,
+						throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 							"RqInfo");				
 					}
 				}
@@ -73,7 +73,7 @@ namespace com.prideren.omne.ose
 			
 			if (sRqName.Length == 0) 
 			{
-				throw om.OMErrors.OMcreate(6,this,"RqInfo");				
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,"RqInfo");				
 			}
 			
 			PRO_aiKeys = new int[aiKeys.Length];

@@ -137,7 +137,7 @@ namespace com.prideren.omne.ose
 		{
 			if ((oRqInfo == null) || (asKeys == null) || (oNotify == null))
 			{
-				throw om.OMErrors.OMcreate(11,this,
+				throw om.OMErrors.OMcreate(om.OMErrors.NO_HANDLE_ERROR,this,
 					                                                    "WatchInfo");
 			}
 
@@ -145,7 +145,7 @@ namespace com.prideren.omne.ose
 			{
 				if ((asKeys[i] == null) || (asKeys[i].Length == 0))
 				{
-					throw om.OMErrors.OMcreate(6,this,
+					throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 						"WatchInfo");				
 				}
 			}
@@ -153,7 +153,7 @@ namespace com.prideren.omne.ose
 			if ((iType != WATCH_IMAGE) && (iType != WatchInfo.WATCH_UPDATES) && 
 				(iType != WatchInfo.WATCH_IMAGE_AND_UPDATES))
 			{
-				throw om.OMErrors.OMcreate(6,this,"WatchInfo");				
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,"WatchInfo");				
 			}
 
 			PRO_asKeys = new string[asKeys.Length];
@@ -193,19 +193,19 @@ namespace com.prideren.omne.ose
 		{
 			if ((aiFlds == null) || (asData == null) || (oNotify == null))
 			{
-				throw om.OMErrors.OMcreate(11,this,"WatchInfo");
+				throw om.OMErrors.OMcreate(om.OMErrors.NO_HANDLE_ERROR,this,"WatchInfo");
 			}
 			
 			if (aiFlds.Length != asData.Length)
 			{
-				throw om.OMErrors.OMcreate(6,this,"WatchInfo");				
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,"WatchInfo");				
 			}
 
 			for (int i = 0; i < aiFlds.Length; i++) 
 			{
 				if ((aiFlds[i] < 0) || (aiFlds[i] > (RqInfo.MAX_FIELDS))) 
 				{
-					throw om.OMErrors.OMcreate(6,this,
+					throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 						"WatchInfo");				
 				}
 				
@@ -214,7 +214,7 @@ namespace com.prideren.omne.ose
 				if ((aiFlds[i] >= RqInfo.MNM_RSVD_MIN ) && 
 					(aiFlds[i] <= RqInfo.MNM_RSVD_MAX ))
 				{
-					throw om.OMErrors.OMcreate(6,this,
+					throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 						"WatchInfo");				
 				}
 				
@@ -222,7 +222,7 @@ namespace com.prideren.omne.ose
 				{
 					if (aiFlds[i] == RqInfo.PRO_aiRsvd[j])
 					{
-						throw om.OMErrors.OMcreate(6,this,
+						throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 							"WatchInfo");				
 					}
 				}
@@ -406,7 +406,7 @@ namespace com.prideren.omne.ose
 			
 			if (lFlashInterval <= 0)
 			{
-				throw om.OMErrors.OMcreate(6,this,
+				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,
 					"setFlashInterval");					
 			}
 			

@@ -77,7 +77,7 @@ namespace com.prideren.omne.ose
 								}
 								catch (om.OMException e)
 								{
-									if (e.OMgetLastError() != 7)
+									if (e.OMgetLastError() != om.OMErrors.NO_DATA_ERROR)
 									{
 										throw e;
 									}
@@ -120,7 +120,7 @@ namespace com.prideren.omne.ose
 								}
 								catch (om.OMException e)
 								{
-									if (e.OMgetLastError() != 7)
+									if (e.OMgetLastError() != om.OMErrors.NO_DATA_ERROR)
 									{
 										throw e;
 									}

@@ -14,7 +14,7 @@ namespace com.prideren.omne.om
 		{
 			if (oSource == null)
 			{
-				throw OMErrors.OMcreate(11, this, "EventObject");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "EventObject");
 			}
 			this.oSource = oSource;
 		}

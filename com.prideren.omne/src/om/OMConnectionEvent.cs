@@ -51,7 +51,7 @@ namespace com.prideren.omne.om
 			}
 			else
 			{
-				throw OMErrors.OMcreate(6, this, "OMConnectionEvent");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMConnectionEvent");
 			}
 			PRO_iType = iType;
 		}

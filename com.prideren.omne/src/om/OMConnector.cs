@@ -38,7 +38,7 @@ namespace com.prideren.omne.om
 			}
 			else 
 			{
-				throw OMErrors.OMcreate(6, this, "OMgetServer");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetServer");
 			}
 
 			try
@@ -49,7 +49,7 @@ namespace com.prideren.omne.om
 			{
 				if (!PRO_bCloseFlag)
 				{
-					throw OMErrors.OMcreate(1001, this, "OMgetServer");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMgetServer");
 				}
 				return null;
 			}
@@ -70,7 +70,7 @@ namespace com.prideren.omne.om
 				catch (ObjectDisposedException)
 				{
 				}
-				throw OMErrors.OMcreate(1, this, "OMgetServer");
+				throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "OMgetServer");
 			}
 
 			sObjName = PRO_sName + ":" + PRO_iCounter;
@@ -96,7 +96,7 @@ namespace com.prideren.omne.om
 				catch (ObjectDisposedException)
 				{
 				}
-				throw OMErrors.OMappend(e, 1011, this, "OMgetServer");
+				throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "OMgetServer");
 			}
 
 			return oServer;
@@ -115,7 +115,7 @@ namespace com.prideren.omne.om
 			}
 			else 
 			{
-				throw OMErrors.OMcreate(6, this, "OMServerStream");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMServerStream");
 			}
 
 			try
@@ -126,7 +126,7 @@ namespace com.prideren.omne.om
 			{
 				if (!PRO_bCloseFlag)
 				{
-					throw OMErrors.OMcreate(1001, this, "OMServerStream");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMServerStream");
 				}
 				return null;
 			}
@@ -154,7 +154,7 @@ namespace com.prideren.omne.om
 				catch (ObjectDisposedException)
 				{
 				}
-				throw OMErrors.OMappend(e, 1011, this, "OMgetServer");
+				throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "OMgetServer");
 			}
 			return oTnlServer;
 		}
@@ -180,7 +180,7 @@ namespace com.prideren.omne.om
 			}
 			catch (OMException e)
 			{
-				throw OMErrors.OMappend(e, 1011, this, "OMcloseConnector");
+				throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "OMcloseConnector");
 			}
 
 		}
@@ -196,7 +196,7 @@ namespace com.prideren.omne.om
 				}
 				catch (SocketException)
 				{
-					throw OMErrors.OMcreate(1001, this, "OMcloseRawConnector");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMcloseRawConnector");
 				}
 			}
 		}
@@ -223,7 +223,7 @@ namespace com.prideren.omne.om
 			}
 			catch (OMException e)
 			{
-				throw OMErrors.OMappend(e, 1004, this, "initConnector");
+				throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this, "initConnector");
 			}
 
 			//open socket connection to receive client connection request(s)
@@ -234,7 +234,7 @@ namespace com.prideren.omne.om
 			}
 			catch (SocketException)
 			{
-				throw OMErrors.OMcreate(1001, this, "initConnector");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "initConnector");
 			}
 
 			//create local address objects
@@ -249,12 +249,12 @@ namespace com.prideren.omne.om
 			catch (OMException)
 			{
 				OMcloseRawConnector();
-				throw OMErrors.OMcreate(1011, this, "initConnector");
+				throw OMErrors.OMcreate(OMErrors.UNSPECIFIED_ERROR, this, "initConnector");
 			}
 			catch (System.Exception)
 			{
 				OMcloseRawConnector();
-				throw OMErrors.OMcreate(1011, this, "initConnector");
+				throw OMErrors.OMcreate(OMErrors.UNSPECIFIED_ERROR, this, "initConnector");
 			}
 
 			//register connection name and address with the resolver
@@ -265,7 +265,7 @@ namespace com.prideren.omne.om
 			catch (OMException e)
 			{
 				OMcloseRawConnector();
-				throw OMErrors.OMappend(e, 1011, this, "initConnector");
+				throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "initConnector");
 			}
 		}
 	}

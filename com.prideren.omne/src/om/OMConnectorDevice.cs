@@ -19,7 +19,7 @@ namespace com.prideren.omne.om
 		{
 			if( iProtocol != 17 &&
 				iProtocol != 18 )
-				throw OMErrors.OMcreate(6,this,"OMConnectorDevice");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR,this,"OMConnectorDevice");
 
 			PRO_iProtocol = iProtocol;
 			PRO_oConnector = new OMConnector( sPhysicalName );
@@ -69,7 +69,7 @@ namespace com.prideren.omne.om
 					}
 					catch( Exception		ex )
 					{
-						PRO_oEx = OMErrors.OMcreate( 1009, this, "Exception : " + ex );
+						PRO_oEx = OMErrors.OMcreate( OMErrors.RUNTIME_ERROR, this, "Exception : " + ex );
 					}
 					finally
 					{
@@ -80,7 +80,7 @@ namespace com.prideren.omne.om
 							// wake up client thread
 							doSignal();
 
-							throw OMErrors.OMcreate( 1004, this, "doOpen" );
+							throw OMErrors.OMcreate( OMErrors.CREATE_ERROR, this, "doOpen" );
 						}
 					}
 				}
@@ -126,7 +126,7 @@ namespace com.prideren.omne.om
 					catch( Exception		ex )
 					{
 						bFailed = true;
-						originalException = OMErrors.OMcreate( 1009, this, "Exception : " + ex  );
+						originalException = OMErrors.OMcreate( OMErrors.RUNTIME_ERROR, this, "Exception : " + ex  );
 					}
 				}
 

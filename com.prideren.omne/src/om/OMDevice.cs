@@ -280,7 +280,7 @@ namespace com.prideren.omne.om
 
 			if (!PRO_oStatus.OMlock())
 			{
-				throw OMErrors.OMcreate(1008, this, "OMclose");
+				throw OMErrors.OMcreate(OMErrors.SYNCH_ERROR, this, "OMclose");
 			}
 
 			try
@@ -289,11 +289,11 @@ namespace com.prideren.omne.om
 
 				if (iDeviceState == 2)
 				{
-					throw OMErrors.OMcreate(8, this, "OMclose");
+					throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "OMclose");
 				}
 				else if (iDeviceState == 7 || iDeviceState == 3 || iDeviceState == 4 || iDeviceState == 6)
 				{
-					throw OMErrors.OMcreate(10, this, "OMclose");
+					throw OMErrors.OMcreate(OMErrors.IN_PROGRESS_ERROR, this, "OMclose");
 				}
 
 				PRO_oStatus.OMsetState(7);
@@ -310,7 +310,7 @@ namespace com.prideren.omne.om
 					{
 						if (!PRO_oCoupDeGrace.OMsignalTimed(1, -1, false, OMMisc.OMgetSynchTimeOut()))
 						{
-							throw OMErrors.OMcreate(1008, this, "OMclose");
+							throw OMErrors.OMcreate(OMErrors.SYNCH_ERROR, this, "OMclose");
 						}
 					}
 				}
@@ -318,7 +318,7 @@ namespace com.prideren.omne.om
 			catch (OMException e)
 			{
 				PRO_oStatus.OMsetState(iDeviceState);
-				throw OMErrors.OMappend(e, 1011, this, "OMclose");
+				throw OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "OMclose");
 			}
 			finally
 			{
@@ -350,7 +350,7 @@ namespace com.prideren.omne.om
 		{
 			if (oStatus == null)
 			{
-				throw OMErrors.OMcreate(11, this, "setStatus");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setStatus");
 			}
 			PRO_oStatus = oStatus;
 		}
@@ -364,7 +364,7 @@ namespace com.prideren.omne.om
 		{
 			if (sName == null)
 			{
-				throw OMErrors.OMcreate(11, this, "setDeviceName");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setDeviceName");
 			}
 			PRO_sDeviceName = sName;
 		}
@@ -378,7 +378,7 @@ namespace com.prideren.omne.om
 		{
 			if (oCallback == null)
 			{
-				throw OMErrors.OMcreate(11, this, "setCallback");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setCallback");
 			}
 			PRO_oCallback = oCallback;
 		}
@@ -402,7 +402,7 @@ namespace com.prideren.omne.om
 		{
 			if (!PRO_oStatus.OMlock())
 			{
-				throw OMErrors.OMcreate(1008, this, "OMenable");
+				throw OMErrors.OMcreate(OMErrors.SYNCH_ERROR, this, "OMenable");
 			}
 
 			try
@@ -417,7 +417,7 @@ namespace com.prideren.omne.om
 			{
 				if (!PRO_oStatus.OMunlock())
 				{
-					throw OMErrors.OMcreate(1008, this, "OMenable");
+					throw OMErrors.OMcreate(OMErrors.SYNCH_ERROR, this, "OMenable");
 				}
 			}
 		}
@@ -426,7 +426,7 @@ namespace com.prideren.omne.om
 		{
 			if (!PRO_oStatus.OMlock())
 			{
-				throw OMErrors.OMcreate(1008, this, "OMdisable");
+				throw OMErrors.OMcreate(OMErrors.SYNCH_ERROR, this, "OMdisable");
 			}
 
 			try
@@ -441,7 +441,7 @@ namespace com.prideren.omne.om
 			{
 				if (!PRO_oStatus.OMunlock())
 				{
-					throw OMErrors.OMcreate(1008, this, "OMdisable");
+					throw OMErrors.OMcreate(OMErrors.SYNCH_ERROR, this, "OMdisable");
 				}
 			}
 		}
@@ -465,7 +465,7 @@ namespace com.prideren.omne.om
 		{
 			if (PRO_oStatus.OMisEnabled())
 			{
-				throw OMErrors.OMcreate(8, this, "enable");
+				throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "enable");
 			}
 
 			PRO_oStatus.OMsetEnable();
@@ -483,7 +483,7 @@ namespace com.prideren.omne.om
 		{
 			if (!PRO_oStatus.OMisEnabled())
 			{
-				throw OMErrors.OMcreate(8, this, "disable");
+				throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "disable");
 			}
 
 			PRO_oStatus.OMsetDisable();

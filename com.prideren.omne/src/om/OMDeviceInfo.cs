@@ -48,7 +48,7 @@ namespace com.prideren.omne.om
 			OMNotifier oController)
 		{
 			if( sDeviceName == null )
-				throw OMErrors.OMcreate(11,this,"OMDeviceInfo");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMDeviceInfo");
 
 			// pre-constructed info
 			PRO_iType = iType;
@@ -222,7 +222,7 @@ namespace com.prideren.omne.om
 			lock( this )
 			{
 				if( PRO_oStatus == null )
-					throw OMErrors.OMcreate(11,this,"OMsetState");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMsetState");
 
 				PRO_oStatus.OMsetState( iState );
 			}
@@ -233,7 +233,7 @@ namespace com.prideren.omne.om
 			lock( this )
 			{
 				if( PRO_oStatus == null )
-					throw OMErrors.OMcreate(11,this,"OMgetState");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMgetState");
 
 				return PRO_oStatus.OMgetState();
 			}
@@ -285,7 +285,7 @@ namespace com.prideren.omne.om
 			if( ! PRO_oSyncer.OMsignalTimed( 1, 
 				-1, false, OMMisc.OMgetSynchTimeOut() ) )
 			{
-				throw OMErrors.OMcreate( 1008, this, "OMlockState" );
+				throw OMErrors.OMcreate( OMErrors.SYNCH_ERROR, this, "OMlockState" );
 			}
 		}
 
@@ -346,7 +346,7 @@ namespace com.prideren.omne.om
 			OMDevice		oDevice = OMgetDevice();
 
 			if( oDevice == null )
-				throw OMErrors.OMcreate(11,this,"OMcloseDevice");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMcloseDevice");
 
 			oDevice.OMclose();
 		}
@@ -356,7 +356,7 @@ namespace com.prideren.omne.om
 			OMDevice		oDevice = OMgetDevice();
 
 			if( oDevice == null )
-				throw OMErrors.OMcreate(11,this,"OMenableDevice");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMenableDevice");
 
 			oDevice.OMenable();
 		}
@@ -366,7 +366,7 @@ namespace com.prideren.omne.om
 			OMDevice		oDevice = OMgetDevice();
 
 			if( oDevice == null )
-				throw OMErrors.OMcreate(11,this,"OMdisableDevice");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMdisableDevice");
 
 			oDevice.OMdisable();
 		}

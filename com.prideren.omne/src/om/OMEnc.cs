@@ -24,7 +24,7 @@ namespace com.prideren.omne.om
 		public OMEnc( String sName, int iType )
 		{
 			if( sName == null )
-				throw OMErrors.OMcreate(11,this,"OMEnc");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMEnc");
 
 			PRO_sName = sName;
 			PRO_oPackageList = new ArrayList();
@@ -197,11 +197,11 @@ namespace com.prideren.omne.om
 				if( sLexRef == null || sLexRef.Length == 0 ||
 					sPage == null || sPage.Length == 0 )
 				{
-					throw OMErrors.OMcreate(11,this,"OMaddPageRef");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMaddPageRef");
 				}
 
 				if( PRO_oPageMap.Contains( sLexRef ) )
-					throw OMErrors.OMcreate(8,this,"OMaddPageRef");
+					throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,this,"OMaddPageRef");
 
 				PRO_oPageMap[sLexRef] = sPage;
 				PRO_oPageList.Add( sLexRef );
@@ -224,10 +224,10 @@ namespace com.prideren.omne.om
 			lock( this )
 			{
 				if( sLexRef == null )
-					throw OMErrors.OMcreate(11,this,"OMremovePageRef");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMremovePageRef");
 
 				if( !PRO_oPageMap.Contains( sLexRef ) )
-					throw OMErrors.OMcreate(7,this,"OMremovePageRef");
+					throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR,this,"OMremovePageRef");
 
 				PRO_oPageMap.Remove(sLexRef );
 				PRO_oPageList.Remove(sLexRef );
@@ -250,10 +250,10 @@ namespace com.prideren.omne.om
 			lock( this )
 			{
 				if( sPackage == null )
-					throw OMErrors.OMcreate(11,this,"OMaddPackage");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMaddPackage");
 
 				if( PRO_oPackageList.Contains(sPackage) )
-					throw OMErrors.OMcreate(8,this,"OMaddPackage");
+					throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR,this,"OMaddPackage");
 
 				PRO_oPackageList.Add( sPackage );
 			}
@@ -267,10 +267,10 @@ namespace com.prideren.omne.om
 			lock( this )
 			{
 				if( sPackage == null  )
-					throw OMErrors.OMcreate(11,this,"OMremovePackage");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"OMremovePackage");
 
 				if( ! PRO_oPackageList.Contains(sPackage) )
-					throw OMErrors.OMcreate(7,this,"OMremovePackage");
+					throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR,this,"OMremovePackage");
 
 				PRO_oPackageList.Remove( sPackage );
 			}
@@ -297,7 +297,7 @@ namespace com.prideren.omne.om
 
 				// configured page
 				if( ( sPage = getConfiguredPage( sLexRef ) ) == null )
-					throw OMErrors.OMcreate( 7, this, "OMgetObject" );
+					throw OMErrors.OMcreate( OMErrors.NO_DATA_ERROR, this, "OMgetObject" );
 
 				oInstance = getObject( sPage );
 			}
@@ -325,7 +325,7 @@ namespace com.prideren.omne.om
 
 			// page found nowhere
 			if( oInstance == null )
-				throw OMErrors.OMcreate( 7, this, "OMgetObject" );
+				throw OMErrors.OMcreate( OMErrors.NO_DATA_ERROR, this, "OMgetObject" );
 
 			return oInstance;
 		}
@@ -334,7 +334,7 @@ namespace com.prideren.omne.om
 		protected internal virtual String getConfiguredPage( String sLexRef )
 		{
 			if( sLexRef == null )
-				throw OMErrors.OMcreate(11,this,"getConfiguredPage");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR,this,"getConfiguredPage");
 
 			return (String)PRO_oPageMap[sLexRef];
 		}
@@ -366,7 +366,7 @@ namespace com.prideren.omne.om
 				catch( OMException oEx )
 				{
 					//try anyway if not configured or not found
-					if( oEx.OMgetLastError() != 7 )
+					if( oEx.OMgetLastError() != OMErrors.NO_DATA_ERROR )
 						throw oEx;
 				}
 			}
@@ -385,7 +385,7 @@ namespace com.prideren.omne.om
 			}
 			catch( OMException oEx )
 			{
-				if( oEx.OMgetLastError() != 7 )
+				if( oEx.OMgetLastError() != OMErrors.NO_DATA_ERROR )
 					throw oEx;
 			}
 
@@ -408,11 +408,11 @@ namespace com.prideren.omne.om
 					}
 					catch( System.UnauthorizedAccessException )
 					{
-						throw OMErrors.OMcreate(1004,this,"getCachedObject");
+						throw OMErrors.OMcreate(OMErrors.CREATE_ERROR,this,"getCachedObject");
 					}
 					catch( System.Exception )
 					{
-						throw OMErrors.OMcreate(1004,this,"getCachedObject");
+						throw OMErrors.OMcreate(OMErrors.CREATE_ERROR,this,"getCachedObject");
 					}
 				}
 			}
@@ -462,7 +462,7 @@ namespace com.prideren.omne.om
 				}
 
 				if( oPageClass == null )	// not found in any assemblies
-					throw OMErrors.OMcreate(7,this,"createInstance");
+					throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR,this,"createInstance");
 			}
 
 			// cache it
@@ -476,7 +476,7 @@ namespace com.prideren.omne.om
 			}
 			catch (System.ArgumentException)	// if given object is not of the right type
 			{
-				throw OMErrors.OMcreate(1004,this,"getObject");
+				throw OMErrors.OMcreate(OMErrors.CREATE_ERROR,this,"getObject");
 			}
 
 			return oInstance;

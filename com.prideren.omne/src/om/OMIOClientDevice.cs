@@ -164,7 +164,7 @@ namespace com.prideren.omne.om
 
 			if (oStream == null)
 			{
-				throw OMErrors.OMcreate(11, this, "setClientStream");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setClientStream");
 			}
 
 			PRO_oClientStream = oStream;
@@ -182,12 +182,12 @@ namespace com.prideren.omne.om
 			if (iBlocking != OMMisc.OM_BLOCKING_IO && iBlocking !=
 				OMMisc.OM_NON_BLOCKING_IO)
 			{
-				throw OMErrors.OMcreate(6, this, "OMIOClientDevice");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMIOClientDevice");
 			}
 
 			if (iProtocol != OMTags.OS_PROTOCOL && iProtocol != OMTags.HTTP_TNL_PROTOCOL)
 			{
-				throw OMErrors.OMcreate(6, this, "OMIOClientDevice");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMIOClientDevice");
 			}
 			if (iBlocking == OMMisc.OM_NON_BLOCKING_IO)
 			{
@@ -285,7 +285,7 @@ namespace com.prideren.omne.om
 					}
 
 					extinguish();
-					throw OMErrors.OMappend(oException, 1004, this,
+					throw OMErrors.OMappend(oException, OMErrors.CREATE_ERROR, this,
 						"initIOClientDevice");
 				}
 			}

@@ -25,7 +25,7 @@ namespace com.prideren.omne.om {
         protected internal OMIODevice(int iType, string sName, string sPhysicalName, OMStreamCallback oCallback, OMNotifier oController, object oContext) {
 
             if (sName == null || sPhysicalName == null) {
-                throw OMErrors.OMcreate(11, this, "OMIODevice");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMIODevice");
             }
 
             PRO_oCallback = oCallback;
@@ -54,7 +54,7 @@ namespace com.prideren.omne.om {
                 break;
 
             default :
-                throw OMErrors.OMcreate(6, this, "OMIODevice");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMIODevice");
             }
         }
 
@@ -194,7 +194,7 @@ namespace com.prideren.omne.om {
 
                 if (PRO_oInputStatus.OMisEnabled()) {
 
-                    throw OMErrors.OMcreate(9, this, "OMcloseIO");
+                    throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR, this, "OMcloseIO");
                 }
                 break;
 
@@ -202,7 +202,7 @@ namespace com.prideren.omne.om {
 
                 if (PRO_oOutputStatus.OMisEnabled()) {
 
-                    throw OMErrors.OMcreate(9, this, "OMcloseIO");
+                    throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR, this, "OMcloseIO");
                 }
                 break;
 
@@ -210,12 +210,12 @@ namespace com.prideren.omne.om {
 
                 if (PRO_oInputStatus.OMisEnabled()) {
 
-                    throw OMErrors.OMcreate(9, this, "OMcloseIO");
+                    throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR, this, "OMcloseIO");
                 }
 
                 if (PRO_oOutputStatus.OMisEnabled()) {
 
-                    throw OMErrors.OMcreate(9, this, "OMcloseIO");
+                    throw OMErrors.OMcreate(OMErrors.IN_USE_ERROR, this, "OMcloseIO");
                 }
                 break;
             }
@@ -255,7 +255,7 @@ namespace com.prideren.omne.om {
                 catch (Exception oSystemException) {
 
                     bSavedException = true;
-                    oException = OMErrors.OMcreate(1009, this, "Exception : " + oSystemException);
+                    oException = OMErrors.OMcreate(OMErrors.RUNTIME_ERROR, this, "Exception : " + oSystemException);
                 }
             }
 
@@ -324,7 +324,7 @@ namespace com.prideren.omne.om {
 
             if (oLock == null) {
 
-                throw OMErrors.OMcreate(11, this, "openIO");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "openIO");
             }
 
             switch (PRO_iType) {
@@ -333,7 +333,7 @@ namespace com.prideren.omne.om {
 
                 if (PRO_oInputDevice == null) {
 
-                    throw OMErrors.OMcreate(11, this, "openIO");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "openIO");
                 }
                 break;
 
@@ -341,7 +341,7 @@ namespace com.prideren.omne.om {
 
                 if (PRO_oOutputDevice == null) {
 
-                    throw OMErrors.OMcreate(11, this, "openIO");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "openIO");
                 }
                 break;
 
@@ -349,13 +349,13 @@ namespace com.prideren.omne.om {
 
                 if (PRO_oInputDevice == null || PRO_oOutputDevice == null) {
 
-                    throw OMErrors.OMcreate(11, this, "openIO");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "openIO");
                 }
                 break;
 
             default :
 
-                throw OMErrors.OMcreate(6, this, "openIO");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "openIO");
             }
 
             PRO_oDeviceMeters = new OMDeviceMeters();
@@ -427,7 +427,7 @@ namespace com.prideren.omne.om {
                 }
                 catch (Exception oSystemException) {
 
-                    throw OMErrors.OMcreate(1009, this, "Exception : " + oSystemException);
+                    throw OMErrors.OMcreate(OMErrors.RUNTIME_ERROR, this, "Exception : " + oSystemException);
                 }
                 finally {
 
@@ -462,7 +462,7 @@ namespace com.prideren.omne.om {
 
             if (oDeviceInfo != null && oDeviceInfo.OMgetState() != 4) {
 
-                throw OMErrors.OMcreate(1001, this, "openIO");
+                throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "openIO");
             }
 
             if (oDeviceInfo != null) {
@@ -519,12 +519,12 @@ namespace com.prideren.omne.om {
 			if (PRO_iType != OMMisc.OM_INDEV && PRO_iType !=
 				OMMisc.OM_INOUTDEV)
 			{
-				throw OMErrors.OMcreate(6, this, "setInputDevice");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "setInputDevice");
 			}
 
 			if (oInput == null)
 			{
-				throw OMErrors.OMcreate(11, this, "setInputDevice");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setInputDevice");
 			}
 
 			PRO_oInputDevice = oInput;
@@ -539,12 +539,12 @@ namespace com.prideren.omne.om {
 			if (PRO_iType != OMMisc.OM_OUTDEV && PRO_iType !=
 				OMMisc.OM_INOUTDEV)
 			{
-				throw OMErrors.OMcreate(6, this, "setOutputDevice");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "setOutputDevice");
 			}
 
 			if (oOutput == null)
 			{
-				throw OMErrors.OMcreate(11, this, "setOutputDevice");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setOutputDevice");
 			}
 
 			PRO_oOutputDevice = oOutput;
@@ -570,7 +570,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_OUTDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMdisableInput");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdisableInput");
             }
         }
 
@@ -594,7 +594,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_INDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMdisableOutput");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdisableOutput");
             }
         }
 
@@ -617,7 +617,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_OUTDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMenableInput");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMenableInput");
             }
         }
 
@@ -640,7 +640,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_INDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMenableOutput");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMenableOutput");
             }
         }
 
@@ -658,12 +658,12 @@ namespace com.prideren.omne.om {
 
                 if (oMsg == null) {
 
-                    throw OMErrors.OMcreate(11, this, "OMsendMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMsendMessage");
                 }
                 checkDevice(PRO_oOutputDevice, "OMsendMessage");
                 if (PRO_oOutputStatus.OMgetState() != 5) {
 
-                    throw OMErrors.OMcreate(11, this, "OMsendMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMsendMessage");
                 }
                 PRO_oOutputDevice.OMsendMessage(oMsg);
                 break;
@@ -672,19 +672,19 @@ namespace com.prideren.omne.om {
 
                 if (oMsg == null) {
 
-                    throw OMErrors.OMcreate(11, this, "OMsendMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMsendMessage");
                 }
                 checkDevice(PRO_oOutputDevice, "OMsendMessage");
                 if (PRO_oOutputStatus.OMgetState() != 5) {
 
-                    throw OMErrors.OMcreate(11, this, "OMsendMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMsendMessage");
                 }
                 PRO_oOutputDevice.OMsendMessage(oMsg);
                 break;
 
             case OMMisc.OM_INDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMsendMessage");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMsendMessage");
             }
         }
 
@@ -703,12 +703,12 @@ namespace com.prideren.omne.om {
 
                 if (oMsg == null) {
 
-                    throw OMErrors.OMcreate(11, this, "OMqueueMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMqueueMessage");
                 }
                 checkDevice(PRO_oOutputDevice, "OMqueueMessage");
                 if (PRO_oOutputStatus.OMgetState() != 5) {
 
-                    throw OMErrors.OMcreate(11, this, "OMqueueMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMqueueMessage");
                 }
                 PRO_oOutputDevice.OMqueueMessage(oMsg);
                 break;
@@ -717,19 +717,19 @@ namespace com.prideren.omne.om {
 
                 if (oMsg == null) {
 
-                    throw OMErrors.OMcreate(11, this, "OMqueueMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMqueueMessage");
                 }
                 checkDevice(PRO_oOutputDevice, "OMqueueMessage");
                 if (PRO_oOutputStatus.OMgetState() != 5) {
 
-                    throw OMErrors.OMcreate(11, this, "OMqueueMessage");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMqueueMessage");
                 }
                 PRO_oOutputDevice.OMqueueMessage(oMsg);
                 break;
 
             case OMMisc.OM_INDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMqueueMessage");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMqueueMessage");
             }
         }
 
@@ -769,7 +769,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_OUTDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMgetInputStatus");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetInputStatus");
             }
 
             return PRO_oInputStatus;
@@ -791,7 +791,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_INDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMgetOutputStatus");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetOutputStatus");
             }
 
             return PRO_oOutputStatus;
@@ -823,7 +823,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_OUTDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMgetInputBuffer");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetInputBuffer");
             }
 
             return null;
@@ -851,7 +851,7 @@ namespace com.prideren.omne.om {
 
             case OMMisc.OM_INDEV :
 
-                throw OMErrors.OMcreate(6, this, "OMgetOutputBuffer");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetOutputBuffer");
             }
 
             return null;
@@ -961,7 +961,7 @@ namespace com.prideren.omne.om {
 
 			if (oDevice == null)
 			{
-				throw OMErrors.OMcreate(11, this, sMethod);
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, sMethod);
 			}
 		}
 

@@ -226,7 +226,7 @@ namespace com.prideren.omne.om
             // do sanity check 
             if (ayIn.Length < 4 + iOffset)
             {
-                throw OMErrors.OMcreate(6, null, "OMconvertBytesToUInt");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, null, "OMconvertBytesToUInt");
             }
             
             lConvert += (long)((ayIn[iOffset] + 256) % 256) << 24;
@@ -244,7 +244,7 @@ namespace com.prideren.omne.om
             // do sanity check 
             if (ayIn.Length < 4 + iOffset)
             {
-                throw OMErrors.OMcreate(6, null, 
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, null, 
                 "OMconvertBytesToInt");
             }
             
@@ -272,7 +272,7 @@ namespace com.prideren.omne.om
             
             if (ayIn.Length < 2 + iOffset)
             {
-                throw OMErrors.OMcreate(6, null, "OMconvertBytesToShort");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, null, "OMconvertBytesToShort");
             }
             
             hConvert += (short) (((ayIn[iOffset] + 256) % 256) << 8);
@@ -287,7 +287,7 @@ namespace com.prideren.omne.om
             
             if (ayIn.Length < 2 + iOffset)
             {
-                throw OMErrors.OMcreate(6, null, "OMconvertBytesToUShort");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, null, "OMconvertBytesToUShort");
             }
             
             iConvert += ((ayIn[iOffset] + 256) % 256) << 8;
@@ -303,7 +303,7 @@ namespace com.prideren.omne.om
         {
             if (iField < 0 || iField > 65535)
             {
-                throw OMErrors.OMcreate(6, null, "OMisReservedField");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, null, "OMisReservedField");
             }
             // Field == 0
             if (iField == 0)
@@ -331,7 +331,7 @@ namespace com.prideren.omne.om
         {
             if (lTimeOut < 0)
             {
-                throw OMErrors.OMcreate(6, "OMMisc", "OMsetSynchTimeOut");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMMisc", "OMsetSynchTimeOut");
             }
             
             PRI_lSynchTimeOut = lTimeOut;
@@ -374,7 +374,7 @@ namespace com.prideren.omne.om
             
             if (oVerse == null || sDevice == null || sDevice.Length == 0)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", 
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", 
                 "OMcreateDeviceInfoRequest");
             }
             
@@ -384,7 +384,7 @@ namespace com.prideren.omne.om
             
             if (oDevice == null)
             {
-                throw OMErrors.OMcreate(6, "OMMisc", "OMcreateDeviceInfoRequest");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMMisc", "OMcreateDeviceInfoRequest");
             }
             
             OMAddress         oLocal,oPeer;
@@ -401,7 +401,7 @@ namespace com.prideren.omne.om
 
             if (oLocal == null || oPeer == null)
             {
-                throw OMErrors.OMcreate(7, 
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, 
                     "OMMisc", "OMcreateDeviceInfoRequest");
             }
             
@@ -516,7 +516,7 @@ namespace com.prideren.omne.om
             if ((sComponent == null) || (sComponent.Length == 0) 
                 || (sVersion == null) || (sVersion.Length == 0))
             {
-                throw OMErrors.OMcreate(6, null, "OMappendVersion");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, null, "OMappendVersion");
             }
 
             for (int i=0; i<PRI_sComponentList.Count; i++)
@@ -850,7 +850,7 @@ namespace com.prideren.omne.om
         {
             if (sProcName == null)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMsetProcName");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMsetProcName");
             }
 
             PRI_sProcName = sProcName;
@@ -860,7 +860,7 @@ namespace com.prideren.omne.om
         {
             if (sCategory == null)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMsetProcCategory");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMsetProcCategory");
             }
 
             PRI_sCategory = sCategory;
@@ -870,7 +870,7 @@ namespace com.prideren.omne.om
         {
             if (sUserName == null)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMsetUserName");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMsetUserName");
             }
 
             PRI_sUserName = sUserName;
@@ -880,7 +880,7 @@ namespace com.prideren.omne.om
         {
             if (sProcId == null)
             {
-                throw OMErrors.OMcreate(7, "OMMisc", "OMsetProcId");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, "OMMisc", "OMsetProcId");
             }
 
             PRI_sProcId = sProcId;
@@ -890,7 +890,7 @@ namespace com.prideren.omne.om
         {
             if (sProcGroup == null)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMsetProcGroup");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMsetProcGroup");
             }
         
             PRI_sProcGroup = sProcGroup;
@@ -900,19 +900,19 @@ namespace com.prideren.omne.om
         {
             if (sEnvName == null || sEnvValue == null)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMsetEnv");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMsetEnv");
             }
 
             try
             {
                 if(SetEnvironmentVariable(sEnvName, sEnvValue) == false)
                 {
-                    throw OMErrors.OMcreate(1, "OMMisc", "OMsetEnv");
+                    throw OMErrors.OMcreate(OMErrors.OS_ERROR, "OMMisc", "OMsetEnv");
                 }
             }
             catch(Exception)
             {
-                throw OMErrors.OMcreate(1, "OMMisc", "OMsetEnv");
+                throw OMErrors.OMcreate(OMErrors.OS_ERROR, "OMMisc", "OMsetEnv");
             }
         }
 
@@ -920,7 +920,7 @@ namespace com.prideren.omne.om
         {
             if (sEnvName == null)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMunsetEnv");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMunsetEnv");
             }
 
             if (Environment.GetEnvironmentVariable(sEnvName) != null)
@@ -929,7 +929,7 @@ namespace com.prideren.omne.om
             }
             else
             {
-                throw OMErrors.OMcreate(7, "OMMisc", "OMunsetEnv");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, "OMMisc", "OMunsetEnv");
             }
         }
 
@@ -937,7 +937,7 @@ namespace com.prideren.omne.om
         {
             if (sEnvName == null)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMgetEnv");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMgetEnv");
             }
 
             try
@@ -954,11 +954,11 @@ namespace com.prideren.omne.om
             }
             catch (SecurityException)
             {
-                throw OMErrors.OMcreate(1003, "OMMisc", "OMgetEnv");
+                throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, "OMMisc", "OMgetEnv");
             }
             catch (ArgumentException)
             {
-                throw OMErrors.OMcreate(11, "OMMisc", "OMgetEnv");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMMisc", "OMgetEnv");
             }
         }
 
@@ -1064,7 +1064,7 @@ namespace com.prideren.omne.om
         {
             if (oMsg == null)
             {
-                throw OMErrors.OMcreate(1001, "OMMisc", "OMverifyAuthResponse");
+                throw OMErrors.OMcreate(OMErrors.IO_ERROR, "OMMisc", "OMverifyAuthResponse");
             }
 
             byte[] ayData = oMsg.OMgetData();
@@ -1081,7 +1081,7 @@ namespace com.prideren.omne.om
         {
             if (oMsg == null)
             {
-                throw OMErrors.OMcreate(1001, "OMMisc", "OMverifyAuthRequest");
+                throw OMErrors.OMcreate(OMErrors.IO_ERROR, "OMMisc", "OMverifyAuthRequest");
             }
             
             byte[] ayData = oMsg.OMgetData();
@@ -1172,7 +1172,7 @@ namespace com.prideren.omne.om
         {
             if (iRadix < 0)
             {
-                throw OMErrors.OMcreate(6, "OMMisc", "OMfmtDbl");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMMisc", "OMfmtDbl");
             }
 
             StringBuilder oSB;

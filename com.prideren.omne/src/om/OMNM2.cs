@@ -163,11 +163,11 @@ namespace com.prideren.omne.om
             OMField oField = null;
 
             if (iFieldId < 0 || iFieldId > MAX_FIELD_ID) 
-            { throw OMErrors.OMcreate(6, this, "OMdeleteField"); }
+            { throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdeleteField"); }
 
             int iOffSet = PRO_aiFldIndex[iFieldId];
             if (iOffSet == NO_INDEX)
-            { throw OMErrors.OMcreate(7, this, "OMdeleteField"); }
+            { throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMdeleteField"); }
 
             // get the occurrence(s) of this field
             IList oFldArray = (IList)PRO_oFldList[iOffSet];
@@ -193,17 +193,17 @@ namespace com.prideren.omne.om
             // return value
             OMField oField = null;
             if (iFieldId < 0 || iFieldId > MAX_FIELD_ID || iIndex < 0) 
-            { throw OMErrors.OMcreate(6, this, "OMdeleteData"); }
+            { throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdeleteData"); }
 
             int iOffSet = PRO_aiFldIndex[iFieldId];
             if (iOffSet == NO_INDEX)
-            { throw OMErrors.OMcreate(7, this, "OMdeleteData"); }
+            { throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMdeleteData"); }
 
             // get offset to occurrence of this field
             IList oList = (IList)PRO_oFldList[iOffSet];
 
             if (oList.Count < iIndex + 1)
-            { throw OMErrors.OMcreate(7, this, "OMdeleteData"); }
+            { throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMdeleteData"); }
 
             // found, update stats
             oField = (OMField)oList[iIndex];
@@ -226,7 +226,7 @@ namespace com.prideren.omne.om
         public override int OMgetFieldCount(int iField)
         {
             if (iField < 0 || iField > MAX_FIELD_ID)  
-            { throw OMErrors.OMcreate(6, this, "OMgetFieldCount"); }
+            { throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetFieldCount"); }
 
             // get index entry for requested field
             int iOffSet = PRO_aiFldIndex[iField];
@@ -243,7 +243,7 @@ namespace com.prideren.omne.om
         public override IList OMgetFieldItems(int iField)
         {
             if (iField < 0 || iField > MAX_FIELD_ID)  
-            { throw OMErrors.OMcreate(6, this, "OMgetFieldItems"); }
+            { throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetFieldItems"); }
 
             // get index entry for requested field
             int iOffSet = PRO_aiFldIndex[iField];
@@ -286,7 +286,7 @@ namespace com.prideren.omne.om
         public override string OMgetDataString(int iField, int iIndex)
         {
             if (iField < 0 || iField > MAX_FIELD_ID || iIndex < 0)  
-            { throw OMErrors.OMcreate(6, this, "OMgetDataString"); }
+            { throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetDataString"); }
 
             // get index entry for requested field
             int iOffSet = PRO_aiFldIndex[iField];
@@ -306,7 +306,7 @@ namespace com.prideren.omne.om
         public override OMByteBuffer OMgetDataItem(int iField, int iIndex)
         {
             if (iField < 0 || iField > MAX_FIELD_ID || iIndex < 0)  
-            { throw OMErrors.OMcreate(6, this, "OMgetDataItem"); }
+            { throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetDataItem"); }
 
             // get index entry for requested field
             int iOffSet = PRO_aiFldIndex[iField];
@@ -448,7 +448,7 @@ namespace com.prideren.omne.om
         public virtual void OMsetExtraSpace(int iExtra)
         {
             if (iExtra < 0)
-            { throw OMErrors.OMcreate(6, this, "OMsetExtraSpace"); }
+            { throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMsetExtraSpace"); }
 
             PRO_iExtraSpace = iExtra;
         }

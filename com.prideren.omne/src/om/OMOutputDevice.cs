@@ -76,11 +76,11 @@ namespace com.prideren.omne.om
         public virtual void OMsendMessage(OMMessage oMsg)
         {
             if (oMsg == null)
-                throw OMErrors.OMcreate(11, this,
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this,
                                          "OMsendMessage");
 
             if (! PRO_oStatus.OMisEnabled())
-                throw OMErrors.OMcreate(12, this,
+                throw OMErrors.OMcreate(OMErrors.OUTPUT_INHIBITED, this,
                                          "OMsendMessage");
 
 
@@ -96,7 +96,7 @@ namespace com.prideren.omne.om
         public virtual void OMqueueMessage(OMMessage oMsg)
         {
             if (oMsg == null)
-                throw OMErrors.OMcreate(11, this,
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this,
                                        "OMqueueMessage");
 
             lock(PRO_oTrigger)
@@ -113,7 +113,7 @@ namespace com.prideren.omne.om
         protected internal virtual void setStream(OMStream oStream)
         {
             if (oStream == null)
-            { throw OMErrors.OMcreate(11, this, "setStream"); }
+            { throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setStream"); }
 
             PRO_oStream = oStream;
         }

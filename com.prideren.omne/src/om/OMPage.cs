@@ -50,7 +50,7 @@ namespace com.prideren.omne.om
         public virtual void OMsetHelp(String sHelp)
         {
             if (sHelp == null)
-                throw OMErrors.OMcreate(11, this,
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this,
                                         "OMsetHelp");
             PRO_sHelpFmt = sHelp;
         }
@@ -75,12 +75,12 @@ namespace com.prideren.omne.om
             }
             else
             {
-                throw OMErrors.OMcreate(7, this, "getParam");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "getParam");
             }
             
             if (sParam.Length == 0)
             {
-                throw OMErrors.OMcreate(7, this, "getParam");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "getParam");
             }
             
             return sParam;
@@ -94,7 +94,7 @@ namespace com.prideren.omne.om
                 sParam = oReadNM.OMgetDataString(iFieldId, iIndex);
                 if (sParam.Length == 0)
 {
-                    throw OMErrors.OMcreate(7, this, "getOptParam");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "getOptParam");
 }
             }
             

@@ -17,7 +17,7 @@ namespace com.prideren.omne.om
 
             if (oReadNM == null || sPage == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMrunPage");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMrunPage");
             }
             /* See if they want help instead of data */
             if (oReadNM.OMgetFieldCount(OMConsts.OM_HELP_METHOD) > 0)
@@ -53,7 +53,7 @@ namespace com.prideren.omne.om
 
             if (oReadNM == null || sPage == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMrunPage");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMrunPage");
             }
             /* get the page */
             try

@@ -35,7 +35,7 @@ namespace com.prideren.omne.om
 		{
 			if (oVerse == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMReaper");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMReaper");
 			}
 
 			string sName = "grim reaper";
@@ -148,7 +148,7 @@ namespace com.prideren.omne.om
 							}
 							catch (OMException oEx)
 							{
-								if (oEx.OMgetLastError() != 8)
+								if (oEx.OMgetLastError() != OMErrors.ALREADY_EXISTS_ERROR)
 								{
 									throw oEx;
 								}

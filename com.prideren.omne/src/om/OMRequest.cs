@@ -165,7 +165,7 @@ namespace com.prideren.omne.om
 		{
 			if (sRequest == null || sRequest.Length == 0)
 			{
-				throw OMErrors.OMcreate(11, this, "OMRequest");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMRequest");
 			}
 
 			initRequest(sRequest, bMatchRqs, bStoreMsgs, bDemuxRps, null, oContext);
@@ -223,11 +223,11 @@ namespace com.prideren.omne.om
 		{
 			if (oRqNM == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMRequest");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMRequest");
 			}
 
 			if (oRqNM.OMgetFieldCount(0) == 0)
-				throw OMErrors.OMcreate(7, this, "OMRequest");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMRequest");
 
 			string sRequest = oRqNM.OMgetDataString(0, 0);
 
@@ -333,7 +333,7 @@ namespace com.prideren.omne.om
 		{
 			if (iMaxRpCount < 0)
 			{
-				throw OMErrors.OMcreate(6, this, "OMsetMaxRpCount");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMsetMaxRpCount");
 			}
 
 			PRI_iMaxRpCount = iMaxRpCount;
@@ -348,7 +348,7 @@ namespace com.prideren.omne.om
 		{
 			if (lTimeOut < 0L)
 			{
-				throw OMErrors.OMcreate(6, this, "OMsetTimeOut");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMsetTimeOut");
 			}
 
 			PRI_lTimeOut = lTimeOut;
@@ -411,7 +411,7 @@ namespace com.prideren.omne.om
 			{
 				if (oRpNM == null)
 				{
-					throw OMErrors.OMcreate(11, this, "OMconsume");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMconsume");
 				}
 
 				OMResponse oRp;
@@ -532,7 +532,7 @@ namespace com.prideren.omne.om
 		{
 			if (iRpIndex < 0)
 			{
-				throw OMErrors.OMcreate(6, this, "OMgetRp");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetRp");
 			}
 
 			OMResponse oRp;

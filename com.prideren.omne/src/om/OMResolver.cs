@@ -48,13 +48,13 @@ namespace com.prideren.omne.om
     public OMResolver()
 	{
 		if (OMMisc.OMgetEnv(LOC_BROK_ADDR) == null)
-			throw OMErrors.OMcreate(24, this, "OMResolver");
+			throw OMErrors.OMcreate(OMErrors.ENVIRONMENT_ERROR, this, "OMResolver");
 
 		// find the address of the local broker (MLB)
 		PRI_oMLBAddr = parseAddr(OMMisc.OMgetEnv(LOC_BROK_ADDR));
 
 		if (PRI_oMLBAddr.OMgetType() != OMAddress.OM_ADDR_IP_PORT && PRI_oMLBAddr.OMgetType() != OMAddress.OM_ADDR_HOST_PORT)
-			throw OMErrors.OMcreate(6, this, "OMResolver");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMResolver");
         
 		// Check to see if proxy address is defined, if so, set the variable
 		if (OMMisc.OMgetEnv("MML_REP_PROXY_ADDR") != null)
@@ -62,7 +62,7 @@ namespace com.prideren.omne.om
 			PRI_oProxyAddr = parseAddr(OMMisc.OMgetEnv("MML_REP_PROXY_ADDR"));
 
 			if (PRI_oProxyAddr.OMgetType () != OMAddress.OM_ADDR_IP_PORT && PRI_oProxyAddr.OMgetType() != OMAddress.OM_ADDR_HOST_PORT)
-				throw OMErrors.OMcreate(6, this, "OMResolver");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMResolver");
 
 			if(PRI_oProxyAddr.OMgetAddress () == null){
 				PRI_sProxyAddr = PRI_oProxyAddr.OMgetHost ();
@@ -151,7 +151,7 @@ namespace com.prideren.omne.om
     public static OMAddress OMresolveAddrType(String sAddr)
         {
     	if (sAddr == null)
-			throw OMErrors.OMcreate(11, "OMResolver", "OMresolveAddrType");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, "OMResolver", "OMresolveAddrType");
         
         return (parseAddr(sAddr));
     }
@@ -174,7 +174,7 @@ namespace com.prideren.omne.om
 		OMAddress retAddr = null;
 
 		if (sAddr == null)
-			throw OMErrors.OMcreate(11, this, "OMresolveAddr");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMresolveAddr");
 		
         PRI_oAddrToResolve = parseAddr(sAddr);
         
@@ -231,7 +231,7 @@ namespace com.prideren.omne.om
 		sDMNAddrs = OMMisc.OMgetEnv(DMN_SRVR_ADDR);
 		
 		if (sDMNAddrs == null)
-			throw OMErrors.OMcreate(24, this, "OMResolver");
+			throw OMErrors.OMcreate(OMErrors.ENVIRONMENT_ERROR, this, "OMResolver");
 
 		asDMNAddrList = sDMNAddrs.Split(DMN_ADDR_SEP.ToCharArray());
 
@@ -244,7 +244,7 @@ namespace com.prideren.omne.om
             else if (PRI_oDMNAddr.OMgetType() == OMAddress.OM_ADDR_HOST_PORT)
 				sAddr = PRI_oDMNAddr.OMgetHost();
 			else
-				throw OMErrors.OMcreate(6, this, "OMResolver");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMResolver");
 
 			try
 			{
@@ -261,7 +261,7 @@ namespace com.prideren.omne.om
 		}
 	
 		if (!bConnected)
-			throw OMErrors.OMcreate(1004, this, "OMResolver");
+			throw OMErrors.OMcreate(OMErrors.CREATE_ERROR, this, "OMResolver");
         
 		sendDomainReq(sDomain);
         
@@ -330,7 +330,7 @@ namespace com.prideren.omne.om
 			else if (PRI_oMLBAddr.OMgetType() == OMAddress.OM_ADDR_HOST_PORT)
 				sAddr = PRI_oMLBAddr.OMgetHost();
 			else
-				throw OMErrors.OMcreate(6, this, "getActiveMLB");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "getActiveMLB");
 
 			try
 			{
@@ -361,7 +361,7 @@ namespace com.prideren.omne.om
 			else if (oAddr.OMgetType() == OMAddress.OM_ADDR_HOST_PORT)
 				sAddr = oAddr.OMgetHost();
 			else
-				throw OMErrors.OMcreate(6, this, "getActiveMLB");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "getActiveMLB");
 
 			try
 			{
@@ -377,7 +377,7 @@ namespace com.prideren.omne.om
 			}
 		}
         
-		throw OMErrors.OMcreate(11, this, "getActiveMLB");
+		throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getActiveMLB");
 	}
 	
 	private void parseResp()
@@ -530,7 +530,7 @@ namespace com.prideren.omne.om
 		try
 		{
 			if ((oRespMsg = PRI_oMLBStream.OMgetMessage()) == null)
-				throw OMErrors.OMcreate(1001, this, "recvMLBResponse");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "recvMLBResponse");
 
 			PRI_oRespMsg = new OMNM(oRespMsg);
 		}
@@ -547,7 +547,7 @@ namespace com.prideren.omne.om
 		try
 		{
 			if ((oRespMsg = PRI_oDMNStream.OMgetMessage()) == null)
-				throw OMErrors.OMcreate(1001, this, "recvDMNResponse");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "recvDMNResponse");
 
 			PRI_oRespMsg = new OMNM(oRespMsg);
 		}
@@ -648,7 +648,7 @@ namespace com.prideren.omne.om
 			tmpAddr2 = parseType (tmpAddr1.OMgetName());
                     
 			if (tmpAddr2.OMgetType() != OMAddress.OM_ADDR_LOCAL)
-				throw OMErrors.OMcreate(6, "OMResolver", "parseAddr");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMResolver", "parseAddr");
                     
 			tmpAddr2.OMsetDomain (tmpAddr1.OMgetDomain());
 			tmpAddr2.OMsetType (OMAddress.OM_ADDR_REMOTE);
@@ -677,7 +677,7 @@ namespace com.prideren.omne.om
 		{
 			// check validity and return
 			if (iPos == 0 || iPos == (sAddr.Length - 1))
-				throw OMErrors.OMcreate(6, "OMResolver", "parseType");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMResolver", "parseType");
             
 			retAddr.OMsetDomain (sAddr.Substring (iPos+1, sAddr.Length - (iPos+1)));
 			retAddr.OMsetName (sAddr.Substring (0, iPos));
@@ -696,7 +696,7 @@ namespace com.prideren.omne.om
 		{
 			// check validity and return
 			if (iPos == 0 || iPos == (sToken.Length - 1))
-				throw OMErrors.OMcreate(6, "OMResolver", "parseType");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMResolver", "parseType");
 
 			sPort = sToken.Substring (iPos+1, sToken.Length - (iPos+1));
 			try
@@ -705,11 +705,11 @@ namespace com.prideren.omne.om
 			}
 			catch (FormatException e)
 			{
-				throw OMErrors.OMcreate(6, "OMResolver", "parseType");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMResolver", "parseType");
 			}
 
 			if (iPort < OMnlayer.OM_MIN_PORT || iPort > OMnlayer.OM_MAX_PORT)
-				throw OMErrors.OMcreate(6, "OMResolver", "parseType");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, "OMResolver", "parseType");
             
 			retAddr.OMsetPort (iPort);
 			bHasPort = true;
@@ -806,10 +806,10 @@ namespace com.prideren.omne.om
     private void updateMLB(String sDomainName, String sDeviceName, String sHostName, int iPort)
 	{
 		if (sDeviceName == null || sHostName == null || sDomainName == null)
-			throw OMErrors.OMcreate(11, this, "OMupdateMLB");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMupdateMLB");
 
 		if (iPort < OMnlayer.OM_MIN_PORT || iPort > OMnlayer.OM_MAX_PORT)
-			throw OMErrors.OMcreate(6, this, "OMupdateMLB");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMupdateMLB");
 
 		try
 		{
@@ -843,7 +843,7 @@ namespace com.prideren.omne.om
     private void deleteFromMLB(String sDomainName, String sDeviceName)
 	{
 	    if (sDeviceName == null || sDomainName == null)
-			throw OMErrors.OMcreate(11, this, "OMdeletFromMLB");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMdeletFromMLB");
 
 		try
 		{

@@ -20,7 +20,7 @@ namespace com.prideren.omne.om
 		public OMServerStream (Socket oSock, String sName)
 		{
 			if (oSock == null)
-				throw OMErrors.OMcreate(11, this, "OMServerStream");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMServerStream");
 
 			this.initServerStream(oSock, null, sName, OMTags.DO_NOT_AUTHENTICATE);
 
@@ -46,20 +46,20 @@ namespace com.prideren.omne.om
 			String sName, int iAuthFlag)
 		{
 			if (sName == null)
-				throw OMErrors.OMcreate(11, this, "OMServerStream");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMServerStream");
 			
 			switch (iAuthFlag)
 			{
 				case OMnlayer.OM_AUTH_FLAG: // Normal Auth Check
 				case OMTags.AUTHENTICATE_BY_NAME_OR_ADDR: // And RelayServerDevice, so we can't be the catchall, return the address.
 					if (asAuthNames == null || asAuthNames.Length == 0)
-						throw OMErrors.OMcreate(11, this, "OMServerStream");
+						throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMServerStream");
 					break;
 				case OMTags.DO_NOT_AUTHENTICATE: // the catch-all, don't look at the authentication.
 					initServerStream(oSock, asAuthNames, sName, iAuthFlag);
 					return;
 				default:
-					throw OMErrors.OMcreate(6, this, "OMServerStream");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMServerStream");
 			}
 
 			initServerStream(oSock, asAuthNames, sName, iAuthFlag);
@@ -82,7 +82,7 @@ namespace com.prideren.omne.om
             }
             catch (System.IO.IOException e)
             {
-                throw OMErrors.OMcreate(1001, this, "OMcloseStream");
+                throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMcloseStream");
             }
 		}
 
@@ -159,12 +159,12 @@ namespace com.prideren.omne.om
             catch (System.ArgumentException e)
             {
                 extinguish();
-                throw OMErrors.OMcreate(1001, this, "initServerStream");
+                throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "initServerStream");
         	}
 			catch(System.IO.IOException e)
 			{
                 extinguish();
-                throw OMErrors.OMcreate(1001, this, "initServerStream");
+                throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "initServerStream");
 			}
             catch(OMException e)
             {

@@ -51,7 +51,7 @@ namespace com.prideren.omne.om
 		protected internal virtual void setClientStream (OMSslClientStream oStream)
 		{
 			if (oStream == null)
-				throw OMErrors.OMcreate(11, this, "setClientStream");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "setClientStream");
 
 			PRO_oClientStream = oStream;
 		}
@@ -61,7 +61,7 @@ namespace com.prideren.omne.om
 			OMOpenCloseCallback oFinishOpen, Object oContext, OMSslDeviceInfo oDeviceInfo)
 		{
 			if (oDeviceInfo == null)
-				throw OMErrors.OMcreate(11, this, "initSslClientDevice");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "initSslClientDevice");
 
 			try
 			{
@@ -101,7 +101,7 @@ namespace com.prideren.omne.om
 			{
 				oDeviceInfo.OMsetState(OMnlayer.OM_DEVICE_STATE_CLOSED);
 				extinguish();
-				throw OMErrors.OMappend(e, 1004, this, "initSslClientDevice");
+				throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this, "initSslClientDevice");
 			}
 		}
 

@@ -62,19 +62,19 @@ public class OMSslClientStream : OMStream
     public OMSslClientStream(string sHostName, int iPort, string sName, string sAuthName, int iAuthFlag, string sCertFile)
     {
         if (sHostName == null || sName == null || sCertFile == null)
-            throw OMErrors.OMcreate(11, this, "OMSslClientStream");
+            throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMSslClientStream");
         if (iPort < 0 || iPort > 65535)
-            throw OMErrors.OMcreate(6, this, "OMSslClientStream");
+            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMSslClientStream");
         switch (iAuthFlag)
         {
             case 6:
                 if (sAuthName == null)
-                    throw OMErrors.OMcreate(11, this, "OMSslClientStream");
+                    throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMSslClientStream");
                 break;
             case 9:
                 break;
             default:
-                throw OMErrors.OMcreate(6, this, "OMSslClientStream");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMSslClientStream");
         }	// close switch
         try
         {
@@ -83,7 +83,7 @@ public class OMSslClientStream : OMStream
         }
         catch (OMException exc)
         {
-            throw OMErrors.OMappend(exc, 1004, this, "OMSslClientStream");
+            throw OMErrors.OMappend(exc, OMErrors.CREATE_ERROR, this, "OMSslClientStream");
         }
     }
 	
@@ -110,11 +110,11 @@ public class OMSslClientStream : OMStream
         }
         catch (System.Net.Sockets.SocketException exc)
         {
-            throw OMErrors.OMcreate(1001, this, "OMcloseStream");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMcloseStream");
         }
         catch (System.ObjectDisposedException exc)
         {
-            throw OMErrors.OMcreate(1001, this, "OMcloseStream");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMcloseStream");
         }
     }
 	
@@ -139,11 +139,11 @@ public class OMSslClientStream : OMStream
         }
         catch (System.Net.Sockets.SocketException exc)
         {
-            throw OMErrors.OMcreate(1001, this, "OMstopInput");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMstopInput");
         }
         catch (System.ObjectDisposedException exc)
         {
-            throw OMErrors.OMcreate(1001, this, "OMstopInput");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMstopInput");
         }
     }
 	
@@ -170,11 +170,11 @@ public class OMSslClientStream : OMStream
         }
         catch (System.Net.Sockets.SocketException exc)
         {
-            throw OMErrors.OMcreate(1001, this, "OMstopOutput");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMstopOutput");
         }
         catch (System.ObjectDisposedException exc)
         {
-            throw OMErrors.OMcreate(1001, this, "OMstopOutput");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMstopOutput");
         }
     }
 	
@@ -209,15 +209,15 @@ public class OMSslClientStream : OMStream
         }
         catch (System.Net.Sockets.SocketException exc)
         {
-            throw OMErrors.OMcreate(1, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "createSocket");
         }
         catch (System.ArgumentNullException exc)
         {
-            throw OMErrors.OMcreate(11, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "createSocket");
         }
         catch (System.Security.SecurityException exc)
         {
-            throw OMErrors.OMcreate(1003, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "createSocket");
         }
 	
         IPEndPoint oEnd = null;
@@ -227,7 +227,7 @@ public class OMSslClientStream : OMStream
         }
         catch (System.ArgumentOutOfRangeException exc)
         {
-            throw OMErrors.OMcreate(6, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "createSocket");
         }
 	
         // Gets the certificate of the local host (client) from the Certificate file
@@ -238,16 +238,16 @@ public class OMSslClientStream : OMStream
         }
         catch (System.ArgumentNullException exc)
         {
-            throw OMErrors.OMcreate(11, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "createSocket");
         }
         catch (System.IO.IOException exc)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(6, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "createSocket");
         }
         catch (Org.Mentalis.Security.Certificates.CertificateException exc)
         {
-            throw OMErrors.OMcreate(6, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "createSocket");
         }
 
         CertInspector oInspector = new CertInspector();
@@ -267,7 +267,7 @@ public class OMSslClientStream : OMStream
         }
         catch (Org.Mentalis.Security.SecurityException exc)
         {
-            throw OMErrors.OMcreate(1003, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "createSocket");
         }
 	
         try
@@ -277,32 +277,32 @@ public class OMSslClientStream : OMStream
         catch (System.Net.Sockets.SocketException exc)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(1, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "createSocket");
         }
         catch (System.ArgumentNullException exc)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(6, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "createSocket");
         }
         catch (System.ObjectDisposedException exc)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(1, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "createSocket");
         }
         catch (System.IO.IOException exc)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(1, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "createSocket");
         }
         catch (Org.Mentalis.Security.SecurityException exc)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(1003, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "createSocket");
         }
         catch (Exception exc)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(1009, this, "createSocket");
+            throw OMErrors.OMcreate(OMErrors.RUNTIME_ERROR, this, "createSocket");
         }
     }
 	
@@ -338,18 +338,18 @@ public class OMSslClientStream : OMStream
             {
                 OMputMessage((OMMisc.OMcreateAuthRequest(sAuthName)));
                 if (OMMisc.OMverifyAuthResponse(OMgetMessage()) == false)
-                    throw OMErrors.OMcreate(1002, this, "OMSslClientStream");
+                    throw OMErrors.OMcreate(OMErrors.AUTHENTICATION_ERROR, this, "OMSslClientStream");
             }
         }
         catch (System.ArgumentException ae)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(1001, this, "OMSslClientStream");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMSslClientStream");
         }
         catch (System.IO.IOException ioe)
         {
             this.extinguish();
-            throw OMErrors.OMcreate(1001, this, "OMSslClientStream");
+            throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMSslClientStream");
         }
         catch (OMException oe)
         {
@@ -410,7 +410,7 @@ internal class CertInspector
     {
         CertificateStatus iStatus = oChain.VerifyChain(null, AuthType.Server);
         if (iStatus != CertificateStatus.ValidCertificate)
-            throw OMErrors.OMcreate(1003, this, "VerifyCertificate");
+            throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "VerifyCertificate");
     }
 }
 }

@@ -113,10 +113,10 @@ public class OMStore : OMPrimal
 	public OMStore(String sDir, String sFile, int iType, int iRecLen)
 	{
 		if (sFile == null || sFile.Length == 0)
-			throw OMErrors.OMcreate(11, this, "OMStore");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMStore");
 
 		if (iRecLen <= 0)
-			throw OMErrors.OMcreate(6, this, "OMStore");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMStore");
 
 		if (sDir != null && sDir.Length > 0)
 			PRI_oFile = new FileInfo(sDir + "\\" + sFile);
@@ -139,20 +139,20 @@ public class OMStore : OMPrimal
 					break;
 
 				default:
-					throw OMErrors.OMcreate(6, this, "OMStore");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMStore");
 			}
 		}
 		catch (System.ArgumentException exc)
 		{
-			throw OMErrors.OMcreate(6, this, "OMStore");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMStore");
 		}
 		catch (System.IO.FileNotFoundException exc)
 		{
-			throw OMErrors.OMcreate(11, this, "OMStore");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMStore");
 		}
 		catch (System.Security.SecurityException exc)
 		{
-			throw OMErrors.OMcreate(1003, this, "OMStore");
+			throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMStore");
 		}
 
 		try
@@ -161,11 +161,11 @@ public class OMStore : OMPrimal
 		}
 		catch (System.IO.IOException exc)
 		{
-			throw OMErrors.OMcreate(1001, this, "OMStore");
+			throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMStore");
 		}
 		
 		if (lLength % iRecLen != 0)
-			throw OMErrors.OMcreate(6, this, "OMStore");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMStore");
 
 		PRI_oBuffer = new OMByteBuffer(iRecLen);
 		PRI_oMeters = new OMStoreMeters();
@@ -199,14 +199,14 @@ public class OMStore : OMPrimal
 			switch (PRI_iType)
 			{
 				case 1:
-					throw OMErrors.OMcreate(6, this, "OMreset");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMreset");
 
 				case 2:
 				case 3:
 					break;
 
 				default:
-					throw OMErrors.OMcreate(6, this, "OMreset");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMreset");
 			}
 			
 			sDir = PRI_oFile.DirectoryName;		// Name of directory
@@ -221,15 +221,15 @@ public class OMStore : OMPrimal
 			}
 			catch (System.ArgumentException exc)
 			{
-				throw OMErrors.OMcreate(6, this, "OMreset");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMreset");
 			}
 			catch (System.IO.FileNotFoundException exc)
 			{
-				throw OMErrors.OMcreate(11, this, "OMreset");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMreset");
 			}
 			catch (System.Security.SecurityException exc)
 			{
-				throw OMErrors.OMcreate(1003, this, "OMreset");
+				throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMreset");
 			}
 	
 			PRI_lNumRecs = 0;
@@ -256,14 +256,14 @@ public class OMStore : OMPrimal
 			switch (PRI_iType)
 			{
 				case 1:
-					throw OMErrors.OMcreate(6, this, "OMdelete");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdelete");
 
 				case 2:
 				case 3:
 					break;
 
 				default:
-					throw OMErrors.OMcreate(6, this, "OMdelete");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdelete");
 			}
 
 			if (PRI_oRAFile != null)
@@ -274,7 +274,7 @@ public class OMStore : OMPrimal
 				}
 				catch (IOException exc)
 				{
-					throw OMErrors.OMcreate(1001, this, "OMdelete");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMdelete");
 				}
 			}
 
@@ -285,7 +285,7 @@ public class OMStore : OMPrimal
 			}
 			catch (System.Security.SecurityException exc)
 			{
-				throw OMErrors.OMcreate(1003, this, "OMdelete");
+				throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMdelete");
 			}
 
 			PRI_oRAFile = null;
@@ -313,23 +313,23 @@ public class OMStore : OMPrimal
 			switch (PRI_iType)
 			{
 				case 1:
-					throw OMErrors.OMcreate(6, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrename");
 
 				case 2:
 				case 3:
 					break;
 
 				default:
-					throw OMErrors.OMcreate(6, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrename");
 			}
 
 			if (sName == null || sName.Length == 0)
-				throw OMErrors.OMcreate(11, this, "OMrename");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMrename");
 
 			try
 			{
 				if (System.IO.File.Exists(sName))
-					throw OMErrors.OMcreate(8, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "OMrename");
 
 				sPath = PRI_oFile.DirectoryName + "\\" + sName;		// New pathname
 				PRI_oRAFile.Close();								// Has to be closed for move to work
@@ -340,7 +340,7 @@ public class OMStore : OMPrimal
 			}
 			catch (System.Security.SecurityException exc)
 			{
-				throw OMErrors.OMcreate(1003, this, "OMrename");
+				throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMrename");
 			}
 			catch (System.IO.IOException exc)
 			{
@@ -355,15 +355,15 @@ public class OMStore : OMPrimal
 						// ignoring
 					}
 				}
-				throw OMErrors.OMcreate(1001, this, "OMrename");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMrename");
 			}
 			catch (System.UnauthorizedAccessException exc)
 			{
-				throw OMErrors.OMcreate(6, this, "OMrename");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrename");
 			}
 			catch (System.NotSupportedException exc)
 			{
-				throw OMErrors.OMcreate(6, this, "OMrename");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrename");
 			}
 		}
 	}
@@ -392,7 +392,7 @@ public class OMStore : OMPrimal
 				}
 				catch (IOException exc)
 				{
-					throw OMErrors.OMcreate(1001, this, "OMclose");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMclose");
 				}
 			}
 
@@ -442,7 +442,7 @@ public class OMStore : OMPrimal
 				case 3:
 					break;
 				default:
-					throw OMErrors.OMcreate(6, this, "OMgetRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetRec");
 			}
 
 			PRI_oBuffer.OMreset();
@@ -494,11 +494,11 @@ public class OMStore : OMPrimal
 				case 3:
 					break;
 				default:
-					throw OMErrors.OMcreate(6, this, "OMgetRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetRec");
 			}
 
 			if (oBuffer == null)
-				throw OMErrors.OMcreate(11, this, "OMgetRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMgetRec");
 
 			this.getRec(lRec, oBuffer);
 		}
@@ -539,18 +539,18 @@ public class OMStore : OMPrimal
 			switch (PRI_iType)
 			{
 				case 1:
-					throw OMErrors.OMcreate(6, this, "OMputRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMputRec");
 
 				case 2:
 				case 3:
 					if (oBuffer == null)
-						throw OMErrors.OMcreate(11, this, "OMputRec");
+						throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMputRec");
 
 					this.putRec(lRec, oBuffer);
 					break;
 
 				default:
-					throw OMErrors.OMcreate(6, this, "OMputRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMputRec");
 			}
 		}
 	}
@@ -637,13 +637,13 @@ public class OMStore : OMPrimal
 	protected internal virtual void getRec(long lRec, OMByteBuffer oBuffer)
 	{
 		if (PRI_oRAFile == null)
-			throw OMErrors.OMcreate(11, this, "getRec");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getRec");
 
 		if (lRec > PRI_lNumRecs - 1)
-			throw OMErrors.OMcreate(7, this, "getRec");
+			throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "getRec");
 
 		if (lRec < 0)
-			throw OMErrors.OMcreate(6, this, "getRec");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "getRec");
 
 		int iCurLen;
 
@@ -659,11 +659,11 @@ public class OMStore : OMPrimal
 		}
 		catch (System.IO.EndOfStreamException exc)
 		{
-			throw OMErrors.OMcreate(7, this, "getRec");
+			throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "getRec");
 		}
 		catch (System.IO.IOException exc)
 		{
-			throw OMErrors.OMcreate(1001, this, "getRec");
+			throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "getRec");
 		}
 
 		oBuffer.OMsetCurLen(iCurLen + PRI_iRecLen);
@@ -693,10 +693,10 @@ public class OMStore : OMPrimal
 	protected internal virtual void putRec(long lRec, OMByteBuffer oBuffer)
 	{
 		if (PRI_oRAFile == null)
-			throw OMErrors.OMcreate(11, this, "putRec");
+			throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "putRec");
 
 		if (lRec < 0 || oBuffer.OMgetCurLen() != PRI_iRecLen)
-			throw OMErrors.OMcreate(6, this, "putRec");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "putRec");
 
 		try
 		{
@@ -705,7 +705,7 @@ public class OMStore : OMPrimal
 		}
 		catch (System.IO.IOException exc)
 		{
-			throw OMErrors.OMcreate(1001, this, "putRec");
+			throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "putRec");
 		}
 
 		if (lRec > PRI_lNumRecs - 1)

@@ -50,11 +50,11 @@ namespace com.prideren.omne.om
             Subscription oSub = null;
             if (oFldArr == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMadd");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMadd");
             }
             if (PRI_bUniqueMode && OMfind(oFldArr) != null)
             {
-                throw OMErrors.OMcreate(8, this, "OMadd");
+                throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "OMadd");
             }
             int[] aiNum = new int[oFldArr.Length];
             for (int i = 0, ii = oFldArr.Length; i < ii; i++)
@@ -74,12 +74,12 @@ namespace com.prideren.omne.om
         {
             if (oFldArr == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMremove");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMremove");
             }
             Subscription oSub = find(oFldArr);
             if (oSub == null)
             {
-                throw OMErrors.OMcreate(7, this, "OMremove");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMremove");
             }
             for (int i = 0, ii = oSub.aiNum.Length; i < ii; i++)
             {
@@ -93,7 +93,7 @@ namespace com.prideren.omne.om
             }
             else
             {
-                throw OMErrors.OMcreate(1010, this, "OMremove");
+                throw OMErrors.OMcreate(OMErrors.INTERNAL_ERROR, this, "OMremove");
             }
             PRI_oMeters.OMincRemovals();
             return (oSub.oContext);
@@ -103,7 +103,7 @@ namespace com.prideren.omne.om
         {
             if (oFldArr == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMfind");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMfind");
             }
             Subscription oSub;
             if ((oSub = find(oFldArr)) == null)
@@ -117,7 +117,7 @@ namespace com.prideren.omne.om
         {
             if (oNM == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMmatch");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMmatch");
             }
             Subscription oSub;
             OMField oFld;
@@ -382,7 +382,7 @@ namespace com.prideren.omne.om
             bool bFound = false;
             if (iNum >= PRI_oNextNum)
             {
-                throw OMErrors.OMcreate(6, this, "putNum");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "putNum");
             }
 
             for (int i = 0, ii = ((int)((ICollection)PRI_oInUseList).Count); i < ii; i++)
@@ -397,7 +397,7 @@ namespace com.prideren.omne.om
             }
             if (bFound == false)
             {
-                throw OMErrors.OMcreate(1010, this, "putNum");
+                throw OMErrors.OMcreate(OMErrors.INTERNAL_ERROR, this, "putNum");
             }
             PRI_oFreeList.Add(iNum);
         }

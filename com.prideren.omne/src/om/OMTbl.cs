@@ -15,11 +15,11 @@ namespace com.prideren.omne.om
 		{
 			if (sFileName == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMloadFmt");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMloadFmt");
 			}
 			if (PRO_yLoadedFmt)
 			{
-				throw OMErrors.OMcreate(8, this, "OMloadFmt");
+				throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "OMloadFmt");
 			}
 			readFmtFile(sFileName);
 			try
@@ -28,7 +28,7 @@ namespace com.prideren.omne.om
 			}
 			catch (OMException e)
 			{
-				throw OMErrors.OMappend(e, 6, this, "OMloadFmt");
+				throw OMErrors.OMappend(e, OMErrors.BAD_INPUT_ERROR, this, "OMloadFmt");
 			}
 			PRO_yLoadedFmt = true;
 		}
@@ -36,11 +36,11 @@ namespace com.prideren.omne.om
 		{
 			if (sFileName == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMloadIni");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMloadIni");
 			}
 			if (!PRO_yLoadedFmt)
 			{
-				throw OMErrors.OMcreate(7, this, "OMloadIni");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMloadIni");
 			}
 			readIniFile(sFileName);
 			try
@@ -49,7 +49,7 @@ namespace com.prideren.omne.om
 			}
 			catch (OMException e)
 			{
-				throw OMErrors.OMappend(e, 6, this, "OMloadIni");
+				throw OMErrors.OMappend(e, OMErrors.BAD_INPUT_ERROR, this, "OMloadIni");
 			}
 		}
         public virtual void OMloadTbl(System.String sFileName)
@@ -57,7 +57,7 @@ namespace com.prideren.omne.om
 			OMMessage oMsg = null;
 			if (sFileName == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMloadTbl");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMloadTbl");
 			}
 			PRO_oTblFile = new OMFileStream(1, sFileName, "input_table_file");
 			while ((oMsg = PRO_oTblFile.OMgetMessage()) != null)
@@ -146,7 +146,7 @@ namespace com.prideren.omne.om
 		{
 			if (sFileName == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMwriteTbl");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMwriteTbl");
 			}
 			PRO_oTblFile = new OMFileStream(2, sFileName, "output_table_file");
 			for (int i = 0, iMax = OMgetNumRows(); i < iMax; i++)
@@ -164,13 +164,13 @@ namespace com.prideren.omne.om
 		{
 			if ((iRow < 0) || (iCol < 0) || (iRow > OMgetNumRows() - 1) || (iCol > OMgetNumCols(iRow) - 1))
 			{
-				throw OMErrors.OMcreate(6, this, "OMgetItem");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetItem");
 			}
 			ArrayList oCol = (ArrayList) PRO_oTable[iRow];
 			TblVal oVal = (TblVal) oCol[iCol];
 			if (!oVal.isDefined())
 			{
-				throw OMErrors.OMcreate(7, this, "OMgetItem");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMgetItem");
 			}
 			return oVal.Val.OMgetDataString();
 		}
@@ -195,11 +195,11 @@ namespace com.prideren.omne.om
 		{
 			if (sValue == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMupdateItem");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMupdateItem");
 			}
 			if ((iRow < 0) || (iCol < 0))
 			{
-				throw OMErrors.OMcreate(6, this, "OMupdateItem");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMupdateItem");
 			}
 			updateItem(iRow, iCol, OMMisc.OMtoBytes(sValue));
 		}
@@ -207,13 +207,13 @@ namespace com.prideren.omne.om
 		{
 			if ((iRow < 0) || (iCol < 0) || (iRow > OMgetNumRows() - 1) || (iCol > OMgetNumCols(iRow) - 1))
 			{
-				throw OMErrors.OMcreate(6, this, "OMdeleteItem");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdeleteItem");
 			}
 			ArrayList oCol = (ArrayList) PRO_oTable[iRow];
 			TblVal oVal = (TblVal) oCol[iCol];
 			if (!oVal.isDefined())
 			{
-				throw OMErrors.OMcreate(7, this, "OMdeleteItem");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMdeleteItem");
 			}
 			oCol[iCol] = PRO_oEmptyVal;
 			PRO_iNumItems--;
@@ -222,7 +222,7 @@ namespace com.prideren.omne.om
 		{
 			if ((iRow < 0) || (iRow > OMgetNumRows() - 1))
 			{
-				throw OMErrors.OMcreate(6, this, "OMdeleteRow");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdeleteRow");
 			}
 			// First set all items in the row to undefined
 			for (int i = 0; i < OMgetNumCols(iRow); i++)
@@ -235,7 +235,7 @@ namespace com.prideren.omne.om
 				{
 					// We ignore any UNDEFINED exceptions, as we still need
 					// to delete the row.
-					if (e.OMgetLastError() != 7)
+					if (e.OMgetLastError() != OMErrors.NO_DATA_ERROR)
 					{
 						throw e;
 					}
@@ -265,11 +265,11 @@ namespace com.prideren.omne.om
 			ArrayList oCol = null;
 			if (iRow < 0)
 			{
-				throw OMErrors.OMcreate(6, this, "OMgetNumCols");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetNumCols");
 			}
 			if ((iRow + 1) > PRO_oColCount.Count)
 			{
-				throw OMErrors.OMcreate(7, this, "OMgetNumCols");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMgetNumCols");
 			}
 			oCol = (ArrayList) PRO_oTable[iRow];
 			return oCol.Count;
@@ -298,11 +298,11 @@ namespace com.prideren.omne.om
 			}
 			catch (System.IO.FileNotFoundException)
 			{
-				throw OMErrors.OMcreate(7, this, "readFmtFile");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "readFmtFile");
 			}
 			catch (System.IO.IOException)
 			{
-				throw OMErrors.OMcreate(1001, this, "readFmtFile");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "readFmtFile");
 			}
 		}
 		protected internal virtual void  readIniFile(System.String sFileName)
@@ -319,11 +319,11 @@ namespace com.prideren.omne.om
 			}
 			catch (System.IO.FileNotFoundException)
 			{
-				throw OMErrors.OMcreate(7, this, "readIniFile");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "readIniFile");
 			}
 			catch (System.IO.IOException)
 			{
-				throw OMErrors.OMcreate(1001, this, "readIniFile");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "readIniFile");
 			}
 		}
 		protected internal virtual void  loadFmt()
@@ -352,7 +352,7 @@ namespace com.prideren.omne.om
 						}
 						else
 						{
-							throw OMErrors.OMcreate(6, this, "OMloadFmt");
+							throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMloadFmt");
 						}
 						yHasDef = true;
 					}
@@ -378,7 +378,7 @@ namespace com.prideren.omne.om
 				sNext = PRO_oTokenizer.OMgetNextToken();
 				if (sNext.CompareTo(TBL_ROW_INITIALIZER) != 0)
 				{
-					throw OMErrors.OMcreate(6, this, "loadIni");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadIni");
 				}
 				loadRowFromIni();
 				
@@ -392,7 +392,7 @@ namespace com.prideren.omne.om
 			byte[] ayTmp = new byte[4];
 			if (oMsg.OMgetMsgLen() < 4)
 			{
-				throw OMErrors.OMcreate(6, this, "loadRowFromTbl");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadRowFromTbl");
 			}
 			byte[] ayMsg = oMsg.OMgetData();
 			for (int i = 0; i < 4; i++)
@@ -405,7 +405,7 @@ namespace com.prideren.omne.om
 			{
 				if ((ayMsg.Length - iOffset) < 4)
 				{
-					throw OMErrors.OMcreate(6, this, "loadRowFromTbl");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadRowFromTbl");
 				}
 				for (int i = 0; i < 4; i++)
 				{
@@ -416,7 +416,7 @@ namespace com.prideren.omne.om
                 
 				if ((ayMsg.Length - iOffset) < 4)
 				{
-					throw OMErrors.OMcreate(6, this, "loadRowFromTbl");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadRowFromTbl");
 				}
 				for (int i = 0; i < 4; i++)
 				{
@@ -426,7 +426,7 @@ namespace com.prideren.omne.om
 				iOffset += 4;
 				if ((ayMsg.Length - iOffset) < lLen)
 				{
-					throw OMErrors.OMcreate(6, this, "loadRowFromTbl");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadRowFromTbl");
 				}
                 
 				sItem = OMMisc.OMtoString(ayMsg, iOffset, (int) lLen);
@@ -458,16 +458,16 @@ namespace com.prideren.omne.om
                 
 				if (!PRO_oTokenizer.OMhasMoreTokens())
 				{
-					throw OMErrors.OMcreate(6, this, "loadIni");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadIni");
 				}
 				sSeparator = PRO_oTokenizer.OMgetNextToken();
 				if (sSeparator.CompareTo(TBL_VALUE_SEPARATOR) != 0)
 				{
-					throw OMErrors.OMcreate(6, this, "loadIni");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadIni");
 				}
 				if (!PRO_oTokenizer.OMhasMoreTokens())
 				{
-					throw OMErrors.OMcreate(6, this, "loadIni");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "loadIni");
 				}
 				sValue = PRO_oTokenizer.OMgetNextToken();
                 
@@ -613,7 +613,7 @@ namespace com.prideren.omne.om
 			}
 			catch (OMException oEx)
 			{
-				throw OMErrors.OMappend(oEx, 1004, this, "initTbl");
+				throw OMErrors.OMappend(oEx, OMErrors.CREATE_ERROR, this, "initTbl");
 			}
 		}
 	}

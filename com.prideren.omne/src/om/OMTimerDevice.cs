@@ -17,7 +17,7 @@ namespace com.prideren.omne.om
 		{
 			if (lFrequency < 0)
 			{
-				throw OMErrors.OMcreate(6, this, "OMTimerDevice");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMTimerDevice");
 			}
 			PRO_lFrequency = lFrequency;
 			interrupt();
@@ -70,7 +70,7 @@ namespace com.prideren.omne.om
 			catch (System.Exception e)
 			{
 				OMMisc.OMlog(this + " Exception : " + e);
-				throw OMErrors.OMcreate(1011, this, "OMrun");
+				throw OMErrors.OMcreate(OMErrors.UNSPECIFIED_ERROR, this, "OMrun");
 			}
 			if (!PRO_bEnabled || !PRO_bOkToRun)	// a close re-enables a stopped timer: no call then
 			{
@@ -94,7 +94,7 @@ namespace com.prideren.omne.om
 		{
 			if (lFrequency < 0)
 			{
-				throw OMErrors.OMcreate(6, this, "OMTimerDevice");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMTimerDevice");
 			}
 			PRO_lFrequency = lFrequency;
 			setStatus(new OMStatus());
@@ -140,7 +140,7 @@ namespace com.prideren.omne.om
 					}
 					catch (System.Exception e)
 					{
-						PRO_oEx = OMErrors.OMcreate(1009, this, "Exception : " + e);
+						PRO_oEx = OMErrors.OMcreate(OMErrors.RUNTIME_ERROR, this, "Exception : " + e);
 					}
 					finally
 					{
@@ -148,7 +148,7 @@ namespace com.prideren.omne.om
 						{
 							oDeviceInfo.OMsetState(2);
 							doSignal();
-							throw OMErrors.OMcreate(1004, this, "doOpen");
+							throw OMErrors.OMcreate(OMErrors.CREATE_ERROR, this, "doOpen");
 						}
 					}
 				}
@@ -207,7 +207,7 @@ namespace com.prideren.omne.om
 					catch (System.Exception e)
 					{
 						yJavaEx = true;
-						oJavaEx = OMErrors.OMcreate(1009, this, "Exception : " + e);
+						oJavaEx = OMErrors.OMcreate(OMErrors.RUNTIME_ERROR, this, "Exception : " + e);
 					}
 				}
 				oDeviceInfo.OMincCloseCount();

@@ -79,7 +79,7 @@ namespace com.prideren.omne.om
 		{
 			if (lFrequency <= 0)
 			{
-				throw OMErrors.OMcreate(6, this, "OMsetFrequency");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMsetFrequency");
 			}
 			PRO_lFrequency = lFrequency;
 		}

@@ -87,7 +87,7 @@ namespace com.prideren.omne.om
 			{
 				return base.unwrapMessage();
 			}
-			throw OMErrors.OMcreate(6, this, "unwrapMessage");
+			throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "unwrapMessage");
 		}
 		
 		protected internal override void  initClientStream(System.Net.Sockets.Socket oSock, string sName, string sAuthName, int iAuthFlag)

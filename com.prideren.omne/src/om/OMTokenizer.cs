@@ -23,7 +23,7 @@ namespace com.prideren.omne.om
         {
             if (acStream == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMsetStream");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMsetStream");
             }
             this.PRO_acStream = acStream;
             this.PRO_iState = 0;
@@ -35,7 +35,7 @@ namespace com.prideren.omne.om
         {
             if (sStream == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMsetStream");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMsetStream");
             }
             this.PRO_acStream = sStream.ToCharArray();
             this.PRO_iState = 0;
@@ -47,7 +47,7 @@ namespace com.prideren.omne.om
         {
             if (sWhiteSpace == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMsetWhiteSpace");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMsetWhiteSpace");
             }
             this.PRO_acWhiteSpace = sWhiteSpace.ToCharArray();
         }
@@ -93,7 +93,7 @@ namespace com.prideren.omne.om
             }
             else
             {
-                throw OMErrors.OMcreate(7, this, "OMgetNextToken");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMgetNextToken");
             }
             this.PRO_lNumTokens += 1L;
             return this.PRO_sNextToken;
@@ -109,7 +109,7 @@ namespace com.prideren.omne.om
             {
                 return this.PRO_sNextToken;
             }
-            throw OMErrors.OMcreate(7, this, "OMgetNextToken");
+            throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "OMgetNextToken");
         }
 
         protected internal virtual void getNextToken()
@@ -118,7 +118,7 @@ namespace com.prideren.omne.om
             this.PRO_bGotToken = false;
             if (this.PRO_acStream == null)
             {
-                throw OMErrors.OMcreate(11, this, "OMgetNextToken");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMgetNextToken");
             }
             if (this.PRO_iState == 0)
             {
@@ -248,7 +248,7 @@ namespace com.prideren.omne.om
                     break;
 
                 case 5:
-                    throw OMErrors.OMcreate(6, this, "OMgetNextToken");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetNextToken");
 
                 case 6:
                     this.PRO_iTokenEnd = this.PRO_iCurPtr - 2;

@@ -255,7 +255,7 @@ namespace com.prideren.omne.pages
 			}
 			catch (FormatException)
 			{
-				throw OMErrors.OMcreate(6, this, "set_synch_timeout");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "set_synch_timeout");
 			}
 		}
 	}

@@ -59,11 +59,11 @@ namespace com.prideren.omne.pages
             {
                 if (sOpenRtn.CompareTo(timer) != 0)
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                 }
                 if (sServiceRtn == "")
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                 }
                 sReConnFreq = this.getParam(oReadNM, OMFieldIds.MNM_TM_EXEC_FREQUENCY);
                 try
@@ -72,11 +72,11 @@ namespace com.prideren.omne.pages
                 }
                 catch (FormatException)
                 {
-                    throw OMErrors.OMcreate(6, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device");
                 }
                 if (num <= 0L)
                 {
-                    throw OMErrors.OMcreate(6, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device");
                 }
             }
             else if (sDType.CompareTo("io") == 0)
@@ -87,26 +87,26 @@ namespace com.prideren.omne.pages
                     {
                         if (sServiceRtn == "")
                         {
-                            throw OMErrors.OMcreate(7, this, "add_device");
+                            throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                         }
                     }
                     else if (sOpenRtn.CompareTo(connector) != 0 && sOpenRtn.CompareTo(broadcast_connector) != 0)
                     {
                         if (sOpenRtn.CompareTo(output_file) != 0 && sOpenRtn.CompareTo(broadcast_output_file) != 0)
                         {
-                            throw OMErrors.OMcreate(7, this, "add_device");
+                            throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                         }
                     }
                     else if (sServiceRtn == "")
                     {
-                        throw OMErrors.OMcreate(7, this, "add_device");
+                        throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                     }
                 }
                 else
                 {
                     if (sServiceRtn == "")
                     {
-                        throw OMErrors.OMcreate(7, this, "add_device");
+                        throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                     }
                     sFreq = this.getOptParam(oReadNM, OMFieldIds.MNM_DEVICE_RECOVER_FREQUENCY);
                     if (sFreq.Length > 0)
@@ -117,11 +117,11 @@ namespace com.prideren.omne.pages
                         }
                         catch (FormatException)
                         {
-                            throw OMErrors.OMcreate(6, this, "add_device");
+                            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device");
                         }
                         if (num <= 0L)
                         {
-                            throw OMErrors.OMcreate(6, this, "add_device");
+                            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device");
                         }
                     }
                 }
@@ -130,26 +130,26 @@ namespace com.prideren.omne.pages
             {
                 if (sOpenRtn.CompareTo(queue) != 0)
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                 }
                 if (sServiceRtn == "")
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                 }
             }
             else
             {
                 if (sDType.CompareTo("external") != 0)
                 {
-                    throw OMErrors.OMcreate(6, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device");
                 }
                 if (sOpenRtn.CompareTo(external) != 0)
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                 }
                 if (sFreq == "")
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
                 }
             }
             if (sOpenRtn.CompareTo(timer) == 0)
@@ -196,13 +196,13 @@ namespace com.prideren.omne.pages
             {
                 if (sOpenRtn.CompareTo(external) != 0)
                 {
-                    throw OMErrors.OMcreate(6, this, "add_device");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device");
                 }
                 oVerse.OMaddExt(sDeviceName, sRelDevice, encName, sFinOpenRtn, sStartCloseRtn, sFreq, sReConnFreq, null);
             }
             if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
             {
-                throw OMErrors.OMcreate(7, this, "add_device");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
             }
             info.OMsetGroupName(sGroupName);
             info.OMsetCategory(sDeviceCat);

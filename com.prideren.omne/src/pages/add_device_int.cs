@@ -42,26 +42,26 @@ namespace com.prideren.omne.pages
             {
                 if (sCbkEnc.Length == 0)
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device_int");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device_int");
                 }
                 sFreq = this.getParam(oReadNM, OMFieldIds.MNM_TM_EXEC_FREQUENCY);
                 if ((num = long.Parse(sFreq)) <= 0L)
                 {
-                    throw OMErrors.OMcreate(6, this, "add_device_int");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device_int");
                 }
             }
             else if (sDType.CompareTo("connector") == 0 || sDType.CompareTo("broadcast_connector") == 0)
             {
                 if (sServiceRtn == "" || sAdminRtn == "" || sCbkEnc == "")
                 {
-                    throw OMErrors.OMcreate(7, this, "add_device_int");
+                    throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device_int");
                 }
             }
             else
             {
                 if (sDType.CompareTo("io") != 0)
                 {
-                    throw OMErrors.OMcreate(6, this, "add_device_int");
+                    throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device_int");
                 }
                 sDIODevType = this.getParam(oReadNM, OMFieldIds.MNM_IO_TYPE);
                 if (sDIODevType.CompareTo("client") != 0 && sDIODevType.CompareTo("broadcast_client") != 0)
@@ -72,27 +72,27 @@ namespace com.prideren.omne.pages
                         {
                             if (sCbkEnc == "" && (sFinOpenRtn != "" || sStartCloseRtn != ""))
                             {
-                                throw OMErrors.OMcreate(7, this, "add_device_int");
+                                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device_int");
                             }
                         }
                     }
                     else if (sServiceRtn == "" || sCbkEnc == "")
                     {
-                        throw OMErrors.OMcreate(7, this, "add_device_int");
+                        throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device_int");
                     }
                 }
                 else
                 {
                     if (sCbkEnc == "" || sServiceRtn == "")
                     {
-                        throw OMErrors.OMcreate(7, this, "add_device_int");
+                        throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device_int");
                     }
                     if (oReadNM.OMgetFieldCount(OMFieldIds.MNM_DEVICE_RECOVER_FREQUENCY) > 0)
                     {
                         sFreq = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_RECOVER_FREQUENCY);
                         if ((num = long.Parse(sFreq)) <= 0L)
                         {
-                            throw OMErrors.OMcreate(6, this, "add_device_int");
+                            throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device_int");
                         }
                     }
                 }
@@ -131,14 +131,14 @@ namespace com.prideren.omne.pages
                 {
                     if (sDIODevType.CompareTo("broadcast_output_file") != 0)
                     {
-                        throw OMErrors.OMcreate(6, this, "add_device_int");
+                        throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device_int");
                     }
                     oVerse.OMaddBroadcastOutputFile(sDeviceName, sPhyDevice, sRelDevice, sCbkEnc, sFinOpenRtn, sStartCloseRtn);
                 }
             }
             else
             {
-                throw OMErrors.OMcreate(6, this, "add_device_int");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_device_int");
             }
         }
     }

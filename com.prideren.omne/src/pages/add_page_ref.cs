@@ -36,7 +36,7 @@ namespace com.prideren.omne.pages
             }
             else
             {
-                throw OMErrors.OMcreate(6, this, "add_page_ref");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_page_ref");
             }
             try
             {
@@ -45,7 +45,7 @@ namespace com.prideren.omne.pages
             }
             catch (OMException exception)
             {
-                if (exception.OMgetLastError() != 6)
+                if (exception.OMgetLastError() != OMErrors.BAD_INPUT_ERROR)
                 {
                     throw exception;
                 }

@@ -21,7 +21,7 @@ namespace com.prideren.omne.pages
             }
             catch (InvalidCastException)
             {
-                throw OMErrors.OMcreate(6, this, "add_page_tbl");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "add_page_tbl");
             }
             oLexedEnc.OMaddPageTbl(tblName);
         }

@@ -26,21 +26,21 @@ namespace com.prideren.omne.pages
             }
             catch (FormatException)
             {
-                throw OMErrors.OMcreate(6, this, "change_timer_frequency");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "change_timer_frequency");
             }
             if (num <= 0L)
             {
-                throw OMErrors.OMcreate(6, this, "change_timer_frequency");
+                throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "change_timer_frequency");
             }
             if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 1, false)) == null)
             {
-                throw OMErrors.OMcreate(7, this, "change_timer_frequency");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "change_timer_frequency");
             }
             info2 = (OMTimerDeviceInfo) info;
             info2.OMsetFrequency(num);
             if (info2.OMgetState() == OMStatus.DEVICE_CLOSED)
             {
-                throw OMErrors.OMcreate(11, this, "change_timer_frequency");
+                throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "change_timer_frequency");
             }
             if ((device = (OMTimerDevice) info2.OMgetDevice()) != null)
             {

@@ -17,7 +17,7 @@ namespace com.prideren.omne.pages
             sDeviceName = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_NAME);
             if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
             {
-                throw OMErrors.OMcreate(7, this, "close_device");
+                throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "close_device");
             }
             int num = info.OMgetType();
             switch (num)

@@ -112,7 +112,7 @@ namespace com.prideren.omne.pages
 							break;
 						
 						default: 
-							throw OMErrors.OMcreate(7, this, "display_device_meters");
+							throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_device_meters");
 						
 					}
 					

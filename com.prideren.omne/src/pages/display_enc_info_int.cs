@@ -35,7 +35,7 @@ namespace com.prideren.omne.pages
 				//Get the encyclopaedia by name.
 				if ((enc = oVerse.OMgetEnc(val)) == null)
 				{
-					throw OMErrors.OMcreate(7, this, "display_enc_info_int");
+					throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_enc_info_int");
 				}
 				
 				bFound = true;

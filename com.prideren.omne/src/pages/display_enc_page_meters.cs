@@ -37,7 +37,7 @@ namespace com.prideren.omne.pages
 				//Get the encyclopaedia by name.
 				if ((enc = oVerse.OMgetEnc(val)) == null)
 				{
-					throw OMErrors.OMcreate(7, this, "display_enc_page_meters");
+					throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_enc_page_meters");
 				}
 				
 				bFound = true;

@@ -34,7 +34,7 @@ namespace com.prideren.omne.pages
 				//Dump the requested environment variable.
 				if ((envVal = OMMisc.OMgetEnv(envVar)) == null)
 				{
-					throw OMErrors.OMcreate(7, this, "display_env");
+					throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_env");
 				}
 				msg.Append(envVar + " " + envVal + "\n");
 				

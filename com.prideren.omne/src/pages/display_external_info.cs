@@ -113,7 +113,7 @@ namespace com.prideren.omne.pages
 							break;
 						
 						default: 
-							throw OMErrors.OMcreate(7, this, "display_external_info");
+							throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_external_info");
 						
 					}
 					

@@ -114,7 +114,7 @@ namespace com.prideren.omne.pages
 							break;
 						
 						default: 
-							throw OMErrors.OMcreate(7, this, "display_io_info");
+							throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "display_io_info");
 						
 					}
 					

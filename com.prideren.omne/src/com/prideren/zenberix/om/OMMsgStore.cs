@@ -69,7 +69,7 @@ namespace com.prideren.zenberix.om
 		{
 			if (sName == null || sName.Length == 0)
 			{
-				throw OMErrors.OMcreate(11, this, "OMMsgStore");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMMsgStore");
 			}
 			
 			if (sDir != null && sDir.Length > 0)
@@ -88,7 +88,7 @@ namespace com.prideren.zenberix.om
 					case OMisam.READ: 
 						if (bRecreate)
 						{
-							throw OMErrors.OMcreate(6, this, "OMMsgStore");
+							throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMMsgStore");
 						}
 						PRI_oData = new FileStream(PRI_oFile.FullName, FileMode.OpenOrCreate, FileAccess.Read);
 						break;
@@ -101,20 +101,20 @@ namespace com.prideren.zenberix.om
 					
 					
 					default: 
-						throw OMErrors.OMcreate(6, this, "OMMsgStore");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMMsgStore");
 					}
 			}
 			catch (System.ArgumentException)
 			{
-				throw OMErrors.OMcreate(6, this, "OMMsgStore");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMMsgStore");
 			}
 			catch (System.IO.FileNotFoundException)
 			{
-				throw OMErrors.OMcreate(11, this, "OMMsgStore");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMMsgStore");
 			}
 			catch (System.Security.SecurityException)
 			{
-				throw OMErrors.OMcreate(1003, this, "OMMsgStore");
+				throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMMsgStore");
 			}
 			
 			
@@ -143,7 +143,7 @@ namespace com.prideren.zenberix.om
 					{
 						// ignoring
 					}
-					throw OMErrors.OMappend(e, 1004, this, "OMMsgStore");
+					throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this, "OMMsgStore");
 				}
 			}
 			else
@@ -162,7 +162,7 @@ namespace com.prideren.zenberix.om
 						{
 							// ignoring
 						}
-						throw OMErrors.OMcreate(11, this, "OMMsgStore");
+						throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMMsgStore");
 					}
 				}
 				catch (OMException e)
@@ -175,7 +175,7 @@ namespace com.prideren.zenberix.om
 					{
 						// ignoring
 					}
-					throw OMErrors.OMappend(e, 1004, this, "OMMsgStore");
+					throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this, "OMMsgStore");
 				}
 			}
 		}
@@ -191,7 +191,7 @@ namespace com.prideren.zenberix.om
 						break;
 					
 					default: 
-						throw OMErrors.OMcreate(6, this, "OMreset");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMreset");
 					}
 				
 				string sDir = PRI_oFile.DirectoryName;
@@ -205,7 +205,7 @@ namespace com.prideren.zenberix.om
 					}
 					catch (System.IO.IOException)
 					{
-						throw OMErrors.OMcreate(1001, this, "OMreset");
+						throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMreset");
 					}
 				}
 				try
@@ -217,7 +217,7 @@ namespace com.prideren.zenberix.om
 				}
 				catch (System.Security.SecurityException)
 				{
-					throw OMErrors.OMcreate(1003, this, "OMreset");
+					throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMreset");
 				}
 				
 				PRI_oFile = new FileInfo(sDir + "\\" + sName);
@@ -227,15 +227,15 @@ namespace com.prideren.zenberix.om
 				}
 				catch (System.ArgumentException)
 				{
-					throw OMErrors.OMcreate(6, this, "OMreset");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMreset");
 				}
 				catch (System.IO.FileNotFoundException)
 				{
-					throw OMErrors.OMcreate(11, this, "OMreset");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMreset");
 				}
 				catch (System.Security.SecurityException)
 				{
-					throw OMErrors.OMcreate(1003, this, "OMreset");
+					throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMreset");
 				}
 				
 				try
@@ -256,7 +256,7 @@ namespace com.prideren.zenberix.om
 					{
 						// ignoring
 					}
-					throw OMErrors.OMappend(e, 1004, this, "OMreset");
+					throw OMErrors.OMappend(e, OMErrors.CREATE_ERROR, this, "OMreset");
 				}
 				PRI_oMeters.OMreset();
 			}
@@ -274,7 +274,7 @@ namespace com.prideren.zenberix.om
 						break;
 					
 					default: 
-						throw OMErrors.OMcreate(6, this, "OMdelete");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdelete");
 					}
 				
 				if (PRI_oData != null)
@@ -285,7 +285,7 @@ namespace com.prideren.zenberix.om
 					}
 					catch (System.IO.IOException)
 					{
-						throw OMErrors.OMcreate(1001, this, "OMdelete");
+						throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMdelete");
 					}
 				}
 				try
@@ -297,7 +297,7 @@ namespace com.prideren.zenberix.om
 				}
 				catch (System.Security.SecurityException)
 				{
-					throw OMErrors.OMcreate(1003, this, "OMdelete");
+					throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMdelete");
 				}
 				PRI_oIndex.OMdelete();
 				PRI_oIndex = null;
@@ -317,7 +317,7 @@ namespace com.prideren.zenberix.om
 					}
 					catch (System.IO.IOException)
 					{
-						throw OMErrors.OMcreate(1001, this, "OMdelete");
+						throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMdelete");
 					}
 				}
 				PRI_oIndex.OMclose();
@@ -332,7 +332,7 @@ namespace com.prideren.zenberix.om
 			{
 				if (PRI_oData == null)
 				{
-					throw OMErrors.OMcreate(11, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMrename");
 				}
 				
 				switch (PRI_iType)
@@ -343,12 +343,12 @@ namespace com.prideren.zenberix.om
 						break;
 					
 					default: 
-						throw OMErrors.OMcreate(6, this, "OMrename");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrename");
 					}
 				
 				if (sName == null || sName.Length == 0)
 				{
-					throw OMErrors.OMcreate(11, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMrename");
 				}
 				
 				System.String sNewName;
@@ -357,7 +357,7 @@ namespace com.prideren.zenberix.om
 				{
 					if (File.Exists(sName + DATA_SUFFIX))
 					{
-						throw OMErrors.OMcreate(8, this, "OMrename");
+						throw OMErrors.OMcreate(OMErrors.ALREADY_EXISTS_ERROR, this, "OMrename");
 					}
 					
 					sNewName = PRI_oFile.DirectoryName + "\\" + sName + DATA_SUFFIX;
@@ -370,7 +370,7 @@ namespace com.prideren.zenberix.om
 				}
 				catch (System.Security.SecurityException)
 				{
-					throw OMErrors.OMcreate(1003, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.SECURITY_ERROR, this, "OMrename");
 				}
 				catch (System.IO.IOException)
 				{
@@ -385,15 +385,15 @@ namespace com.prideren.zenberix.om
 							// ignoring
 						}
 					}
-					throw OMErrors.OMcreate(1001, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMrename");
 				}
 				catch (System.UnauthorizedAccessException)
 				{
-					throw OMErrors.OMcreate(6, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrename");
 				}
 				catch (System.NotSupportedException)
 				{
-					throw OMErrors.OMcreate(6, this, "OMrename");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrename");
 				}
 				
 				PRI_oIndex.OMrename(sName + INDEX_SUFFIX);
@@ -406,7 +406,7 @@ namespace com.prideren.zenberix.om
 			{
 				if (PRI_oData == null)
 				{
-					throw OMErrors.OMcreate(11, this, "OMrecreateIndex");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMrecreateIndex");
 				}
 				
 				switch (PRI_iType)
@@ -417,7 +417,7 @@ namespace com.prideren.zenberix.om
 						break;
 					
 					default: 
-						throw OMErrors.OMcreate(6, this, "OMrecreateIndex");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrecreateIndex");
 					}
 				
 				if (PRI_oIndex != null)
@@ -437,7 +437,7 @@ namespace com.prideren.zenberix.om
 				}
 				catch (System.IO.IOException)
 				{
-					throw OMErrors.OMcreate(1001, this, "OMrecreateIndex");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMrecreateIndex");
 				}
 				
 				long lCurPtr = 0;
@@ -455,17 +455,17 @@ namespace com.prideren.zenberix.om
 				}
 				catch (System.IO.EndOfStreamException)
 				{
-					throw OMErrors.OMcreate(1, this, "OMrecreateIndex");
+					throw OMErrors.OMcreate(OMErrors.OS_ERROR, this, "OMrecreateIndex");
 				}
 				catch (System.IO.IOException)
 				{
-					throw OMErrors.OMcreate(1001, this, "OMrecreateIndex");
+					throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMrecreateIndex");
 				}
 				while (lCurLeft > 0)
 				{
 					if (lCurLeft < HDR_LEN)
 					{
-						throw OMErrors.OMcreate(6, this, "OMrecreateIndex");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrecreateIndex");
 					}
 					try
 					{
@@ -473,11 +473,11 @@ namespace com.prideren.zenberix.om
 					}
 					catch (System.IO.EndOfStreamException)
 					{
-						throw OMErrors.OMcreate(6, this, "OMrecreateIndex");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrecreateIndex");
 					}
 					catch (System.IO.IOException)
 					{
-						throw OMErrors.OMcreate(1001, this, "OMrecreateIndex");
+						throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMrecreateIndex");
 					}
 					lDataSize   = OMMisc.OMconvertBytesToUInt(ayHdr, HDR_SIZE_OFF);
 					lRec        = OMMisc.OMconvertBytesToUInt(ayHdr, HDR_NUM_OFF);
@@ -486,7 +486,7 @@ namespace com.prideren.zenberix.om
 					lNextPtr = HDR_LEN + lDataSize + TRAILER_LEN;
 					if (lNextPtr > lCurLeft)
 					{
-						throw OMErrors.OMcreate(6, this, "OMrecreateIndex");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrecreateIndex");
 					}
 					
 					if (iFlag == VALID)
@@ -499,7 +499,7 @@ namespace com.prideren.zenberix.om
 					}
 					else if (iFlag != INVALID)
 					{
-						throw OMErrors.OMcreate(6, this, "OMrecreateIndex");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrecreateIndex");
 					}
 					
 					try
@@ -508,7 +508,7 @@ namespace com.prideren.zenberix.om
 					}
 					catch (System.IO.IOException)
 					{
-						throw OMErrors.OMcreate(1001, this, "OMrecreateIndex");
+						throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "OMrecreateIndex");
 					}
 					lCurPtr += lNextPtr;
 					lCurLeft = lDataLen - lCurPtr;
@@ -532,7 +532,7 @@ namespace com.prideren.zenberix.om
 				
 				if (PRI_oData == null)
 				{
-					throw OMErrors.OMcreate(11, this, "OMrecreateData");
+					throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMrecreateData");
 				}
 				
 				switch (PRI_iType)
@@ -543,7 +543,7 @@ namespace com.prideren.zenberix.om
 						break;
 					
 					default: 
-						throw OMErrors.OMcreate(6, this, "OMrecreateData");
+						throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMrecreateData");
 					}
 				
 				try
@@ -581,12 +581,12 @@ namespace com.prideren.zenberix.om
 				catch (OMException e)
 				{
 					bFail = true;
-					oFail = OMErrors.OMappend(e, 1011, this, "OMrecreateData");
+					oFail = OMErrors.OMappend(e, OMErrors.UNSPECIFIED_ERROR, this, "OMrecreateData");
 				}
 				catch (System.Exception)
 				{
 					bFail = true;
-					oFail = OMErrors.OMcreate(1011, this, "OMrecreateData");
+					oFail = OMErrors.OMcreate(OMErrors.UNSPECIFIED_ERROR, this, "OMrecreateData");
 				}
 				finally
 				{
@@ -633,7 +633,7 @@ namespace com.prideren.zenberix.om
 					break;
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMgetRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetRec");
 				}
 			
 			PRI_oResBuf.OMreset();
@@ -652,12 +652,12 @@ namespace com.prideren.zenberix.om
 					break;
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMgetRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetRec");
 				}
 			
 			if (oBuffer == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMgetRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMgetRec");
 			}
 			
 			getRec(lRec, oBuffer);
@@ -669,14 +669,14 @@ namespace com.prideren.zenberix.om
 			{
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMputRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMputRec");
 				
 				
 				case OMisam.CREATE: 
 				case OMisam.WRITE: 
 					if (oBuffer == null)
 					{
-						throw OMErrors.OMcreate(11, this, "OMputRec");
+						throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMputRec");
 					}
 					putRec(lRec, oBuffer);
 					break;
@@ -687,7 +687,7 @@ namespace com.prideren.zenberix.om
 		{
 			if (PRI_oData == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMdelRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMdelRec");
 			}
 			
 			switch (PRI_iType)
@@ -698,12 +698,12 @@ namespace com.prideren.zenberix.om
 					break;
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMdelRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdelRec");
 				}
 			
 			if (lRec < 0)
 			{
-				throw OMErrors.OMcreate(6, this, "OMdelRec");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMdelRec");
 			}
 			
 			if (!readIndex(lRec))
@@ -733,7 +733,7 @@ namespace com.prideren.zenberix.om
 					break;
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMgetFirstRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetFirstRec");
 				}
 			
 			PRI_oResBuf.OMreset();
@@ -758,12 +758,12 @@ namespace com.prideren.zenberix.om
 					break;
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMgetFirstRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetFirstRec");
 				}
 			
 			if (oBuffer == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMgetFirstRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMgetFirstRec");
 			}
 			
 			PRI_lCurRec = PRE_INDEX;
@@ -787,7 +787,7 @@ namespace com.prideren.zenberix.om
 					break;
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMgetNextRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetNextRec");
 				}
 			
 			PRI_oResBuf.OMreset();
@@ -811,12 +811,12 @@ namespace com.prideren.zenberix.om
 					break;
 				
 				default: 
-					throw OMErrors.OMcreate(6, this, "OMgetNextRec");
+					throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "OMgetNextRec");
 				}
 			
 			if (oBuffer == null)
 			{
-				throw OMErrors.OMcreate(11, this, "OMgetNextRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "OMgetNextRec");
 			}
 			
 			if (getNextRec(oBuffer))
@@ -843,12 +843,12 @@ namespace com.prideren.zenberix.om
 		{
 			if (PRI_oData == null)
 			{
-				throw OMErrors.OMcreate(11, this, "getRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getRec");
 			}
 			
 			if (lRec < 0)
 			{
-				throw OMErrors.OMcreate(6, this, "getRec");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "getRec");
 			}
 			
 			if (!readIndex(lRec))
@@ -868,7 +868,7 @@ namespace com.prideren.zenberix.om
 		{
 			if (PRI_oData == null)
 			{
-				throw OMErrors.OMcreate(11, this, "putRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "putRec");
 			}
 			
 			if (readIndex(lRec))
@@ -893,7 +893,7 @@ namespace com.prideren.zenberix.om
 			}
 			catch (System.IO.IOException)
 			{
-				throw OMErrors.OMcreate(1001, this, "putRec");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "putRec");
 			}
 			PRI_lIxSize     = oBuf.OMgetCurLen();
 			PRI_bIxValid    = VALID;
@@ -910,7 +910,7 @@ namespace com.prideren.zenberix.om
 			}
 			catch (OMException e)
 			{
-				if (e.OMgetLastError() == 7)
+				if (e.OMgetLastError() == OMErrors.NO_DATA_ERROR)
 				{
 					return false;
 				}
@@ -932,12 +932,12 @@ namespace com.prideren.zenberix.om
 			
 			if (PRI_bIxValid != VALID)
 			{
-				throw OMErrors.OMcreate(6, this, "readIndex");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "readIndex");
 			}
 			
 			if (PRI_lIxOffSet < 0 || PRI_lIxSize <= 0)
 			{
-				throw OMErrors.OMcreate(6, this, "readIndex");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "readIndex");
 			}
 			
 			return true;
@@ -962,7 +962,7 @@ namespace com.prideren.zenberix.om
 			}
 			catch (System.IO.IOException)
 			{
-				throw OMErrors.OMcreate(1001, this, "readData");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "readData");
 			}
 			PRI_oDataBuf.OMsetCurLen(dataLen);
 			PRI_ayData = PRI_oDataBuf.OMgetData();
@@ -977,12 +977,12 @@ namespace com.prideren.zenberix.om
 			
 			if (PRI_bHdrValid != VALID)
 			{
-				throw OMErrors.OMcreate(6, this, "readData");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "readData");
 			}
 			
 			if (PRI_lHdrNum != lRec || PRI_lHdrSize != PRI_lIxSize)
 			{
-				throw OMErrors.OMcreate(6, this, "readData");
+				throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "readData");
 			}
 			
 			return true;
@@ -1012,7 +1012,7 @@ namespace com.prideren.zenberix.om
 			}
 			catch (System.IO.IOException)
 			{
-				throw OMErrors.OMcreate(1001, this, "writeHdr");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "writeHdr");
 			}
 		}
 		
@@ -1039,7 +1039,7 @@ namespace com.prideren.zenberix.om
 			}
 			catch (System.IO.IOException)
 			{
-				throw OMErrors.OMcreate(1001, this, "writeData");
+				throw OMErrors.OMcreate(OMErrors.IO_ERROR, this, "writeData");
 			}
 		}
 		
@@ -1047,7 +1047,7 @@ namespace com.prideren.zenberix.om
 		{
 			if (PRI_oData == null)
 			{
-				throw OMErrors.OMcreate(11, this, "getNextRec");
+				throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getNextRec");
 			}
 			
 			while (PRI_lCurRec < PRI_oIndex.OMgetNumRecs())
@@ -1064,7 +1064,7 @@ namespace com.prideren.zenberix.om
 			
 			if (!readData(PRI_lCurRec))
 			{
-				throw OMErrors.OMcreate(7, this, "getNextRec");
+				throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "getNextRec");
 			}
 			oBuf.OMappend(PRI_ayData, (int) PRI_lIxSize, HDR_LEN);
 			PRI_oMeters.OMincFetches();
