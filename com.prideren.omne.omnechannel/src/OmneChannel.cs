@@ -114,8 +114,8 @@ namespace com.prideren.omne.omnechannel
                         throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getDeviceMeters");
 
                     oDv = PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
-                                                        8,
-                                                        2,
+                                                        OMTags.DEV_STATE_IN_ANY_STATE,
+                                                        OMTags.DEV_IO,
                                                         false);
                    oRes = oDv.OMgetDeviceMeters();
                 }
@@ -136,8 +136,8 @@ namespace com.prideren.omne.omnechannel
                         throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getStreamMeters");
     
                     oInDv = (OMIODeviceInfo) PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
-                                                                           8,
-                                                                           2,
+                                                                           OMTags.DEV_STATE_IN_ANY_STATE,
+                                                                           OMTags.DEV_IO,
                                                                            false);
                     oRes = oInDv.OMgetStreamMeters();
                 }
@@ -156,8 +156,8 @@ namespace com.prideren.omne.omnechannel
                     throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getPendingOutput");
     
                 oInDv = (OMIODeviceInfo) PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
-                                                                       8,
-                                                                       2,
+                                                                       OMTags.DEV_STATE_IN_ANY_STATE,
+                                                                       OMTags.DEV_IO,
                                                                        false);
 
                 iRes = oInDv.OMgetIODevice().OMgetOutputBuffer().OMgetCurLen();
@@ -176,8 +176,8 @@ namespace com.prideren.omne.omnechannel
                     throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getPendingInput");
     
                 oInDv = (OMIODeviceInfo) PRO_oVerse.OMgetDeviceInState(PRO_sCurTransport,
-                                                                       8,
-                                                                       2,
+                                                                       OMTags.DEV_STATE_IN_ANY_STATE,
+                                                                       OMTags.DEV_IO,
                                                                        false);
     
                 iRes = oInDv.OMgetIODevice().OMgetInputBuffer().OMgetCurLen();
@@ -1390,14 +1390,14 @@ namespace com.prideren.omne.omnechannel
                         PRO_sCurPhysDv = null;
             
                         if (bRecover) {
-                            oDev = PRO_oVerse.OMgetDeviceInState(sTp, 8,
-                                                       2,
+                            oDev = PRO_oVerse.OMgetDeviceInState(sTp, OMTags.DEV_STATE_IN_ANY_STATE,
+                                                       OMTags.DEV_IO,
                                                         false);
                             if (oDev == null)
                                 throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this,
                                                     "open");
                 
-                            if (oDev.OMgetState() == 2) {
+                            if (oDev.OMgetState() == OMTags.DEV_STATE_CLOSED) {
                                 PRO_sRecoveryTimer = sTp + ":recover";
                                 oDev.OMsetRecoveryFlag();
                                 PRO_oVerse.OMpostNotify(sTp);
@@ -1478,8 +1478,8 @@ namespace com.prideren.omne.omnechannel
             }
     
             OMDeviceInfo oDv = PRO_oVerse.OMgetDeviceInState(sTimer,
-                                                             8,
-                                                             1,
+                                                             OMTags.DEV_STATE_IN_ANY_STATE,
+                                                             OMTags.DEV_TIMER,
                                                              false);
             if (oDv == null)
                 return;
@@ -1961,8 +1961,8 @@ namespace com.prideren.omne.omnechannel
                 throw OMErrors.OMcreate(OMErrors.NO_HANDLE_ERROR, this, "getQueueMeters");
     
             OMDeviceInfo temp = PRO_oVerse.OMgetDeviceInState(PRO_sQueue,
-                                                              8,
-                                                              4,
+                                                              OMTags.DEV_STATE_IN_ANY_STATE,
+                                                              OMTags.DEV_QUEUE,
                                                               false);
             return ((OMQueueDeviceInfo) temp).OMgetQueueMeters();
         }

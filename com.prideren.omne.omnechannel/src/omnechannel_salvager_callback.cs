@@ -12,8 +12,8 @@ public class omnechannel_salvager_callback: OMStdTimerCB{
 		 PRI_bFirstPass = true;
 	}
 	public override void  OMcall( string sDeviceName , Object oContext) {
-		 OMDeviceInfo oMyDevInfo  =  this.PRO_oVerse.OMgetDeviceInState(sDeviceName, 8, 1, false) ;
-		 OMDeviceInfo oMyParent  =  this.PRO_oVerse.OMgetDeviceInState(oMyDevInfo.OMgetRelatedDevice(), 8, 2, false) ;
+		 OMDeviceInfo oMyDevInfo  =  this.PRO_oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TIMER, false) ;
+		 OMDeviceInfo oMyParent  =  this.PRO_oVerse.OMgetDeviceInState(oMyDevInfo.OMgetRelatedDevice(), OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_IO, false) ;
 		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		// RECOVERY PIECE
 		 if(oChannel.PRO_bExtinguish )
@@ -124,7 +124,7 @@ public class omnechannel_salvager_callback: OMStdTimerCB{
 		}
 	}
 	private  bool isOpen( string sDevice) {
-		 OMDeviceInfo oData  =  this.PRO_oVerse.OMgetDeviceInState(sDevice, 5, 2, false) ;
+		 OMDeviceInfo oData  =  this.PRO_oVerse.OMgetDeviceInState(sDevice, OMTags.DEV_STATE_OPEN, OMTags.DEV_IO, false) ;
 		if(oData != null ) {
 			return true;
 		}

@@ -380,7 +380,7 @@ namespace com.prideren.omne.om
             
             // get the device and verify it
             OMIODeviceInfo oDevice = (OMIODeviceInfo)oVerse.OMgetDeviceInState(sDevice,
-                                     8, 2, false);
+                                     OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_IO, false);
             
             if (oDevice == null)
             {

@@ -200,7 +200,7 @@ namespace com.prideren.omne.pages
                 }
                 oVerse.OMaddExt(sDeviceName, sRelDevice, encName, sFinOpenRtn, sStartCloseRtn, sFreq, sReConnFreq, null);
             }
-            if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
+            if ((info = oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false)) == null)
             {
                 throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "add_device");
             }

@@ -32,7 +32,7 @@ namespace com.prideren.omne.pages
             {
                 throw OMErrors.OMcreate(OMErrors.BAD_INPUT_ERROR, this, "change_timer_frequency");
             }
-            if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 1, false)) == null)
+            if ((info = oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TIMER, false)) == null)
             {
                 throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "change_timer_frequency");
             }

@@ -15,7 +15,7 @@ namespace com.prideren.omne.pages
             OMDeviceInfo info = null;
             OMIODeviceInfo info2 = null;
             sDeviceName = this.getParam(oReadNM, OMFieldIds.MNM_DEVICE_NAME);
-            if ((info = oVerse.OMgetDeviceInState(sDeviceName, 8, 6, false)) == null)
+            if ((info = oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false)) == null)
             {
                 throw OMErrors.OMcreate(OMErrors.NO_DATA_ERROR, this, "close_device");
             }

@@ -36,7 +36,7 @@ public class delete_request : com.prideren.omne.om.OMPage {
         sRequest = getParam( oReadNM, 0, 1);
         sKey = getParam( oReadNM, OMFields.MNM_REQUEST_KEY);
 
-        oInfo = oVerse.OMgetDeviceInState( sDevName, 8, 6, false);
+        oInfo = oVerse.OMgetDeviceInState( sDevName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false);
         if (null == oInfo) {
             throw OMErrors.OMcreate( OMErrors.OM_ERR_NO_DEVICE, this, "delete_request" );
             }

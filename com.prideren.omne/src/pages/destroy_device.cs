@@ -20,8 +20,8 @@ public class destroy_device : com.prideren.omne.om.OMPage {
 
 
         oInfo = oVerse.OMgetDeviceInState( sDevName, 
-            8, 
-            6, false);
+            OMTags.DEV_STATE_IN_ANY_STATE, 
+            OMTags.DEV_TYPE_IN_ANY_TYPE, false);
         if (null == oInfo) {
             throw OMErrors.OMcreate( OMErrors.OM_ERR_NO_DEVICE, this, "destroy_device" );
             }

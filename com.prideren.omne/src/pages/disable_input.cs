@@ -17,8 +17,8 @@ public class disable_input : com.prideren.omne.om.OMPage {
         OMDeviceInfo oInfo;
 
         sDevName = getParam( oReadNM, OMFields.MNM_DEVICE_NAME );
-        oInfo = oVerse.OMgetDeviceInState( sDevName, 8, 
-            6, false);
+        oInfo = oVerse.OMgetDeviceInState( sDevName, OMTags.DEV_STATE_IN_ANY_STATE, 
+            OMTags.DEV_TYPE_IN_ANY_TYPE, false);
         if (null == oInfo) {
             throw OMErrors.OMcreate( OMErrors.OM_ERR_NO_DEVICE, this, "enable_input");
             }

@@ -22,7 +22,7 @@ namespace com.prideren.omne.pages
 			// Retrieve and verify the device name in the incoming message 
 			sDeviceName = getParam(oReadNM, DI_DEVICE_NAME);
 			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, 
-			8, 6, false)) == null)
+			OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false)) == null)
 			{
 				throw OMErrors.OMcreate(OM_ERR_DV_NOT_IN_LIST, this, 
 				"open_device");

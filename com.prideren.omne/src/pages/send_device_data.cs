@@ -25,8 +25,8 @@ namespace com.prideren.omne.pages
 			sData = getParam(oReadNM, DI_MSG);
 
 			// Get the device
-			if(oVerse.OMgetDeviceInState(sDeviceName, 5,
-			2, false) == null)
+			if(oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_OPEN,
+			OMTags.DEV_IO, false) == null)
 			{
 				throw OMErrors.OMcreate(OM_ERR_PQ_NOT_ACTIVE,
 				this, "send_device_data");
