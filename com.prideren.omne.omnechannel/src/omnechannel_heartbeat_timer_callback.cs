@@ -17,7 +17,7 @@ public class omnechannel_heartbeat_timer_callback: OMStdTimerCB{
 		 DateTime oCurTime = DateTime.Now;
 		 TimeSpan oSpan = oCurTime.Subtract(oChannel.PRO_oLastMsgRcpt );
 		 long lMilliSpan = (long) oSpan.TotalMilliseconds;
-		 long lMilliSendPeriod  =  oChannel.PRO_lHeartBeatInterval  /  2;
+		 long lMilliSendPeriod  =  oChannel.PRO_lHeartBeatInterval  /  OmneChannel.HEARTBEAT_INTERVAL_SEGMENTS;
 		 // Typically takes some time for message to get to other side
 		 // use const to make it practical...
 		if(lMilliSendPeriod  ==  0) {

@@ -452,7 +452,7 @@ namespace com.prideren.omne.ose
         /// </summary>
         public virtual void registerSrvc(string sSrvc)
         {
-            registerSrvc(sSrvc, sSrvc, DEFAULT_HELP, 1);
+            registerSrvc(sSrvc, sSrvc, DEFAULT_HELP, FORWARD_ALL);
         }
 
         /// <summary>

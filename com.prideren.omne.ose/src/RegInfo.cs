@@ -16,9 +16,9 @@ namespace com.prideren.omne.ose
 				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,"RegInfo");
 			}
 
-			if ((iRule != 1) && 
-				(iRule != 2) &&
-				(iRule != 3))
+			if ((iRule != OmneStreamEngine.FORWARD_ALL) && 
+				(iRule != OmneStreamEngine.FORWARD_ROUND_ROBIN) &&
+				(iRule != OmneStreamEngine.FORWARD_ALL_AND_CASCADE))
 			{
 				throw om.OMErrors.OMcreate(om.OMErrors.BAD_INPUT_ERROR,this,"RegInfo");
 			}

@@ -10,8 +10,8 @@ namespace com.prideren.omne.ose
 		
 		//reserved request fields
 		//and some request parser fields
-		internal static int MNM_RSVD_MIN = 32000;
-		internal static int MNM_RSVD_MAX = 32767;
+		internal static int MNM_RSVD_MIN = om.OMFieldIds.MNM_RSVD_MNM_MIN;
+		internal static int MNM_RSVD_MAX = om.OMFieldIds.MNM_RSVD_MNM_MAX;
 		
 		internal static int[] PRO_aiRsvd = new int[] {20005,
 													   20011,
