@@ -14,7 +14,7 @@ public class omnechannel_metrics_timer_callback: OMStdTimerCB{
 	public override void  OMcall( string sDeviceName , Object oContext) {
 		 OmneChannel oChannel  =  (OmneChannel) oContext ;
 		 DateTime oCurTick ;
-		 long lCurTickMillies;
+		 long lValue;
 		 double dElapsed ;
 		 double dRate ;
 		if(this.PRO_bFirstTime ) {
@@ -42,102 +42,102 @@ public class omnechannel_metrics_timer_callback: OMStdTimerCB{
 		oNmFmt.OMaddData(OMFieldIds.MNM_SECONDS_ELAPSED_SINCE_LAST_RESET, OMMisc.OMfmtDbl(dElapsed, 2));
 		 DateTime oOrig ;
 		oOrig=new DateTime(1970, 1, 1, 0, 0, 0);
-		lCurTickMillies = (long)(this.PRO_oLastTick.ToUniversalTime().Subtract(oOrig).TotalMilliseconds / 1000.0);
-		oMsg.OMaddData(OMFieldIds.MNM_RESET_TIME_SECS_SINCE_BOE, Convert.ToString(lCurTickMillies));
-		oNmFmt.OMaddData(OMFieldIds.MNM_RESET_TIME_SECS_SINCE_BOE, Convert.ToString(lCurTickMillies));
+		lValue = (long)(this.PRO_oLastTick.ToUniversalTime().Subtract(oOrig).TotalMilliseconds / 1000.0);
+		oMsg.OMaddData(OMFieldIds.MNM_RESET_TIME_SECS_SINCE_BOE, Convert.ToString(lValue));
+		oNmFmt.OMaddData(OMFieldIds.MNM_RESET_TIME_SECS_SINCE_BOE, Convert.ToString(lValue));
 		try {
-			lCurTickMillies = oChannel.getPendingInput();
+			lValue = oChannel.getPendingInput();
 		}
 		catch (OMException e) {
-			lCurTickMillies = 0L;
+			lValue = 0L;
 		}
-		oMsg.OMaddData(OMFieldIds.MNM_INPUT_BUFFER_BYTES_BEHIND, Convert.ToString(lCurTickMillies));
+		oMsg.OMaddData(OMFieldIds.MNM_INPUT_BUFFER_BYTES_BEHIND, Convert.ToString(lValue));
 		try {
-			lCurTickMillies = oChannel.getPendingOutput();
+			lValue = oChannel.getPendingOutput();
 		}
 		catch (OMException e) {
-			lCurTickMillies = 0L;
+			lValue = 0L;
 		}
-		oMsg.OMaddData(OMFieldIds.MNM_OUTPUT_BUFFER_BYTES_BEHIND, Convert.ToString(lCurTickMillies));
+		oMsg.OMaddData(OMFieldIds.MNM_OUTPUT_BUFFER_BYTES_BEHIND, Convert.ToString(lValue));
 		// l reads/sec
-		lCurTickMillies = oChannel.PRO_oMeters.OMgetLogicalReads() - this.PRO_oPrevMeters.OMgetLogicalReads();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_BUFFERS_RECEIVED, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.OMgetLogicalReads() - this.PRO_oPrevMeters.OMgetLogicalReads();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_BUFFERS_RECEIVED, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_BUFFERS_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// msgs/sec
-		lCurTickMillies = oChannel.PRO_oMeters.getMsgsRcvd() - this.PRO_oPrevMeters.getMsgsRcvd();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_MESSAGES_RECEIVED, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getMsgsRcvd() - this.PRO_oPrevMeters.getMsgsRcvd();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_MESSAGES_RECEIVED, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_MESSAGES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// bytes recvd /sec
-		lCurTickMillies = oChannel.PRO_oMeters.OMgetBytesRecv() - this.PRO_oPrevMeters.OMgetBytesRecv();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_BYTES_RECEIVED, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.OMgetBytesRecv() - this.PRO_oPrevMeters.OMgetBytesRecv();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_BYTES_RECEIVED, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_BYTES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rq recvd /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getRqsRcvd() - this.PRO_oPrevMeters.getRqsRcvd();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_REQUESTS_RECEIVED, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getRqsRcvd() - this.PRO_oPrevMeters.getRqsRcvd();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_REQUESTS_RECEIVED, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_REQUESTS_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// implicit rq recvd /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getImplicitRqsRcvd() - this.PRO_oPrevMeters.getImplicitRqsRcvd();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_RECEIVED, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getImplicitRqsRcvd() - this.PRO_oPrevMeters.getImplicitRqsRcvd();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_RECEIVED, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rp recvd /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getRpsRcvd() - this.PRO_oPrevMeters.getRpsRcvd();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_RESPONSES_RECEIVED, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getRpsRcvd() - this.PRO_oPrevMeters.getRpsRcvd();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_RESPONSES_RECEIVED, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_RESPONSES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// else recvd /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getElseRcvd() - this.PRO_oPrevMeters.getElseRcvd();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60108, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getElseRcvd() - this.PRO_oPrevMeters.getElseRcvd();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(60108, Convert.ToString(lValue));
 		oNmFmt.OMaddData(60208, OMMisc.OMfmtDbl(dRate, 2));
 		// empty rcvd /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getEmptyRcvd() - this.PRO_oPrevMeters.getEmptyRcvd();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_RECEIVED, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getEmptyRcvd() - this.PRO_oPrevMeters.getEmptyRcvd();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_RECEIVED, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_RECEIVED_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// l writes /sec
-		lCurTickMillies = oChannel.PRO_oMeters.OMgetLogicalWrites() - this.PRO_oPrevMeters.OMgetLogicalWrites();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_BUFFERS_SENT, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.OMgetLogicalWrites() - this.PRO_oPrevMeters.OMgetLogicalWrites();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_BUFFERS_SENT, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_BUFFERS_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// msgs sent /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getMsgsSent() - this.PRO_oPrevMeters.getMsgsSent();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_MESSAGES_SENT, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getMsgsSent() - this.PRO_oPrevMeters.getMsgsSent();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_MESSAGES_SENT, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_MESSAGES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// bytes sent /sec
-		lCurTickMillies = oChannel.PRO_oMeters.OMgetBytesSent() - this.PRO_oPrevMeters.OMgetBytesSent();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_BYTES_SENT, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.OMgetBytesSent() - this.PRO_oPrevMeters.OMgetBytesSent();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_BYTES_SENT, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_BYTES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rqs sent /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getRqsSent() - this.PRO_oPrevMeters.getRqsSent();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_REQUESTS_SENT, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getRqsSent() - this.PRO_oPrevMeters.getRqsSent();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_REQUESTS_SENT, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_REQUESTS_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// implicit rqs sent /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getImplicitRqsSent() - this.PRO_oPrevMeters.getImplicitRqsSent();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_SENT, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getImplicitRqsSent() - this.PRO_oPrevMeters.getImplicitRqsSent();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_SENT, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_IMPLICIT_REQUESTS_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// rps sent /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getRpsSent() - this.PRO_oPrevMeters.getRpsSent();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_RESPONSES_SENT, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getRpsSent() - this.PRO_oPrevMeters.getRpsSent();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_RESPONSES_SENT, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_RESPONSES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		// else sent /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getElseSent() - this.PRO_oPrevMeters.getElseSent();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(60316, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getElseSent() - this.PRO_oPrevMeters.getElseSent();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(60316, Convert.ToString(lValue));
 		oNmFmt.OMaddData(60414, OMMisc.OMfmtDbl(dRate, 2));
 		// empty sent /sec
-		lCurTickMillies = oChannel.PRO_oMeters.getEmptySent() - this.PRO_oPrevMeters.getEmptySent();
-		dRate = (double) lCurTickMillies / dElapsed;
-		oMsg.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_SENT, Convert.ToString(lCurTickMillies));
+		lValue = oChannel.PRO_oMeters.getEmptySent() - this.PRO_oPrevMeters.getEmptySent();
+		dRate = lValue / dElapsed;
+		oMsg.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_SENT, Convert.ToString(lValue));
 		oNmFmt.OMaddData(OMFieldIds.MNM_EMPTY_MESSAGES_SENT_PER_SEC, OMMisc.OMfmtDbl(dRate, 2));
 		OMMisc.OMlogNet(oMsg);
 		OMMisc.OMlogNet(oNmFmt);
