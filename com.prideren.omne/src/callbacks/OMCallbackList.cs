@@ -50,7 +50,7 @@ public class salvager_callback : OMStdTimerCB
 {
     public override void OMcall(String sDeviceName, Object oContext)
     {
-        String sClient = PRO_oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.TIMER_DEVICE, false).OMgetRelatedDevice();
+        String sClient = PRO_oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TIMER, false).OMgetRelatedDevice();
 
         try
         {
@@ -158,7 +158,7 @@ public class redirect_stream_callback : OMStdStreamCB
     /// </summary>
     protected internal virtual String related(String sDeviceName)
     {
-        return PRO_oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false).OMgetRelatedDevice();
+        return PRO_oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false).OMgetRelatedDevice();
     }
 }
 

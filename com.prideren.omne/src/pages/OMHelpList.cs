@@ -29,7 +29,7 @@ namespace com.prideren.omne.pages
 			{
 				sDeviceName = sCurDevice;
 			}
-			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false)) == null)
+			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false)) == null)
 			{
 				throw OMErrors.OMcreate(OM_ERR_DV_NOT_IN_LIST, this, GetType().Name);
 			}
@@ -131,7 +131,7 @@ namespace com.prideren.omne.pages
 		public override void OMrunPage(OMNEVerse oVerse, String sCurDevice,
 		OMNM oReadNM, OMMessage oWriteMsg, String sLang)
 		{
-			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(getParam(oReadNM, DI_DEVICE_NAME), OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false);
+			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(getParam(oReadNM, DI_DEVICE_NAME), OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false);
 
 			if (oDvInfo == null)
 			{
@@ -160,7 +160,7 @@ namespace com.prideren.omne.pages
 			OMStdCB		oStdCB = null;
 			OMNM		oSndNM = null;
 
-			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false)) == null)
+			if ((oDvInfo = oVerse.OMgetDeviceInState(sDeviceName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false)) == null)
 			{
 				throw OMErrors.OMcreate(OM_ERR_DV_NOT_IN_LIST, this, "unset_device_enc");
 			}
@@ -335,7 +335,7 @@ namespace com.prideren.omne.pages
 		OMNM oReadNM, OMMessage oWriteMsg, String sLang)
 		{
 			String sName = getParam(oReadNM, DI_DEVICE_NAME);
-			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(sName, OMStatus.DEVICE_STATE_ANY, OMDeviceInfo.ANY_DEVICE, false);
+			OMDeviceInfo oDvInfo = oVerse.OMgetDeviceInState(sName, OMTags.DEV_STATE_IN_ANY_STATE, OMTags.DEV_TYPE_IN_ANY_TYPE, false);
 
 			if (oDvInfo == null)
 			{
