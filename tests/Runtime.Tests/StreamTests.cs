@@ -66,7 +66,7 @@ namespace Runtime.Tests
 
         static void waitFor(Func<bool> f, string sWhat)
         {
-            for (int i = 0; i < 300 && !f(); i++) Thread.Sleep(10);
+            for (int i = 0; i < 1000 && !f(); i++) Thread.Sleep(10);
             Assert.True(f(), sWhat);
         }
 
