@@ -68,11 +68,13 @@ Partial Module modGeneral
 
                     Dim strArrayCash As String()
                     strArrayCash = Split(segAccount, "|")
+                    If UBound(strArrayCash) = 6 Then ReDim Preserve strArrayCash(7)
 
                     ' Column 13 holds the raw pipe-separated line, and field 0 is dropped. With
                     ' six fields, five are kept and two empty slots are added, so "0|A|B|C|D|E"
-                    ' becomes "A|B|C|D|E||". Fewer than six fields, or exactly seven, index past
-                    ' the array end, and the outer Catch stops the whole file.
+                    ' becomes "A|B|C|D|E||"; with seven, the evaluation method slot stays empty.
+                    ' Fewer than six fields index past the array end, and the outer Catch stops
+                    ' the whole file.
                     If UBound(strArrayCash) <= 5 Then
                         segAccount = strArrayCash(1) & "|" & strArrayCash(2) & "|" & strArrayCash(3) & "|" & strArrayCash(4) & "|" & strArrayCash(5) & "||"
                     Else
@@ -98,6 +100,7 @@ Partial Module modGeneral
 
                         Dim strArray As String()
                         strArray = Split(segAccount, "|")
+                        If UBound(strArray) = 6 Then ReDim Preserve strArray(7)
 
                         If (dv.Item(iCnt).Item(5) = "CASH") Then
                             If UBound(strArray) <= 5 Then
@@ -134,9 +137,11 @@ Partial Module modGeneral
                         Dim strArray As String()
                         strArray = Split(segAccount, "|")
 
-                        ' For CASH, the pending line is split again and rebuilt from its own
-                        ' fields 1 onward, rather than extended.
+                        ' For CASH, the pending line is rebuilt from this row's own fields 1
+                        ' onward, rather than extended.
                         If (segmentType = "CASH") Then
+                            strArray = Split(strTemp, "|")
+                            If UBound(strArray) = 6 Then ReDim Preserve strArray(7)
                             If UBound(strArray) <= 5 Then
                                 segAccount = strArray(1) & "|" & strArray(2) & "|" & strArray(3) & "|" & strArray(4) & "|" & strArray(5) & "||"
                             Else

@@ -117,13 +117,14 @@ Public Class FileUploadTests
             LoadScripMasters(oSession)
             Dim f = Validate(oSession, "ISIN Holding - Segmentwise", sId & ".txt", "header",
                              "1|" & sId & "|DP1|INE002A01018|100|CASH|1|0", "2|" & sId & "|DP1|INE002A01018|40|FO|1|0", "3|" & sId & "|DP1|INE999Z01011|5|CASH|1|0",
-                             "4|" & sId & "|DP1|INE009A01021|7|CASH|1|0")
-            Assert.Equal({sId & "|DP1|INE002A01018|100|CASH|1|0|||40|FO", sId & "|DP1|INE009A01021|7|CASH|1|0"}, f.lstValidationFine.Items.Cast(Of String)())
+                             "4|" & sId & "|DP1|INE009A01021|7|CASH|1|0", "5|" & sId & "|DP1|INE009A01021|9|CASH|1|0", "6|" & sId & "X|DP1|INE009A01021|3|CASH|1")
+            ' a second CASH row of an account and ISIN stands for the first; a row without evaluation method has it empty
+            Assert.Equal({sId & "|DP1|INE002A01018|100|CASH|1|0|||40|FO", sId & "|DP1|INE009A01021|9|CASH|1|0", sId & "X|DP1|INE009A01021|3|CASH|1|"}, f.lstValidationFine.Items.Cast(Of String)())
             Assert.Contains("ISIN does not match with any of the Contract files INE999Z01011", f.lstValidationError.Items.Cast(Of DataRowView)().Select(Function(o) CStr(o("ErrorDesp"))))
             Upload(f, Function() Sent("om_add_holdings_fu", "54001=" & sId).Length > 1)
             Assert.Single(Sent("om_add_holdings_fu", "54001=" & sId, "63001=bse_cm", "10100=500325", "63001=nse_cm", "10100=2885", "64044=100", "64300=40", "64030=CNC"))
             ' a BSE code found only in SCRIP.TXT, by the ISIN
-            Assert.Single(Sent("om_add_holdings_fu", "54001=" & sId, "63001=bse_cm", "10100=500209", "63001=nse_cm", "10100=1594", "64044=7"))
+            Assert.Single(Sent("om_add_holdings_fu", "54001=" & sId, "63001=bse_cm", "10100=500209", "63001=nse_cm", "10100=1594", "64044=9"))
             f.Close()
         End Using
     End Sub
