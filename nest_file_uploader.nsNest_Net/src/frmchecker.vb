@@ -57,6 +57,7 @@ n:              Next
             End With
 
         Catch exp As Exception
+            MsgBox(exp.Message)
         End Try
     End Sub
 
@@ -76,6 +77,7 @@ n:              Next
             End With
 
         Catch exp As Exception
+            MsgBox(exp.Message)
         End Try
     End Sub
 End Class

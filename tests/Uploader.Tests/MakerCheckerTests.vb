@@ -82,6 +82,12 @@ Public Class MakerCheckerTests
             Assert.Contains(oSession.Form.lstLogs.Items.Cast(Of String)(), Function(s) s.EndsWith("MAKER1,Client Information - Addition: Rejected"))
             Assert.False(f.btnUpload.Enabled)
             f.Close()
+            ' an answer that fails, here with no row chosen, is told to the checker
+            Dim iBoxes As Integer = oSession.Dialogs.Texts.Count
+            thefrmchecker.DataGridView1.CurrentCell = Nothing
+            thefrmchecker.Button1.PerformClick()
+            thefrmchecker.Button2.PerformClick()
+            Assert.Equal(iBoxes + 2, oSession.Dialogs.Texts.Count)
             thefrmchecker.Close()
         End Using
     End Sub
