@@ -409,9 +409,8 @@ Partial Module modGeneral
                             ElseIf strData(2) <> "BOTH" Then
                                 Dim iDisplay As Integer
                                 ' As in CheckDistributionData, this runs for non-DEFAULT rows
-                                ' whose exchange is not NSE, BSE or BOTH. DEFAULT rows get no
-                                ' segment check here. SegmentList must be sorted for this search
-                                ' too.
+                                ' whose exchange is not NSE, BSE or BOTH. DEFAULT rows get theirs
+                                ' below. SegmentList must be sorted for this search too.
                                 iDisplay = Array.BinarySearch(SegmentList, strData(2))
                                 If iDisplay < 0 Then
                                     theFileUploadForm.lstValidationError.Items.Add("Segemnt Enabled to be " & strSegmentList & " in Row " & iline)
@@ -419,6 +418,9 @@ Partial Module modGeneral
                                 End If
 
                             End If
+                        ElseIf strData(2) <> "BOTH" And Array.BinarySearch(SegmentList, strData(2)) < 0 Then
+                            theFileUploadForm.lstValidationError.Items.Add("Segemnt Enabled to be " & strSegmentList & " in Row " & iline)
+                            iErrorRow = iErrorRow + 1
                         End If
 
                         If strData(3) = "" Then

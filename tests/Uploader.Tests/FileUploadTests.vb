@@ -130,6 +130,16 @@ Public Class FileUploadTests
     End Sub
 
     <Fact>
+    Public Sub ADefaultDistributionRowIsCheckedForItsExchange()
+        Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
+            Dim f = Validate(oSession, "Distribution Data ISIN", NewId() & ".txt", "D1,Default,NSE,DEFAULT,USER,10:00,50", "D2,Default,XYZ,DEFAULT,USER,10:00,50")
+            Assert.Equal({"D1,Default,NSE,DEFAULT,USER,10:00,50"}, f.lstValidationFine.Items.Cast(Of String)())
+            Assert.Contains(f.lstValidationError.Items.Cast(Of String)(), Function(s) s.StartsWith("Segemnt Enabled to be ") And s.EndsWith(" in Row 2"))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RestrictedScripBasketsAreSentUnderTheBasketNameAndProductOfTheForm()
         Dim sId As String = NewId()
         Using oSession = LoginTests.LogIn("ADMIN1", "admin1")
