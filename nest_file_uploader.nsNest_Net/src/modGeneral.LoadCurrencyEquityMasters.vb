@@ -433,7 +433,6 @@ L:
             sequity = Split(strFileLine, ",")
             Dim drContract As DataRow = EquityTable.NewRow
             drContract.Item("Symbol") = sequity(0)
-            ' Series is read from field 2 here. Collateral_Haircut reads it from field 1.
             drContract.Item("Series") = sequity(2)
             drContract.Item("ISIN") = sequity(6)
             EquityTable.Rows.Add(drContract)
@@ -473,7 +472,7 @@ CL:
             sequity = Split(strFileLine, ",")
             Dim drContract As DataRow = EquityTable.NewRow
             drContract.Item("Symbol") = sequity(0)
-            drContract.Item("Series") = sequity(1)
+            drContract.Item("Series") = sequity(2)
             drContract.Item("ISIN") = sequity(6)
             EquityTable.Rows.Add(drContract)
             strFileLine = objStreamReader.ReadLine
