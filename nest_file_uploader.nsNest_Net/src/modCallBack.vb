@@ -67,7 +67,7 @@ Module modCallBack
                             ElseIf orespMsg.OMgetFieldCount(32760) > 0 Then
                                 arrSplit = Split(orespMsg.OMgetDataString(32760, 0), ",")
                                 If UBound(arrSplit) = 2 Then
-                                    strError = "User " & orespMsg.OMgetDataString(31003, 0) & " doesn't exists."
+                                    strError = "User " & arrSplit(0) & " doesn't exists."
                                 End If
                             End If
                         ElseIf strError = "8 | already exists | " Then
