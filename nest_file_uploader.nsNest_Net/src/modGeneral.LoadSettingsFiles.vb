@@ -228,8 +228,8 @@ Partial Module modGeneral
     End Function
 
     Function BhavCopyfile(ByVal filepath As String)
+        Dim stBhavCopy As IO.StreamReader
         Try
-            Dim stBhavCopy As IO.StreamReader
             Dim j As Integer = 0
             Dim ts As String
             Dim conName() As String
@@ -255,6 +255,7 @@ Partial Module modGeneral
             BhavcopyTable.AcceptChanges()
 
         Catch ex As Exception
+            If Not stBhavCopy Is Nothing Then stBhavCopy.Close()
             MsgBox(ex.Message, , "Nest_File_Uploader")
         End Try
     End Function
