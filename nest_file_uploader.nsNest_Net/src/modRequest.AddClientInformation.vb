@@ -45,6 +45,11 @@ Partial Module modRequest
         DeclareArr("ClientInformation")
         rowCount = theFileUploadForm.lstValidationFine.Items.Count
         sngCount = theFileUploadForm.lstValidationFine.Items.Count
+        If strAutoLoad = True Then
+            obj_NotImpRow = FilesTable.Select()
+            rowCount = obj_NotImpRow.Length
+            sngCount = rowCount
+        End If
         om_count = rowCount
         For rowCounter = 0 To rowCount - 1
             ' Progress is reported as a 1-based count out of the total rows.
