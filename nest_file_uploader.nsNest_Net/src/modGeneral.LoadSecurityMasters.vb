@@ -61,7 +61,7 @@ Partial Module modGeneral
 
                 ' With Option Strict Off, the field text is converted to a number for these
                 ' comparisons. Non-numeric text raises an exception, and the outer Catch then ends
-                ' the whole load at that row with no message and boolSecurity left unset.
+                ' the whole load at that row with its message and boolSecurity left unset.
                 If Trim(strRec(8)) = 1 Or Trim(strRec(12)) = 1 Or Trim(strRec(16)) = 1 Then
                     ActiveScrip = 1
                 Else
@@ -150,6 +150,7 @@ Partial Module modGeneral
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         Finally
             If Not sr Is Nothing Then sr.Close()
         End Try

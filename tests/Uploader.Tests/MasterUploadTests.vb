@@ -63,6 +63,20 @@ Public Class MasterUploadTests
             oSession.Form.btnUpload.PerformClick()
             Assert.Contains(oSession.Dialogs.Texts, Function(s) s.Contains("contract.txt File does not exists"))
             Assert.False(boolContract)
+            ' a security file whose row is short: the load stops there and says why
+            File.WriteAllLines(Application.StartupPath & "/SCRIP.TXT", {Row(18, "|", "0=500325", "17=INE002A01018")})
+            File.WriteAllLines(Application.StartupPath & "/nnf_security.dat", {"header", "2885|RELIANCE|EQ"})
+            Try
+                oSession.Form.chkContractMaster.Checked = False
+                oSession.Form.chkScripmas.Checked = True
+                oSession.Form.btnUpload.PerformClick()
+                WaitFor(Function() oSession.Dialogs.Texts.Count > 1)
+                Assert.Equal(2, oSession.Dialogs.Texts.Count)
+                Assert.False(boolSecurity)
+            Finally
+                File.Delete(Application.StartupPath & "/SCRIP.TXT")
+                File.Delete(Application.StartupPath & "/nnf_security.dat")
+            End Try
         End Using
     End Sub
 End Class
