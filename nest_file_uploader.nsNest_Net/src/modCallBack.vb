@@ -1178,6 +1178,13 @@ Module modCallBack
 
                 If iRpCount > 0 Then
                     Dim omnmList As IList = oRq.OMgetRp(0).OMgetRpMsgs()
+                    ' An empty message list is logged, and the flag is still set, as for the
+                    ' categories.
+                    If omnmList.Count = 0 Then
+                        WriteLog("Failed to fetch FU users. Check if RMS is DOWN", "")
+                        boolAllUsers = True
+                        Exit Sub
+                    End If
                     Dim omnmMsg As com.prideren.omne.om.OMNM
                     omnmMsg = CType(omnmList(0), com.prideren.omne.om.OMNM)
                     Dim irow As Integer
@@ -1234,6 +1241,11 @@ Module modCallBack
                 write_userreports("UserId,Upload Option")
                 If iRpCount > 0 Then
                     Dim omnmList As IList = oRq.OMgetRp(0).OMgetRpMsgs()
+                    If omnmList.Count = 0 Then
+                        WriteLog("Failed to fetch FU users. Check if RMS is DOWN", "")
+                        boolAllUsersDetail = True
+                        Exit Sub
+                    End If
                     Dim omnmMsg As com.prideren.omne.om.OMNM
                     omnmMsg = CType(omnmList(0), com.prideren.omne.om.OMNM)
                     Dim irow As Integer

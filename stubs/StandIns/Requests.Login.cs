@@ -48,10 +48,12 @@ namespace StandIns
                 rp.Data.Add(n);
                 return rp;
             };
-            // one data NM: 31003 each user, 63265 its roles at the same index
+            // one data NM: 31003 each user, 63265 its roles at the same index; a source user (54247)
+            // the store does not hold gets the error and no data NM
             Handlers["om_get_all_fu_userids_fu"] = rq =>
             {
                 var rp = new Reply();
+                if (User(new Nm().Add(31003, rq.Get(54247)), rp) == null) return rp;
                 var n = new Nm();
                 foreach (string[] u in Users.Values) n.Add(31003, u[0]).Add(63265, u[5]);
                 rp.Data.Add(n);

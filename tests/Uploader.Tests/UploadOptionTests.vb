@@ -56,6 +56,30 @@ Public Class UploadOptionTests
     End Sub
 
     <Fact>
+    Public Sub AUsersReplyWithoutDataEndsTheWaitForTheUsers()
+        Using oSession = LoginTests.LogIn("SUPER1", "super1")
+            ' a source user the back office does not hold: its error reply carries no users
+            SourceUserId = "NOSUCHUSER"
+            Try
+                boolAllUsers = False
+                omGetAllUsersFU(SourceUserId)
+                WaitFor(Function() boolAllUsers)
+                Assert.True(boolAllUsers)
+                boolAllUsersDetail = False
+                omGetAllUsersReportFU(SourceUserId)
+                WaitFor(Function() boolAllUsersDetail)
+                Assert.True(boolAllUsersDetail)
+                Using f As New frmUploadOption()
+                    f.Show(oSession.Form)
+                    Assert.Equal(0, f.cmbUser.Items.Count)
+                End Using
+            Finally
+                SourceUserId = "SUPER1"
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ARowLimitSavedInTheGridComesBackInTheUserInfo()
         Using oSession = LoginTests.LogIn("SUPER1", "super1")
             Using f As New frmUploadOptionGrid()
